@@ -144,7 +144,7 @@ Partial Module Common
     Public Sub SetConfigurationSettings()
         If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments) & "\opscfg.txt") Then IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments) & "\opscfg.txt")
         Dim writer As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments) & "\opscfg.txt", False)
-        For Each item As Configuration.SettingsPropertyValue In My.Settings.PropertyValues
+        For Each item As System.Configuration.SettingsPropertyValue In My.Settings.PropertyValues
             If item.PropertyValue.ToString().Trim.Length > 0 Then
                 writer.WriteLine(item.Name & "=" & Transform(item.PropertyValue.ToString(), "123"))
             End If

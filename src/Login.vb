@@ -87,12 +87,12 @@ Public Class Login
 
                 Me.Visible = False
 
-                If Start Is Nothing Then
+                If Main Is Nothing Then
                 Else
-                    Start.StartLoad()
+                    Main.StartLoad()
                 End If
 
-                Start.Show()
+                Main.Show()
             Else
                 Label8.Visible = True
             End If

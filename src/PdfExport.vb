@@ -46,7 +46,7 @@ Module PdfExport
       tbll.HorizontalAlignment = 0
 
       'Create cell with heading
-      Dim cellHeader As New PdfPCell(New Phrase(hdr, New Font(Font.FontFamily.HELVETICA, 20, 1, BaseColor.BLACK)))
+      Dim cellHeader As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
       ' Spans all columns, has no border and is centred.
       With cellHeader
         .Colspan = lv.Columns.Count
@@ -57,7 +57,7 @@ Module PdfExport
       tbll.AddCell(cellHeader)
 
       'Create cell with empty space
-      Dim cellspc As New PdfPCell(New Phrase(" ", New Font(Font.FontFamily.HELVETICA, 20, 1, BaseColor.BLACK)))
+      Dim cellspc As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
       With cellspc
         .Colspan = lv.Columns.Count
         .Border = 0
@@ -69,9 +69,9 @@ Module PdfExport
       'First add the columns of listview to the pdf table
       For i As Integer = 0 To lv.Columns.Count - 1
         'Create pdf cell object and pass column string to it
-        Dim ptc As New PdfPCell(New Phrase(lv.Columns(i).Text, New Font(Font.FontFamily.HELVETICA, 8, 1, BaseColor.WHITE)))
+        Dim ptc As New PdfPCell(New Phrase(lv.Columns(i).Text, New Font(Font.HELVETICA, 8, 1, BaseColor.WHITE)))
         'Set background color
-        ptc.BackgroundColor = BaseColor.DARK_GRAY
+        ptc.BackgroundColor = BaseColor.DarkGray
         'Add cell to pdf table
         tbll.AddCell(ptc)
       Next
@@ -89,7 +89,7 @@ Module PdfExport
           ' page whose fresh table repeats the title and spacer.
           If i > 0 Then
             'sum of total records on the page
-            Dim cellTotal As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.FontFamily.HELVETICA, 08, 0, BaseColor.BLACK)))
+            Dim cellTotal As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 08, 0, BaseColor.BLACK)))
             ' The count is all items in the list, not the rows on this page, so every page shows
             ' the same total.
             With cellTotal
@@ -130,7 +130,7 @@ Module PdfExport
             tbll1.HorizontalAlignment = 0
 
             'Create cell with heading
-            Dim cellHeader1 As New PdfPCell(New Phrase(hdr, New Font(Font.FontFamily.HELVETICA, 20, 1, BaseColor.BLACK)))
+            Dim cellHeader1 As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
             With cellHeader1
               .Colspan = lv.Columns.Count
               .Border = 0
@@ -140,7 +140,7 @@ Module PdfExport
             tbll.AddCell(cellHeader1)
 
             'Create cell with empty space
-            Dim cellspc1 As New PdfPCell(New Phrase(" ", New Font(Font.FontFamily.HELVETICA, 20, 1, BaseColor.BLACK)))
+            Dim cellspc1 As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
             With cellspc1
               .Colspan = lv.Columns.Count
               .Border = 0
@@ -153,9 +153,9 @@ Module PdfExport
           'add columns headers
           For c As Integer = 0 To lv.Columns.Count - 1
             'Create pdf cell object and pass column string to it
-            Dim ptc As New PdfPCell(New Phrase(lv.Columns(c).Text, New Font(Font.FontFamily.HELVETICA, 8, 1, BaseColor.WHITE)))
+            Dim ptc As New PdfPCell(New Phrase(lv.Columns(c).Text, New Font(Font.HELVETICA, 8, 1, BaseColor.WHITE)))
             'Set background color
-            ptc.BackgroundColor = BaseColor.DARK_GRAY
+            ptc.BackgroundColor = BaseColor.DarkGray
             'Add cell to pdf table
             tbll.AddCell(ptc)
           Next
@@ -165,7 +165,7 @@ Module PdfExport
         End If
 
         'Create pdf cell object and pass item text to it
-        Dim pt As New PdfPCell(New Phrase(lv.Items(i).Text, New Font(Font.FontFamily.HELVETICA, 06, 0, BaseColor.BLACK)))
+        Dim pt As New PdfPCell(New Phrase(lv.Items(i).Text, New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
         'Set background color
         pt.BackgroundColor = BaseColor.WHITE
         ' Data cells are borderless, while heading cells keep the default border.
@@ -176,7 +176,7 @@ Module PdfExport
         ' SubItems starts at 1 because SubItems(0) is the item's own text, already added as the
         ' first cell.
         For j = 1 To lv.Items(i).SubItems.Count - 1
-          Dim pt1 As New PdfPCell(New Phrase(lv.Items(i).SubItems(j).Text, New Font(Font.FontFamily.HELVETICA, 06, 0, BaseColor.BLACK)))
+          Dim pt1 As New PdfPCell(New Phrase(lv.Items(i).SubItems(j).Text, New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
           pt1.BackgroundColor = BaseColor.WHITE
           pt1.Border = 0
           'Add cell to pdf table
@@ -188,7 +188,7 @@ Module PdfExport
       Next
 
       'sum of total records on the last
-      Dim cellTotalLastPage As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.FontFamily.HELVETICA, 08, 0, BaseColor.BLACK)))
+      Dim cellTotalLastPage As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 08, 0, BaseColor.BLACK)))
       With cellTotalLastPage
         .Colspan = lv.Columns.Count
         .Border = 0

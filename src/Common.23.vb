@@ -1,0 +1,128 @@
+Imports System.Data.OleDb
+Imports System.Data.SqlClient
+
+Partial Module Common
+
+    ''' <summary>
+    ''' Opens the configured database: an OleDb connection for "A", a SqlClient connection for "S".
+    ''' Returns Nothing when the settings name no database. svr receives the catalog of the
+    ''' three-part table names.
+    ''' </summary>
+    Private Function OpenSubConnection(ByRef svr As String) As IDbConnection
+        OpenSubConnection = Nothing
+        svr = ""
+        If String.IsNullOrEmpty(My.Settings.dtkey) Then Exit Function
+        Dim dkey As String = Transform(My.Settings.dtkey, "123").Trim
+        Dim adr As String = Transform(My.Settings.dpkey, "123")
+        If adr.Trim.Length = 0 Then Exit Function
+        Dim con As IDbConnection = Nothing
+        If dkey = "A" Then
+            con = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & adr & """;Persist Security Info=False;")
+        ElseIf dkey = "S" Then
+            svr = Transform(My.Settings.dsvr, "123")
+            If Transform(My.Settings.daun, "123") = "yes" Then
+                con = New SqlConnection("Data Source=" & adr & ";Initial Catalog=" & svr & ";Integrated Security=SSPI")
+            Else
+                con = New SqlConnection("Data Source=" & adr & ";Initial Catalog=" & svr & ";User ID=" & Transform(My.Settings.dun, "123") & ";Password=" & Transform(My.Settings.dpwd, "123"))
+            End If
+        End If
+        If con IsNot Nothing Then
+            con.Open()
+            If con.State = ConnectionState.Open Then Return con
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Gives the table name in the form of the open database: plain for Access, three-part for SQL Server.
+    ''' </summary>
+    Private Function SubTableName(ByVal svr As String, ByVal tbl As String) As String
+        If svr.Length = 0 Then Return tbl
+        Return "[" & svr & "].[dbo].[" & tbl & "]"
+    End Function
+
+    ''' <summary>
+    ''' True when TBL_MEMBERS_SM holds a row for the member id.
+    ''' </summary>
+    Public Function QuerySubTrack(ByVal id As String) As Boolean
+        Try
+            QuerySubTrack = False
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT COUNT(*) FROM " & SubTableName(svr, "TBL_MEMBERS_SM") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid")
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@mid"
+                p.Value = CLng(id)
+                cmd.Parameters.Add(p)
+                QuerySubTrack = Convert.ToInt32(cmd.ExecuteScalar()) > 0
+                con.Close()
+            End If
+        Catch
+            QuerySubTrack = False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Inserts the TBL_MEMBERS_SM row whose values UpdateTrack passes, quoted inside but without the
+    ''' outer quotes: AUX_ID',MEMBER_ID,'PASS_NO','SUSPEND_B','SUSPEND_E','LIST_3','LIST_4.
+    ''' </summary>
+    Public Function AddSubTrack(ByVal values As String) As Boolean
+        Try
+            AddSubTrack = False
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "INSERT INTO " & SubTableName(svr, "TBL_MEMBERS_SM") & " (AUX_ID,MEMBER_ID,PASS_NO,SUSPEND_B,SUSPEND_E,LIST_3,LIST_4) VALUES('" & values & "')"
+                AddSubTrack = cmd.ExecuteNonQuery() > 0
+                con.Close()
+            End If
+        Catch
+            AddSubTrack = False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Reads the member's latest activity visit, sets visitid to its VISIT_ID ("" when there is none)
+    ''' and shows its check-in and check-out times on the member screen.
+    ''' </summary>
+    Public Sub PopulateCheckinInfoA(ByVal id As String, ByVal frm As Main)
+        Try
+            visitid = ""
+            frm.Label300.Text = ""
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT TOP 1 VISIT_ID,VISIT_IN,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_A") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@mid"
+                p.Value = CLng(id)
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                If rdr.Read() Then
+                    visitid = rdr("VISIT_ID").ToString
+                    frm.Label300.Text = "In: " & rdr("VISIT_IN").ToString.Trim & "   Out: " & rdr("VISIT_OUT").ToString.Trim
+                End If
+                rdr.Close()
+                con.Close()
+            End If
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Adds the scanned person (the s_ fields of the last scan) as a new member on the default Main
+    ''' window. True when the member was added.
+    ''' </summary>
+    Public Function AutoAdd() As Boolean
+        Try
+            S_SetFields(Main)
+            Return AddTrack(Main)
+        Catch
+            Return False
+        End Try
+    End Function
+
+End Module

@@ -1,0 +1,6 @@
+''' <summary>
+''' Plain holder for a family member profile (profilearrayF).
+''' </summary>
+Public Class FProfile
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Plain holder for a workstation (wrkstnarray).
+''' </summary>
+Public Class Workstation
+
+End Class
