@@ -1,0 +1,67 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+
+''' <summary>
+''' Starts the SQL Server stand-in on a fresh data file and a free port, and points the program's
+''' settings at it, as opscfg.txt does.
+''' </summary>
+Public Module StandIn
+    Private server As Process
+
+    Public Sub Fresh()
+        StopServer()
+        RemoveHandler AppDomain.CurrentDomain.DomainUnload, AddressOf Unload
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf Unload
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
+        listener.Stop()
+        Dim dataFile As String = Path.Combine(Path.GetTempPath(), "brasavio-test-" & port & ".db")
+        For Each f As String In Directory.GetFiles(Path.GetTempPath(), "brasavio-test-*")
+            Try
+                File.Delete(f)
+            Catch
+            End Try
+        Next
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(dir, "SqlServerStandIn.exe") & """ --data """ & dataFile & """ --login frontdesk --password desk --port " & port & " --schema """ & Path.Combine(dir, "Database", "BrasaVio.sql") & """")
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        server = Process.Start(info)
+        server.StandardOutput.ReadLine()
+        Dim settings = Global.BrasaVio.My.MySettings.Default
+        settings("dtkey") = Common.Transform("S", "123")
+        settings("dpkey") = Common.Transform("localhost," & port, "123")
+        settings("dsvr") = Common.Transform("BrasaVio", "123")
+        settings("daun") = Common.Transform("no", "123")
+        settings("dun") = Common.Transform("frontdesk", "123")
+        settings("dpwd") = Common.Transform("desk", "123")
+        settings("wname") = ""
+        SqlClient.SqlConnection.ClearAllPools()
+    End Sub
+
+    Private Sub Unload(sender As Object, e As EventArgs)
+        StopServer()
+    End Sub
+
+    Public Sub StopServer()
+        If server IsNot Nothing AndAlso Not server.HasExited Then server.Kill()
+        server = Nothing
+    End Sub
+
+    ''' <summary>Runs a statement on the stand-in directly and returns the first value of its result.</summary>
+    Public Function Scalar(sql As String) As Object
+        Using con As New SqlClient.SqlConnection(ConnectionString())
+            con.Open()
+            Using cmd As New SqlClient.SqlCommand(sql, con)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    Public Function ConnectionString() As String
+        Dim s = Global.BrasaVio.My.MySettings.Default
+        Return "Data Source=" & Common.Transform(s.dpkey, "123") & ";Initial Catalog=BrasaVio;User ID=frontdesk;Password=desk"
+    End Function
+End Module
