@@ -313,6 +313,7 @@ Partial Module Common
                             conn = New SqlConnection(strconn)
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
+                                obj.ComboBox32.Items.Clear()
                                 Dim query As String
                                 query = "SELECT VIOLATION_TYPE FROM [" & servername & "].[dbo].[TBL_VIOLATION_TYPE]"
                                 Dim command As SqlCommand

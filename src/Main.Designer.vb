@@ -49,7 +49,12 @@ Partial Class Main
         Me.Label407 = New System.Windows.Forms.Label()
         Me.TextBox8 = New System.Windows.Forms.TextBox()
         Me.Button16 = New System.Windows.Forms.Button()
+        Me.Button301 = New System.Windows.Forms.Button()
         Me.Label12 = New System.Windows.Forms.Label()
+        Me.Button302 = New System.Windows.Forms.Button()
+        Me.Button303 = New System.Windows.Forms.Button()
+        Me.Button304 = New System.Windows.Forms.Button()
+        Me.Button305 = New System.Windows.Forms.Button()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.Label408 = New System.Windows.Forms.Label()
         Me.ComboBox10 = New System.Windows.Forms.ComboBox()
@@ -291,7 +296,7 @@ Partial Class Main
         '
         'TabPage1
         '
-        Me.TabPage1.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label400, Me.txtLname, Me.Label401, Me.txtFname, Me.Label402, Me.TextBox24, Me.Label403, Me.txtDob, Me.Label404, Me.TextBox40, Me.Label405, Me.txtID, Me.Label406, Me.TextBox63, Me.Label407, Me.TextBox8, Me.Button16, Me.Label12, Me.Label8, Me.Label408, Me.ComboBox10, Me.Label409, Me.ComboBox7, Me.Label410, Me.ComboBox8, Me.Label411, Me.MaskedTextBox3, Me.Label412, Me.MaskedTextBox2, Me.Label413, Me.ComboBox35, Me.GroupBox17, Me.GroupBox18, Me.GroupBox19, Me.GroupBox20, Me.GroupBox21, Me.TabControl2, Me.imgClient, Me.imgClient2, Me.PictureBox2, Me.Label92})
+        Me.TabPage1.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label400, Me.txtLname, Me.Label401, Me.txtFname, Me.Label402, Me.TextBox24, Me.Label403, Me.txtDob, Me.Label404, Me.TextBox40, Me.Label405, Me.txtID, Me.Label406, Me.TextBox63, Me.Label407, Me.TextBox8, Me.Button16, Me.Button301, Me.Label12, Me.Button302, Me.Button303, Me.Button304, Me.Button305, Me.Label8, Me.Label408, Me.ComboBox10, Me.Label409, Me.ComboBox7, Me.Label410, Me.ComboBox8, Me.Label411, Me.MaskedTextBox3, Me.Label412, Me.MaskedTextBox2, Me.Label413, Me.ComboBox35, Me.GroupBox17, Me.GroupBox18, Me.GroupBox19, Me.GroupBox20, Me.GroupBox21, Me.TabControl2, Me.imgClient, Me.imgClient2, Me.PictureBox2, Me.Label92})
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Text = "Members"
         Me.TabPage1.AutoScroll = True
@@ -452,16 +457,56 @@ Partial Class Main
         Me.Button16.Text = "Find"
         Me.Button16.UseVisualStyleBackColor = True
         '
+        'Button301
+        '
+        Me.Button301.Location = New System.Drawing.Point(110, 116)
+        Me.Button301.Name = "Button301"
+        Me.Button301.Size = New System.Drawing.Size(30, 24)
+        Me.Button301.Text = "<"
+        Me.Button301.UseVisualStyleBackColor = True
+        '
         'Label12
         '
-        Me.Label12.Location = New System.Drawing.Point(110, 116)
+        Me.Label12.Location = New System.Drawing.Point(152, 116)
         Me.Label12.Name = "Label12"
         Me.Label12.Size = New System.Drawing.Size(120, 20)
         Me.Label12.AutoSize = True
         '
+        'Button302
+        '
+        Me.Button302.Location = New System.Drawing.Point(284, 116)
+        Me.Button302.Name = "Button302"
+        Me.Button302.Size = New System.Drawing.Size(30, 24)
+        Me.Button302.Text = ">"
+        Me.Button302.UseVisualStyleBackColor = True
+        '
+        'Button303
+        '
+        Me.Button303.Location = New System.Drawing.Point(326, 116)
+        Me.Button303.Name = "Button303"
+        Me.Button303.Size = New System.Drawing.Size(90, 24)
+        Me.Button303.Text = "New"
+        Me.Button303.UseVisualStyleBackColor = True
+        '
+        'Button304
+        '
+        Me.Button304.Location = New System.Drawing.Point(428, 116)
+        Me.Button304.Name = "Button304"
+        Me.Button304.Size = New System.Drawing.Size(90, 24)
+        Me.Button304.Text = "Add"
+        Me.Button304.UseVisualStyleBackColor = True
+        '
+        'Button305
+        '
+        Me.Button305.Location = New System.Drawing.Point(530, 116)
+        Me.Button305.Name = "Button305"
+        Me.Button305.Size = New System.Drawing.Size(90, 24)
+        Me.Button305.Text = "Save"
+        Me.Button305.UseVisualStyleBackColor = True
+        '
         'Label8
         '
-        Me.Label8.Location = New System.Drawing.Point(242, 116)
+        Me.Label8.Location = New System.Drawing.Point(8, 146)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(120, 20)
         Me.Label8.AutoSize = True
@@ -469,7 +514,7 @@ Partial Class Main
         '
         'Label408
         '
-        Me.Label408.Location = New System.Drawing.Point(8, 148)
+        Me.Label408.Location = New System.Drawing.Point(8, 174)
         Me.Label408.Name = "Label408"
         Me.Label408.Size = New System.Drawing.Size(95, 20)
         Me.Label408.AutoSize = False
@@ -477,13 +522,13 @@ Partial Class Main
         '
         'ComboBox10
         '
-        Me.ComboBox10.Location = New System.Drawing.Point(105, 148)
+        Me.ComboBox10.Location = New System.Drawing.Point(105, 174)
         Me.ComboBox10.Name = "ComboBox10"
         Me.ComboBox10.Size = New System.Drawing.Size(120, 21)
         '
         'Label409
         '
-        Me.Label409.Location = New System.Drawing.Point(237, 148)
+        Me.Label409.Location = New System.Drawing.Point(237, 174)
         Me.Label409.Name = "Label409"
         Me.Label409.Size = New System.Drawing.Size(95, 20)
         Me.Label409.AutoSize = False
@@ -491,13 +536,13 @@ Partial Class Main
         '
         'ComboBox7
         '
-        Me.ComboBox7.Location = New System.Drawing.Point(334, 148)
+        Me.ComboBox7.Location = New System.Drawing.Point(334, 174)
         Me.ComboBox7.Name = "ComboBox7"
         Me.ComboBox7.Size = New System.Drawing.Size(120, 21)
         '
         'Label410
         '
-        Me.Label410.Location = New System.Drawing.Point(466, 148)
+        Me.Label410.Location = New System.Drawing.Point(466, 174)
         Me.Label410.Name = "Label410"
         Me.Label410.Size = New System.Drawing.Size(95, 20)
         Me.Label410.AutoSize = False
@@ -505,13 +550,13 @@ Partial Class Main
         '
         'ComboBox8
         '
-        Me.ComboBox8.Location = New System.Drawing.Point(563, 148)
+        Me.ComboBox8.Location = New System.Drawing.Point(563, 174)
         Me.ComboBox8.Name = "ComboBox8"
         Me.ComboBox8.Size = New System.Drawing.Size(120, 21)
         '
         'Label411
         '
-        Me.Label411.Location = New System.Drawing.Point(8, 177)
+        Me.Label411.Location = New System.Drawing.Point(8, 203)
         Me.Label411.Name = "Label411"
         Me.Label411.Size = New System.Drawing.Size(95, 20)
         Me.Label411.AutoSize = False
@@ -519,14 +564,14 @@ Partial Class Main
         '
         'MaskedTextBox3
         '
-        Me.MaskedTextBox3.Location = New System.Drawing.Point(105, 177)
+        Me.MaskedTextBox3.Location = New System.Drawing.Point(105, 203)
         Me.MaskedTextBox3.Name = "MaskedTextBox3"
         Me.MaskedTextBox3.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox3.Mask = "00/00/0000"
         '
         'Label412
         '
-        Me.Label412.Location = New System.Drawing.Point(197, 177)
+        Me.Label412.Location = New System.Drawing.Point(197, 203)
         Me.Label412.Name = "Label412"
         Me.Label412.Size = New System.Drawing.Size(95, 20)
         Me.Label412.AutoSize = False
@@ -534,14 +579,14 @@ Partial Class Main
         '
         'MaskedTextBox2
         '
-        Me.MaskedTextBox2.Location = New System.Drawing.Point(294, 177)
+        Me.MaskedTextBox2.Location = New System.Drawing.Point(294, 203)
         Me.MaskedTextBox2.Name = "MaskedTextBox2"
         Me.MaskedTextBox2.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox2.Mask = "00/00/0000"
         '
         'Label413
         '
-        Me.Label413.Location = New System.Drawing.Point(386, 177)
+        Me.Label413.Location = New System.Drawing.Point(386, 203)
         Me.Label413.Name = "Label413"
         Me.Label413.Size = New System.Drawing.Size(95, 20)
         Me.Label413.AutoSize = False
@@ -549,14 +594,14 @@ Partial Class Main
         '
         'ComboBox35
         '
-        Me.ComboBox35.Location = New System.Drawing.Point(483, 177)
+        Me.ComboBox35.Location = New System.Drawing.Point(483, 203)
         Me.ComboBox35.Name = "ComboBox35"
         Me.ComboBox35.Size = New System.Drawing.Size(120, 21)
         '
         'GroupBox17
         '
         Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label300})
-        Me.GroupBox17.Location = New System.Drawing.Point(8, 206)
+        Me.GroupBox17.Location = New System.Drawing.Point(8, 232)
         Me.GroupBox17.Name = "GroupBox17"
         Me.GroupBox17.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox17.Text = "Attendance/Activity"
@@ -564,7 +609,7 @@ Partial Class Main
         'GroupBox18
         '
         Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label414, Me.ComboBox32, Me.Label415, Me.ComboBox49, Me.Label416, Me.ComboBox50, Me.Label417, Me.DateTimePicker8, Me.Label418, Me.TextBox62, Me.CheckBox51, Me.Label167})
-        Me.GroupBox18.Location = New System.Drawing.Point(320, 206)
+        Me.GroupBox18.Location = New System.Drawing.Point(320, 232)
         Me.GroupBox18.Name = "GroupBox18"
         Me.GroupBox18.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox18.Text = "Violation"
@@ -572,14 +617,14 @@ Partial Class Main
         'GroupBox19
         '
         Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label149, Me.Label419, Me.ComboBox21})
-        Me.GroupBox19.Location = New System.Drawing.Point(8, 402)
+        Me.GroupBox19.Location = New System.Drawing.Point(8, 428)
         Me.GroupBox19.Name = "GroupBox19"
         Me.GroupBox19.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox19.Text = "Event/Course"
         '
         'GroupBox20
         '
-        Me.GroupBox20.Location = New System.Drawing.Point(320, 402)
+        Me.GroupBox20.Location = New System.Drawing.Point(320, 428)
         Me.GroupBox20.Name = "GroupBox20"
         Me.GroupBox20.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox20.Text = "Points"
@@ -587,7 +632,7 @@ Partial Class Main
         'GroupBox21
         '
         Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label420, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label421, Me.ComboBox38, Me.Label422, Me.ComboBox46})
-        Me.GroupBox21.Location = New System.Drawing.Point(8, 598)
+        Me.GroupBox21.Location = New System.Drawing.Point(8, 624)
         Me.GroupBox21.Name = "GroupBox21"
         Me.GroupBox21.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox21.Text = "Search"
@@ -595,7 +640,7 @@ Partial Class Main
         'TabControl2
         '
         Me.TabControl2.Controls.AddRange(New System.Windows.Forms.Control() {Me.TabPage6, Me.TabPage7, Me.TabPage8, Me.TabPage9, Me.TabPage10, Me.TabPage11, Me.TabPage12, Me.TabPage13})
-        Me.TabControl2.Location = New System.Drawing.Point(8, 796)
+        Me.TabControl2.Location = New System.Drawing.Point(8, 822)
         Me.TabControl2.Name = "TabControl2"
         Me.TabControl2.Size = New System.Drawing.Size(960, 230)
         '
@@ -1952,7 +1997,12 @@ Partial Class Main
     Friend WithEvents Label407 As System.Windows.Forms.Label
     Friend WithEvents TextBox8 As System.Windows.Forms.TextBox
     Friend WithEvents Button16 As System.Windows.Forms.Button
+    Friend WithEvents Button301 As System.Windows.Forms.Button
     Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Button302 As System.Windows.Forms.Button
+    Friend WithEvents Button303 As System.Windows.Forms.Button
+    Friend WithEvents Button304 As System.Windows.Forms.Button
+    Friend WithEvents Button305 As System.Windows.Forms.Button
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label408 As System.Windows.Forms.Label
     Friend WithEvents ComboBox10 As System.Windows.Forms.ComboBox

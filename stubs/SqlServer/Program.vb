@@ -30,6 +30,9 @@ Module Program
         SqliteFunction.RegisterFunction(GetType(SqlNowFunction))
         Dim isNew As Boolean = Not File.Exists(DataFile)
         Using con As SqliteConnection = OpenData()
+            Using cmd As New SqliteCommand("PRAGMA journal_mode=WAL", con)
+                cmd.ExecuteNonQuery()
+            End Using
             If isNew AndAlso schema <> "" Then
                 For Each batch As String In Text.RegularExpressions.Regex.Split(File.ReadAllText(schema), "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
                     For Each stmt As String In TSql.Translate(batch)
@@ -55,7 +58,7 @@ Module Program
     Public Function OpenData() As SqliteConnection
         Dim con As New SqliteConnection("Data Source=" & DataFile & ";Version=3;")
         con.Open()
-        Using cmd As New SqliteCommand("PRAGMA journal_mode=WAL; PRAGMA busy_timeout=10000;", con)
+        Using cmd As New SqliteCommand("PRAGMA busy_timeout=10000", con)
             cmd.ExecuteNonQuery()
         End Using
         Return con

@@ -3,6 +3,7 @@ Public Class DatabaseTests
     <Fact>
     Public Sub SignInWithWrongThenRightPassword()
         StandIn.Fresh()
+        Global.BrasaVio.My.MyProject.Forms.Main = Nothing
         Dim frm As New Login()
         frm.Show()
         Application.DoEvents()
@@ -21,6 +22,7 @@ Public Class DatabaseTests
         Assert.True(Common.dall And Common.dadmin And Common.dreports And Common.dimpexp)
         Assert.Equal("Admin", Common.wname)
         Assert.Equal("Admin", Common.Transform(Global.BrasaVio.My.MySettings.Default.wname, "123"))
+        Assert.True(Global.BrasaVio.My.MyProject.Forms.Main.Visible)
         Global.BrasaVio.My.MyProject.Forms.Main.Hide()
     End Sub
 

@@ -50,6 +50,21 @@ Public Module StandIn
         server = Nothing
     End Sub
 
+    ''' <summary>Signs in as Admin through the Login window, as the program does, and returns the main window that it opens.</summary>
+    Public Function SignIn(Optional password As String = "admin") As Main
+        Dim forms = Global.BrasaVio.My.MyProject.Forms
+        forms.Main = Nothing
+        Dim login As New Login()
+        login.Show()
+        Application.DoEvents()
+        CType(login.Controls.Find("ComboBox12", True)(0), ComboBox).Text = "Admin"
+        CType(login.Controls.Find("TextBox1", True)(0), TextBox).Text = password
+        CType(login.Controls.Find("Button25", True)(0), Button).PerformClick()
+        login.Dispose()
+        Application.DoEvents()
+        Return forms.Main
+    End Function
+
     ''' <summary>Runs a statement on the stand-in directly and returns the first value of its result.</summary>
     Public Function Scalar(sql As String) As Object
         Using con As New SqlClient.SqlConnection(ConnectionString())
