@@ -85,12 +85,14 @@ Partial Module Common
 
     ''' <summary>
     ''' Reads the member's latest activity visit, sets visitid to its VISIT_ID ("" when there is none)
-    ''' and shows its check-in and check-out times on the member screen.
+    ''' and shows its check-in and check-out times on the member screen (Label300.Tag keeps the check-in
+    ''' time while the visit is open).
     ''' </summary>
     Public Sub PopulateCheckinInfoA(ByVal id As String, ByVal frm As Main)
         Try
             visitid = ""
             frm.Label300.Text = ""
+            frm.Label300.Tag = ""
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
@@ -104,6 +106,7 @@ Partial Module Common
                 If rdr.Read() Then
                     visitid = rdr("VISIT_ID").ToString
                     frm.Label300.Text = "In: " & rdr("VISIT_IN").ToString.Trim & "   Out: " & rdr("VISIT_OUT").ToString.Trim
+                    If rdr("VISIT_OUT").ToString.Trim.Length = 0 Then frm.Label300.Tag = rdr("VISIT_IN").ToString.Trim
                 End If
                 rdr.Close()
                 con.Close()
@@ -122,6 +125,97 @@ Partial Module Common
             Return AddTrack(Main)
         Catch
             Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Fills ListBox5 and evcsarray together (item i is evcsarray(i)) with the member's events from
+    ''' TBL_ASSIGN_EC; Rdays holds the seven day flags of RDAYS and then RECURRING.
+    ''' </summary>
+    Public Sub PopulateEventList(ByVal id As String, ByVal frm As Main)
+        frm.ListBox5.Items.Clear()
+        evcsCount = 0
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT * FROM " & SubTableName(svr, "TBL_ASSIGN_EC") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY ID"
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@mid"
+                p.Value = CLng(id)
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                While rdr.Read()
+                    Dim ev As New EvCs()
+                    ev.Id = rdr("ID").ToString
+                    ev.Descr = rdr("DESCR").ToString.Trim
+                    ev.TypeVal = rdr("TYPE_VAL").ToString.Trim
+                    ev.Section = rdr("ID_NO").ToString.Trim
+                    ev.Loc = rdr("LOC").ToString.Trim
+                    ev.DateVal = rdr("EVDATE").ToString.Trim
+                    ev.StartTime = rdr("EVSTIME").ToString.Trim
+                    ev.EndTime = rdr("EVETIME").ToString.Trim
+                    ev.Rdays = rdr("RDAYS").ToString.Trim & "*" & rdr("RECURRING").ToString.Trim
+                    evcsarray(evcsCount) = ev
+                    frm.ListBox5.Items.Add(ev.Descr)
+                    evcsCount += 1
+                End While
+                rdr.Close()
+                con.Close()
+            End If
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The VISIT_ID of the member's open event visit (no VISIT_OUT), or "" when there is none.
+    ''' </summary>
+    Public Function OpenEventVisit(ByVal id As String) As String
+        OpenEventVisit = ""
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT VISIT_ID,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_E") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@mid"
+                p.Value = CLng(id)
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                If rdr.Read() AndAlso rdr("VISIT_OUT").ToString.Trim.Length = 0 Then OpenEventVisit = rdr("VISIT_ID").ToString
+                rdr.Close()
+                con.Close()
+            End If
+        Catch
+            OpenEventVisit = ""
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' True when this workstation (wname, or Admin when blank) asks for the e-mail notice of a kind:
+    ''' the TBL_CHECK_IN_SM column NOTIFY_A (activity), NOTIFY_E (event) or NOTIFY_V (violation).
+    ''' </summary>
+    Public Function IsNotifySet(ByVal column As String) As Boolean
+        IsNotifySet = False
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT " & column & " FROM " & SubTableName(svr, "TBL_CHECK_IN_SM") & " WHERE WNAME=" & If(svr.Length = 0, "?", "@wname")
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@wname"
+                p.Value = If(wname.Trim.Length > 0, wname, "Admin")
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                If rdr.Read() AndAlso Not IsDBNull(rdr(0)) Then IsNotifySet = Convert.ToBoolean(rdr(0))
+                rdr.Close()
+                con.Close()
+            End If
+        Catch
+            IsNotifySet = False
         End Try
     End Function
 

@@ -84,32 +84,40 @@ Partial Class Main
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
         Me.Button9 = New System.Windows.Forms.Button()
         Me.Button56 = New System.Windows.Forms.Button()
-        Me.Label300 = New System.Windows.Forms.Label()
         Me.Label414 = New System.Windows.Forms.Label()
-        Me.ComboBox32 = New System.Windows.Forms.ComboBox()
+        Me.TextBox301 = New System.Windows.Forms.TextBox()
+        Me.Button306 = New System.Windows.Forms.Button()
+        Me.Label300 = New System.Windows.Forms.Label()
+        Me.Label302 = New System.Windows.Forms.Label()
+        Me.Label301 = New System.Windows.Forms.Label()
         Me.Label415 = New System.Windows.Forms.Label()
-        Me.ComboBox49 = New System.Windows.Forms.ComboBox()
+        Me.ComboBox32 = New System.Windows.Forms.ComboBox()
         Me.Label416 = New System.Windows.Forms.Label()
-        Me.ComboBox50 = New System.Windows.Forms.ComboBox()
+        Me.ComboBox49 = New System.Windows.Forms.ComboBox()
         Me.Label417 = New System.Windows.Forms.Label()
-        Me.DateTimePicker8 = New System.Windows.Forms.DateTimePicker()
+        Me.ComboBox50 = New System.Windows.Forms.ComboBox()
         Me.Label418 = New System.Windows.Forms.Label()
+        Me.DateTimePicker8 = New System.Windows.Forms.DateTimePicker()
+        Me.Label419 = New System.Windows.Forms.Label()
         Me.TextBox62 = New System.Windows.Forms.TextBox()
         Me.CheckBox51 = New System.Windows.Forms.CheckBox()
         Me.Label167 = New System.Windows.Forms.Label()
         Me.ListBox5 = New System.Windows.Forms.ListBox()
+        Me.Label303 = New System.Windows.Forms.Label()
         Me.Label149 = New System.Windows.Forms.Label()
-        Me.Label419 = New System.Windows.Forms.Label()
-        Me.ComboBox21 = New System.Windows.Forms.ComboBox()
+        Me.Button307 = New System.Windows.Forms.Button()
+        Me.Button308 = New System.Windows.Forms.Button()
         Me.Label420 = New System.Windows.Forms.Label()
+        Me.ComboBox21 = New System.Windows.Forms.ComboBox()
+        Me.Label421 = New System.Windows.Forms.Label()
         Me.ComboBox14 = New System.Windows.Forms.ComboBox()
         Me.Label141 = New System.Windows.Forms.Label()
         Me.ComboBox31 = New System.Windows.Forms.ComboBox()
         Me.Label140 = New System.Windows.Forms.Label()
         Me.ComboBox30 = New System.Windows.Forms.ComboBox()
-        Me.Label421 = New System.Windows.Forms.Label()
-        Me.ComboBox38 = New System.Windows.Forms.ComboBox()
         Me.Label422 = New System.Windows.Forms.Label()
+        Me.ComboBox38 = New System.Windows.Forms.ComboBox()
+        Me.Label423 = New System.Windows.Forms.Label()
         Me.ComboBox46 = New System.Windows.Forms.ComboBox()
         Me.TabPage6 = New System.Windows.Forms.TabPage()
         Me.TabPage7 = New System.Windows.Forms.TabPage()
@@ -135,88 +143,88 @@ Partial Class Main
         Me.ComboBox48 = New System.Windows.Forms.ComboBox()
         Me.Label203 = New System.Windows.Forms.Label()
         Me.ComboBox47 = New System.Windows.Forms.ComboBox()
-        Me.Label423 = New System.Windows.Forms.Label()
-        Me.TextBox43 = New System.Windows.Forms.TextBox()
         Me.Label424 = New System.Windows.Forms.Label()
-        Me.MaskedTextBox5 = New System.Windows.Forms.MaskedTextBox()
+        Me.TextBox43 = New System.Windows.Forms.TextBox()
         Me.Label425 = New System.Windows.Forms.Label()
-        Me.MaskedTextBox6 = New System.Windows.Forms.MaskedTextBox()
+        Me.MaskedTextBox5 = New System.Windows.Forms.MaskedTextBox()
         Me.Label426 = New System.Windows.Forms.Label()
-        Me.RichTextBox1 = New System.Windows.Forms.RichTextBox()
+        Me.MaskedTextBox6 = New System.Windows.Forms.MaskedTextBox()
         Me.Label427 = New System.Windows.Forms.Label()
-        Me.TextBox9 = New System.Windows.Forms.TextBox()
+        Me.RichTextBox1 = New System.Windows.Forms.RichTextBox()
         Me.Label428 = New System.Windows.Forms.Label()
-        Me.TextBox10 = New System.Windows.Forms.TextBox()
+        Me.TextBox9 = New System.Windows.Forms.TextBox()
         Me.Label429 = New System.Windows.Forms.Label()
-        Me.TextBox11 = New System.Windows.Forms.TextBox()
+        Me.TextBox10 = New System.Windows.Forms.TextBox()
         Me.Label430 = New System.Windows.Forms.Label()
-        Me.TextBox12 = New System.Windows.Forms.TextBox()
+        Me.TextBox11 = New System.Windows.Forms.TextBox()
         Me.Label431 = New System.Windows.Forms.Label()
-        Me.ComboBox29 = New System.Windows.Forms.ComboBox()
+        Me.TextBox12 = New System.Windows.Forms.TextBox()
         Me.Label432 = New System.Windows.Forms.Label()
-        Me.TextBox23 = New System.Windows.Forms.TextBox()
+        Me.ComboBox29 = New System.Windows.Forms.ComboBox()
         Me.Label433 = New System.Windows.Forms.Label()
-        Me.TextBox25 = New System.Windows.Forms.TextBox()
+        Me.TextBox23 = New System.Windows.Forms.TextBox()
         Me.Label434 = New System.Windows.Forms.Label()
-        Me.TextBox27 = New System.Windows.Forms.TextBox()
+        Me.TextBox25 = New System.Windows.Forms.TextBox()
         Me.Label435 = New System.Windows.Forms.Label()
-        Me.TextBox29 = New System.Windows.Forms.TextBox()
+        Me.TextBox27 = New System.Windows.Forms.TextBox()
         Me.Label436 = New System.Windows.Forms.Label()
-        Me.TextBox26 = New System.Windows.Forms.TextBox()
+        Me.TextBox29 = New System.Windows.Forms.TextBox()
         Me.Label437 = New System.Windows.Forms.Label()
-        Me.TextBox28 = New System.Windows.Forms.TextBox()
+        Me.TextBox26 = New System.Windows.Forms.TextBox()
         Me.Label438 = New System.Windows.Forms.Label()
-        Me.TextBox7 = New System.Windows.Forms.TextBox()
+        Me.TextBox28 = New System.Windows.Forms.TextBox()
         Me.Label439 = New System.Windows.Forms.Label()
-        Me.TextBox19 = New System.Windows.Forms.TextBox()
+        Me.TextBox7 = New System.Windows.Forms.TextBox()
         Me.Label440 = New System.Windows.Forms.Label()
-        Me.TextBox18 = New System.Windows.Forms.TextBox()
+        Me.TextBox19 = New System.Windows.Forms.TextBox()
         Me.Label441 = New System.Windows.Forms.Label()
-        Me.TextBox17 = New System.Windows.Forms.TextBox()
+        Me.TextBox18 = New System.Windows.Forms.TextBox()
         Me.Label442 = New System.Windows.Forms.Label()
-        Me.TextBox16 = New System.Windows.Forms.TextBox()
+        Me.TextBox17 = New System.Windows.Forms.TextBox()
         Me.Label443 = New System.Windows.Forms.Label()
-        Me.TextBox20 = New System.Windows.Forms.TextBox()
+        Me.TextBox16 = New System.Windows.Forms.TextBox()
         Me.Label444 = New System.Windows.Forms.Label()
-        Me.TextBox3 = New System.Windows.Forms.TextBox()
+        Me.TextBox20 = New System.Windows.Forms.TextBox()
         Me.Label445 = New System.Windows.Forms.Label()
-        Me.TextBox4 = New System.Windows.Forms.TextBox()
+        Me.TextBox3 = New System.Windows.Forms.TextBox()
         Me.Label446 = New System.Windows.Forms.Label()
-        Me.TextBox65 = New System.Windows.Forms.TextBox()
+        Me.TextBox4 = New System.Windows.Forms.TextBox()
         Me.Label447 = New System.Windows.Forms.Label()
-        Me.TextBox67 = New System.Windows.Forms.TextBox()
+        Me.TextBox65 = New System.Windows.Forms.TextBox()
         Me.Label448 = New System.Windows.Forms.Label()
-        Me.TextBox14 = New System.Windows.Forms.TextBox()
+        Me.TextBox67 = New System.Windows.Forms.TextBox()
         Me.Label449 = New System.Windows.Forms.Label()
-        Me.MaskedTextBox7 = New System.Windows.Forms.MaskedTextBox()
+        Me.TextBox14 = New System.Windows.Forms.TextBox()
         Me.Label450 = New System.Windows.Forms.Label()
-        Me.MaskedTextBox4 = New System.Windows.Forms.MaskedTextBox()
+        Me.MaskedTextBox7 = New System.Windows.Forms.MaskedTextBox()
         Me.Label451 = New System.Windows.Forms.Label()
-        Me.TextBox71 = New System.Windows.Forms.TextBox()
+        Me.MaskedTextBox4 = New System.Windows.Forms.MaskedTextBox()
         Me.Label452 = New System.Windows.Forms.Label()
-        Me.TextBox64 = New System.Windows.Forms.TextBox()
+        Me.TextBox71 = New System.Windows.Forms.TextBox()
         Me.Label453 = New System.Windows.Forms.Label()
-        Me.ComboBox37 = New System.Windows.Forms.ComboBox()
+        Me.TextBox64 = New System.Windows.Forms.TextBox()
         Me.Label454 = New System.Windows.Forms.Label()
-        Me.TextBox116 = New System.Windows.Forms.TextBox()
+        Me.ComboBox37 = New System.Windows.Forms.ComboBox()
         Me.Label455 = New System.Windows.Forms.Label()
+        Me.TextBox116 = New System.Windows.Forms.TextBox()
+        Me.Label456 = New System.Windows.Forms.Label()
         Me.DateTimePicker7 = New System.Windows.Forms.DateTimePicker()
         Me.PictureBox4 = New System.Windows.Forms.PictureBox()
-        Me.Label456 = New System.Windows.Forms.Label()
-        Me.ComboBox56 = New System.Windows.Forms.ComboBox()
         Me.Label457 = New System.Windows.Forms.Label()
-        Me.ComboBox70 = New System.Windows.Forms.ComboBox()
+        Me.ComboBox56 = New System.Windows.Forms.ComboBox()
         Me.Label458 = New System.Windows.Forms.Label()
-        Me.ComboBox24 = New System.Windows.Forms.ComboBox()
+        Me.ComboBox70 = New System.Windows.Forms.ComboBox()
         Me.Label459 = New System.Windows.Forms.Label()
-        Me.ComboBox79 = New System.Windows.Forms.ComboBox()
+        Me.ComboBox24 = New System.Windows.Forms.ComboBox()
         Me.Label460 = New System.Windows.Forms.Label()
+        Me.ComboBox79 = New System.Windows.Forms.ComboBox()
+        Me.Label461 = New System.Windows.Forms.Label()
         Me.ComboBox68 = New System.Windows.Forms.ComboBox()
         Me.Label269 = New System.Windows.Forms.Label()
         Me.ComboBox76 = New System.Windows.Forms.ComboBox()
         Me.Label110 = New System.Windows.Forms.Label()
         Me.ComboBox23 = New System.Windows.Forms.ComboBox()
-        Me.Label461 = New System.Windows.Forms.Label()
+        Me.Label462 = New System.Windows.Forms.Label()
         Me.ComboBox22 = New System.Windows.Forms.ComboBox()
         Me.Label117 = New System.Windows.Forms.Label()
         Me.ComboBox27 = New System.Windows.Forms.ComboBox()
@@ -226,34 +234,34 @@ Partial Class Main
         Me.ComboBox54 = New System.Windows.Forms.ComboBox()
         Me.Label185 = New System.Windows.Forms.Label()
         Me.ComboBox72 = New System.Windows.Forms.ComboBox()
-        Me.Label462 = New System.Windows.Forms.Label()
-        Me.ComboBox59 = New System.Windows.Forms.ComboBox()
         Me.Label463 = New System.Windows.Forms.Label()
+        Me.ComboBox59 = New System.Windows.Forms.ComboBox()
+        Me.Label464 = New System.Windows.Forms.Label()
         Me.ComboBox69 = New System.Windows.Forms.ComboBox()
         Me.ListView1 = New System.Windows.Forms.ListView()
-        Me.Label464 = New System.Windows.Forms.Label()
-        Me.TextBox37 = New System.Windows.Forms.TextBox()
         Me.Label465 = New System.Windows.Forms.Label()
+        Me.TextBox37 = New System.Windows.Forms.TextBox()
+        Me.Label466 = New System.Windows.Forms.Label()
         Me.TextBox39 = New System.Windows.Forms.TextBox()
         Me.CheckBox8 = New System.Windows.Forms.CheckBox()
         Me.CheckBox9 = New System.Windows.Forms.CheckBox()
         Me.CheckBox10 = New System.Windows.Forms.CheckBox()
         Me.CheckBox17 = New System.Windows.Forms.CheckBox()
-        Me.Label466 = New System.Windows.Forms.Label()
-        Me.TextBox73 = New System.Windows.Forms.TextBox()
         Me.Label467 = New System.Windows.Forms.Label()
-        Me.TextBox75 = New System.Windows.Forms.TextBox()
+        Me.TextBox73 = New System.Windows.Forms.TextBox()
         Me.Label468 = New System.Windows.Forms.Label()
-        Me.TextBox87 = New System.Windows.Forms.TextBox()
+        Me.TextBox75 = New System.Windows.Forms.TextBox()
         Me.Label469 = New System.Windows.Forms.Label()
-        Me.TextBox79 = New System.Windows.Forms.TextBox()
+        Me.TextBox87 = New System.Windows.Forms.TextBox()
         Me.Label470 = New System.Windows.Forms.Label()
-        Me.TextBox78 = New System.Windows.Forms.TextBox()
+        Me.TextBox79 = New System.Windows.Forms.TextBox()
         Me.Label471 = New System.Windows.Forms.Label()
-        Me.TextBox86 = New System.Windows.Forms.TextBox()
+        Me.TextBox78 = New System.Windows.Forms.TextBox()
         Me.Label472 = New System.Windows.Forms.Label()
-        Me.TextBox89 = New System.Windows.Forms.TextBox()
+        Me.TextBox86 = New System.Windows.Forms.TextBox()
         Me.Label473 = New System.Windows.Forms.Label()
+        Me.TextBox89 = New System.Windows.Forms.TextBox()
+        Me.Label474 = New System.Windows.Forms.Label()
         Me.TextBox88 = New System.Windows.Forms.TextBox()
         Me.StatusStrip1.SuspendLayout()
         Me.TabControl1.SuspendLayout()
@@ -304,7 +312,7 @@ Partial Class Main
         '
         'TabPage2
         '
-        Me.TabPage2.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label458, Me.ComboBox24, Me.Label459, Me.ComboBox79, Me.Label460, Me.ComboBox68, Me.Label269, Me.ComboBox76, Me.Label110, Me.ComboBox23, Me.Label461, Me.ComboBox22, Me.Label117, Me.ComboBox27, Me.Label261, Me.ComboBox28, Me.Label189, Me.ComboBox54, Me.Label185, Me.ComboBox72, Me.Label462, Me.ComboBox59, Me.Label463, Me.ComboBox69, Me.ListView1})
+        Me.TabPage2.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label459, Me.ComboBox24, Me.Label460, Me.ComboBox79, Me.Label461, Me.ComboBox68, Me.Label269, Me.ComboBox76, Me.Label110, Me.ComboBox23, Me.Label462, Me.ComboBox22, Me.Label117, Me.ComboBox27, Me.Label261, Me.ComboBox28, Me.Label189, Me.ComboBox54, Me.Label185, Me.ComboBox72, Me.Label463, Me.ComboBox59, Me.Label464, Me.ComboBox69, Me.ListView1})
         Me.TabPage2.Name = "TabPage2"
         Me.TabPage2.Text = "Reports"
         Me.TabPage2.AutoScroll = True
@@ -326,7 +334,7 @@ Partial Class Main
         '
         'TabPage5
         '
-        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label464, Me.TextBox37, Me.Label465, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Label466, Me.TextBox73, Me.Label467, Me.TextBox75, Me.Label468, Me.TextBox87, Me.Label469, Me.TextBox79, Me.Label470, Me.TextBox78, Me.Label471, Me.TextBox86, Me.Label472, Me.TextBox89, Me.Label473, Me.TextBox88})
+        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label465, Me.TextBox37, Me.Label466, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Label467, Me.TextBox73, Me.Label468, Me.TextBox75, Me.Label469, Me.TextBox87, Me.Label470, Me.TextBox79, Me.Label471, Me.TextBox78, Me.Label472, Me.TextBox86, Me.Label473, Me.TextBox89, Me.Label474, Me.TextBox88})
         Me.TabPage5.Name = "TabPage5"
         Me.TabPage5.Text = "Administration"
         Me.TabPage5.AutoScroll = True
@@ -600,7 +608,7 @@ Partial Class Main
         '
         'GroupBox17
         '
-        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label300})
+        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302, Me.Label301})
         Me.GroupBox17.Location = New System.Drawing.Point(8, 232)
         Me.GroupBox17.Name = "GroupBox17"
         Me.GroupBox17.Size = New System.Drawing.Size(300, 190)
@@ -608,7 +616,7 @@ Partial Class Main
         '
         'GroupBox18
         '
-        Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label414, Me.ComboBox32, Me.Label415, Me.ComboBox49, Me.Label416, Me.ComboBox50, Me.Label417, Me.DateTimePicker8, Me.Label418, Me.TextBox62, Me.CheckBox51, Me.Label167})
+        Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label415, Me.ComboBox32, Me.Label416, Me.ComboBox49, Me.Label417, Me.ComboBox50, Me.Label418, Me.DateTimePicker8, Me.Label419, Me.TextBox62, Me.CheckBox51, Me.Label167})
         Me.GroupBox18.Location = New System.Drawing.Point(320, 232)
         Me.GroupBox18.Name = "GroupBox18"
         Me.GroupBox18.Size = New System.Drawing.Size(300, 190)
@@ -616,7 +624,7 @@ Partial Class Main
         '
         'GroupBox19
         '
-        Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label149, Me.Label419, Me.ComboBox21})
+        Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label303, Me.Label149, Me.Button307, Me.Button308, Me.Label420, Me.ComboBox21})
         Me.GroupBox19.Location = New System.Drawing.Point(8, 428)
         Me.GroupBox19.Name = "GroupBox19"
         Me.GroupBox19.Size = New System.Drawing.Size(300, 190)
@@ -631,7 +639,7 @@ Partial Class Main
         '
         'GroupBox21
         '
-        Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label420, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label421, Me.ComboBox38, Me.Label422, Me.ComboBox46})
+        Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label421, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label422, Me.ComboBox38, Me.Label423, Me.ComboBox46})
         Me.GroupBox21.Location = New System.Drawing.Point(8, 624)
         Me.GroupBox21.Name = "GroupBox21"
         Me.GroupBox21.Size = New System.Drawing.Size(300, 190)
@@ -722,20 +730,56 @@ Partial Class Main
         Me.Button56.Text = "Check out"
         Me.Button56.UseVisualStyleBackColor = True
         '
+        'Label414
+        '
+        Me.Label414.Location = New System.Drawing.Point(8, 106)
+        Me.Label414.Name = "Label414"
+        Me.Label414.Size = New System.Drawing.Size(95, 20)
+        Me.Label414.AutoSize = False
+        Me.Label414.Text = "Visit note"
+        '
+        'TextBox301
+        '
+        Me.TextBox301.Location = New System.Drawing.Point(105, 106)
+        Me.TextBox301.Name = "TextBox301"
+        Me.TextBox301.Size = New System.Drawing.Size(120, 20)
+        '
+        'Button306
+        '
+        Me.Button306.Location = New System.Drawing.Point(8, 132)
+        Me.Button306.Name = "Button306"
+        Me.Button306.Size = New System.Drawing.Size(130, 24)
+        Me.Button306.Text = "Check out everyone"
+        Me.Button306.UseVisualStyleBackColor = True
+        '
         'Label300
         '
-        Me.Label300.Location = New System.Drawing.Point(8, 106)
+        Me.Label300.Location = New System.Drawing.Point(150, 132)
         Me.Label300.Name = "Label300"
         Me.Label300.Size = New System.Drawing.Size(120, 20)
         Me.Label300.AutoSize = True
         '
-        'Label414
+        'Label302
         '
-        Me.Label414.Location = New System.Drawing.Point(8, 22)
-        Me.Label414.Name = "Label414"
-        Me.Label414.Size = New System.Drawing.Size(95, 20)
-        Me.Label414.AutoSize = False
-        Me.Label414.Text = "Type"
+        Me.Label302.Location = New System.Drawing.Point(8, 162)
+        Me.Label302.Name = "Label302"
+        Me.Label302.Size = New System.Drawing.Size(120, 20)
+        Me.Label302.AutoSize = True
+        '
+        'Label301
+        '
+        Me.Label301.Location = New System.Drawing.Point(140, 162)
+        Me.Label301.Name = "Label301"
+        Me.Label301.Size = New System.Drawing.Size(120, 20)
+        Me.Label301.AutoSize = True
+        '
+        'Label415
+        '
+        Me.Label415.Location = New System.Drawing.Point(8, 22)
+        Me.Label415.Name = "Label415"
+        Me.Label415.Size = New System.Drawing.Size(95, 20)
+        Me.Label415.AutoSize = False
+        Me.Label415.Text = "Type"
         '
         'ComboBox32
         '
@@ -743,13 +787,13 @@ Partial Class Main
         Me.ComboBox32.Name = "ComboBox32"
         Me.ComboBox32.Size = New System.Drawing.Size(120, 21)
         '
-        'Label415
+        'Label416
         '
-        Me.Label415.Location = New System.Drawing.Point(8, 49)
-        Me.Label415.Name = "Label415"
-        Me.Label415.Size = New System.Drawing.Size(95, 20)
-        Me.Label415.AutoSize = False
-        Me.Label415.Text = "Violation"
+        Me.Label416.Location = New System.Drawing.Point(8, 49)
+        Me.Label416.Name = "Label416"
+        Me.Label416.Size = New System.Drawing.Size(95, 20)
+        Me.Label416.AutoSize = False
+        Me.Label416.Text = "Violation"
         '
         'ComboBox49
         '
@@ -757,13 +801,13 @@ Partial Class Main
         Me.ComboBox49.Name = "ComboBox49"
         Me.ComboBox49.Size = New System.Drawing.Size(120, 21)
         '
-        'Label416
+        'Label417
         '
-        Me.Label416.Location = New System.Drawing.Point(8, 76)
-        Me.Label416.Name = "Label416"
-        Me.Label416.Size = New System.Drawing.Size(95, 20)
-        Me.Label416.AutoSize = False
-        Me.Label416.Text = "Assignment"
+        Me.Label417.Location = New System.Drawing.Point(8, 76)
+        Me.Label417.Name = "Label417"
+        Me.Label417.Size = New System.Drawing.Size(95, 20)
+        Me.Label417.AutoSize = False
+        Me.Label417.Text = "Assignment"
         '
         'ComboBox50
         '
@@ -771,13 +815,13 @@ Partial Class Main
         Me.ComboBox50.Name = "ComboBox50"
         Me.ComboBox50.Size = New System.Drawing.Size(120, 21)
         '
-        'Label417
+        'Label418
         '
-        Me.Label417.Location = New System.Drawing.Point(8, 103)
-        Me.Label417.Name = "Label417"
-        Me.Label417.Size = New System.Drawing.Size(95, 20)
-        Me.Label417.AutoSize = False
-        Me.Label417.Text = "When"
+        Me.Label418.Location = New System.Drawing.Point(8, 103)
+        Me.Label418.Name = "Label418"
+        Me.Label418.Size = New System.Drawing.Size(95, 20)
+        Me.Label418.AutoSize = False
+        Me.Label418.Text = "When"
         '
         'DateTimePicker8
         '
@@ -787,13 +831,13 @@ Partial Class Main
         Me.DateTimePicker8.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.DateTimePicker8.CustomFormat = "MM/dd/yyyy hh:mm tt"
         '
-        'Label418
+        'Label419
         '
-        Me.Label418.Location = New System.Drawing.Point(8, 129)
-        Me.Label418.Name = "Label418"
-        Me.Label418.Size = New System.Drawing.Size(95, 20)
-        Me.Label418.AutoSize = False
-        Me.Label418.Text = "Note"
+        Me.Label419.Location = New System.Drawing.Point(8, 129)
+        Me.Label419.Name = "Label419"
+        Me.Label419.Size = New System.Drawing.Size(95, 20)
+        Me.Label419.AutoSize = False
+        Me.Label419.Text = "Note"
         '
         'TextBox62
         '
@@ -820,36 +864,59 @@ Partial Class Main
         '
         Me.ListBox5.Location = New System.Drawing.Point(8, 22)
         Me.ListBox5.Name = "ListBox5"
-        Me.ListBox5.Size = New System.Drawing.Size(280, 120)
+        Me.ListBox5.Size = New System.Drawing.Size(280, 80)
+        '
+        'Label303
+        '
+        Me.Label303.Location = New System.Drawing.Point(8, 108)
+        Me.Label303.Name = "Label303"
+        Me.Label303.Size = New System.Drawing.Size(120, 20)
+        Me.Label303.AutoSize = True
         '
         'Label149
         '
-        Me.Label149.Location = New System.Drawing.Point(8, 148)
+        Me.Label149.Location = New System.Drawing.Point(140, 108)
         Me.Label149.Name = "Label149"
         Me.Label149.Size = New System.Drawing.Size(120, 20)
         Me.Label149.AutoSize = True
         '
-        'Label419
+        'Button307
         '
-        Me.Label419.Location = New System.Drawing.Point(140, 148)
-        Me.Label419.Name = "Label419"
-        Me.Label419.Size = New System.Drawing.Size(95, 20)
-        Me.Label419.AutoSize = False
-        Me.Label419.Text = "Type"
+        Me.Button307.Location = New System.Drawing.Point(8, 134)
+        Me.Button307.Name = "Button307"
+        Me.Button307.Size = New System.Drawing.Size(90, 24)
+        Me.Button307.Text = "Check in"
+        Me.Button307.UseVisualStyleBackColor = True
         '
-        'ComboBox21
+        'Button308
         '
-        Me.ComboBox21.Location = New System.Drawing.Point(8, 174)
-        Me.ComboBox21.Name = "ComboBox21"
-        Me.ComboBox21.Size = New System.Drawing.Size(120, 21)
+        Me.Button308.Location = New System.Drawing.Point(110, 134)
+        Me.Button308.Name = "Button308"
+        Me.Button308.Size = New System.Drawing.Size(90, 24)
+        Me.Button308.Text = "Check out"
+        Me.Button308.UseVisualStyleBackColor = True
         '
         'Label420
         '
-        Me.Label420.Location = New System.Drawing.Point(8, 22)
+        Me.Label420.Location = New System.Drawing.Point(8, 164)
         Me.Label420.Name = "Label420"
         Me.Label420.Size = New System.Drawing.Size(95, 20)
         Me.Label420.AutoSize = False
-        Me.Label420.Text = "Class"
+        Me.Label420.Text = "Type"
+        '
+        'ComboBox21
+        '
+        Me.ComboBox21.Location = New System.Drawing.Point(105, 164)
+        Me.ComboBox21.Name = "ComboBox21"
+        Me.ComboBox21.Size = New System.Drawing.Size(120, 21)
+        '
+        'Label421
+        '
+        Me.Label421.Location = New System.Drawing.Point(8, 22)
+        Me.Label421.Name = "Label421"
+        Me.Label421.Size = New System.Drawing.Size(95, 20)
+        Me.Label421.AutoSize = False
+        Me.Label421.Text = "Class"
         '
         'ComboBox14
         '
@@ -885,13 +952,13 @@ Partial Class Main
         Me.ComboBox30.Name = "ComboBox30"
         Me.ComboBox30.Size = New System.Drawing.Size(120, 21)
         '
-        'Label421
+        'Label422
         '
-        Me.Label421.Location = New System.Drawing.Point(8, 103)
-        Me.Label421.Name = "Label421"
-        Me.Label421.Size = New System.Drawing.Size(95, 20)
-        Me.Label421.AutoSize = False
-        Me.Label421.Text = "Pass type"
+        Me.Label422.Location = New System.Drawing.Point(8, 103)
+        Me.Label422.Name = "Label422"
+        Me.Label422.Size = New System.Drawing.Size(95, 20)
+        Me.Label422.AutoSize = False
+        Me.Label422.Text = "Pass type"
         '
         'ComboBox38
         '
@@ -899,13 +966,13 @@ Partial Class Main
         Me.ComboBox38.Name = "ComboBox38"
         Me.ComboBox38.Size = New System.Drawing.Size(120, 21)
         '
-        'Label422
+        'Label423
         '
-        Me.Label422.Location = New System.Drawing.Point(8, 130)
-        Me.Label422.Name = "Label422"
-        Me.Label422.Size = New System.Drawing.Size(95, 20)
-        Me.Label422.AutoSize = False
-        Me.Label422.Text = "Pass origin"
+        Me.Label423.Location = New System.Drawing.Point(8, 130)
+        Me.Label423.Name = "Label423"
+        Me.Label423.Size = New System.Drawing.Size(95, 20)
+        Me.Label423.AutoSize = False
+        Me.Label423.Text = "Pass origin"
         '
         'ComboBox46
         '
@@ -915,7 +982,7 @@ Partial Class Main
         '
         'TabPage6
         '
-        Me.TabPage6.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label23, Me.ComboBox3, Me.Label24, Me.ComboBox4, Me.Label36, Me.ComboBox5, Me.Label35, Me.ComboBox6, Me.Label37, Me.TextBox5, Me.Label34, Me.TextBox6, Me.Label202, Me.ComboBox48, Me.Label203, Me.ComboBox47, Me.Label423, Me.TextBox43, Me.Label424, Me.MaskedTextBox5, Me.Label425, Me.MaskedTextBox6, Me.Label426, Me.RichTextBox1})
+        Me.TabPage6.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label23, Me.ComboBox3, Me.Label24, Me.ComboBox4, Me.Label36, Me.ComboBox5, Me.Label35, Me.ComboBox6, Me.Label37, Me.TextBox5, Me.Label34, Me.TextBox6, Me.Label202, Me.ComboBox48, Me.Label203, Me.ComboBox47, Me.Label424, Me.TextBox43, Me.Label425, Me.MaskedTextBox5, Me.Label426, Me.MaskedTextBox6, Me.Label427, Me.RichTextBox1})
         Me.TabPage6.Name = "TabPage6"
         Me.TabPage6.Text = "Member"
         Me.TabPage6.AutoScroll = True
@@ -923,7 +990,7 @@ Partial Class Main
         '
         'TabPage7
         '
-        Me.TabPage7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label427, Me.TextBox9, Me.Label428, Me.TextBox10, Me.Label429, Me.TextBox11, Me.Label430, Me.TextBox12, Me.Label431, Me.ComboBox29, Me.Label432, Me.TextBox23, Me.Label433, Me.TextBox25, Me.Label434, Me.TextBox27, Me.Label435, Me.TextBox29, Me.Label436, Me.TextBox26, Me.Label437, Me.TextBox28, Me.Label438, Me.TextBox7})
+        Me.TabPage7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label428, Me.TextBox9, Me.Label429, Me.TextBox10, Me.Label430, Me.TextBox11, Me.Label431, Me.TextBox12, Me.Label432, Me.ComboBox29, Me.Label433, Me.TextBox23, Me.Label434, Me.TextBox25, Me.Label435, Me.TextBox27, Me.Label436, Me.TextBox29, Me.Label437, Me.TextBox26, Me.Label438, Me.TextBox28, Me.Label439, Me.TextBox7})
         Me.TabPage7.Name = "TabPage7"
         Me.TabPage7.Text = "CONTACT"
         Me.TabPage7.AutoScroll = True
@@ -931,7 +998,7 @@ Partial Class Main
         '
         'TabPage8
         '
-        Me.TabPage8.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label439, Me.TextBox19, Me.Label440, Me.TextBox18, Me.Label441, Me.TextBox17, Me.Label442, Me.TextBox16, Me.Label443, Me.TextBox20})
+        Me.TabPage8.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label440, Me.TextBox19, Me.Label441, Me.TextBox18, Me.Label442, Me.TextBox17, Me.Label443, Me.TextBox16, Me.Label444, Me.TextBox20})
         Me.TabPage8.Name = "TabPage8"
         Me.TabPage8.Text = "VEHICLE"
         Me.TabPage8.AutoScroll = True
@@ -939,7 +1006,7 @@ Partial Class Main
         '
         'TabPage9
         '
-        Me.TabPage9.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label444, Me.TextBox3, Me.Label445, Me.TextBox4})
+        Me.TabPage9.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label445, Me.TextBox3, Me.Label446, Me.TextBox4})
         Me.TabPage9.Name = "TabPage9"
         Me.TabPage9.Text = "MISC"
         Me.TabPage9.AutoScroll = True
@@ -954,7 +1021,7 @@ Partial Class Main
         '
         'TabPage11
         '
-        Me.TabPage11.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label446, Me.TextBox65, Me.Label447, Me.TextBox67, Me.Label448, Me.TextBox14, Me.Label449, Me.MaskedTextBox7, Me.Label450, Me.MaskedTextBox4, Me.Label451, Me.TextBox71, Me.Label452, Me.TextBox64, Me.Label453, Me.ComboBox37, Me.Label454, Me.TextBox116, Me.Label455, Me.DateTimePicker7, Me.PictureBox4})
+        Me.TabPage11.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label447, Me.TextBox65, Me.Label448, Me.TextBox67, Me.Label449, Me.TextBox14, Me.Label450, Me.MaskedTextBox7, Me.Label451, Me.MaskedTextBox4, Me.Label452, Me.TextBox71, Me.Label453, Me.TextBox64, Me.Label454, Me.ComboBox37, Me.Label455, Me.TextBox116, Me.Label456, Me.DateTimePicker7, Me.PictureBox4})
         Me.TabPage11.Name = "TabPage11"
         Me.TabPage11.Text = "FAMILY"
         Me.TabPage11.AutoScroll = True
@@ -969,7 +1036,7 @@ Partial Class Main
         '
         'TabPage13
         '
-        Me.TabPage13.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label456, Me.ComboBox56, Me.Label457, Me.ComboBox70})
+        Me.TabPage13.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label457, Me.ComboBox56, Me.Label458, Me.ComboBox70})
         Me.TabPage13.Name = "TabPage13"
         Me.TabPage13.Text = "PASSES"
         Me.TabPage13.AutoScroll = True
@@ -1087,13 +1154,13 @@ Partial Class Main
         Me.ComboBox47.Name = "ComboBox47"
         Me.ComboBox47.Size = New System.Drawing.Size(120, 21)
         '
-        'Label423
+        'Label424
         '
-        Me.Label423.Location = New System.Drawing.Point(8, 62)
-        Me.Label423.Name = "Label423"
-        Me.Label423.Size = New System.Drawing.Size(95, 20)
-        Me.Label423.AutoSize = False
-        Me.Label423.Text = "Pass no."
+        Me.Label424.Location = New System.Drawing.Point(8, 62)
+        Me.Label424.Name = "Label424"
+        Me.Label424.Size = New System.Drawing.Size(95, 20)
+        Me.Label424.AutoSize = False
+        Me.Label424.Text = "Pass no."
         '
         'TextBox43
         '
@@ -1101,13 +1168,13 @@ Partial Class Main
         Me.TextBox43.Name = "TextBox43"
         Me.TextBox43.Size = New System.Drawing.Size(120, 20)
         '
-        'Label424
+        'Label425
         '
-        Me.Label424.Location = New System.Drawing.Point(237, 62)
-        Me.Label424.Name = "Label424"
-        Me.Label424.Size = New System.Drawing.Size(95, 20)
-        Me.Label424.AutoSize = False
-        Me.Label424.Text = "Suspended from"
+        Me.Label425.Location = New System.Drawing.Point(237, 62)
+        Me.Label425.Name = "Label425"
+        Me.Label425.Size = New System.Drawing.Size(95, 20)
+        Me.Label425.AutoSize = False
+        Me.Label425.Text = "Suspended from"
         '
         'MaskedTextBox5
         '
@@ -1116,13 +1183,13 @@ Partial Class Main
         Me.MaskedTextBox5.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox5.Mask = "00/00/0000"
         '
-        'Label425
+        'Label426
         '
-        Me.Label425.Location = New System.Drawing.Point(426, 62)
-        Me.Label425.Name = "Label425"
-        Me.Label425.Size = New System.Drawing.Size(95, 20)
-        Me.Label425.AutoSize = False
-        Me.Label425.Text = "Suspended to"
+        Me.Label426.Location = New System.Drawing.Point(426, 62)
+        Me.Label426.Name = "Label426"
+        Me.Label426.Size = New System.Drawing.Size(95, 20)
+        Me.Label426.AutoSize = False
+        Me.Label426.Text = "Suspended to"
         '
         'MaskedTextBox6
         '
@@ -1131,13 +1198,13 @@ Partial Class Main
         Me.MaskedTextBox6.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox6.Mask = "00/00/0000"
         '
-        'Label426
+        'Label427
         '
-        Me.Label426.Location = New System.Drawing.Point(8, 90)
-        Me.Label426.Name = "Label426"
-        Me.Label426.Size = New System.Drawing.Size(95, 20)
-        Me.Label426.AutoSize = False
-        Me.Label426.Text = "Notes"
+        Me.Label427.Location = New System.Drawing.Point(8, 90)
+        Me.Label427.Name = "Label427"
+        Me.Label427.Size = New System.Drawing.Size(95, 20)
+        Me.Label427.AutoSize = False
+        Me.Label427.Text = "Notes"
         '
         'RichTextBox1
         '
@@ -1145,13 +1212,13 @@ Partial Class Main
         Me.RichTextBox1.Name = "RichTextBox1"
         Me.RichTextBox1.Size = New System.Drawing.Size(400, 60)
         '
-        'Label427
+        'Label428
         '
-        Me.Label427.Location = New System.Drawing.Point(8, 8)
-        Me.Label427.Name = "Label427"
-        Me.Label427.Size = New System.Drawing.Size(95, 20)
-        Me.Label427.AutoSize = False
-        Me.Label427.Text = "Address 2"
+        Me.Label428.Location = New System.Drawing.Point(8, 8)
+        Me.Label428.Name = "Label428"
+        Me.Label428.Size = New System.Drawing.Size(95, 20)
+        Me.Label428.AutoSize = False
+        Me.Label428.Text = "Address 2"
         '
         'TextBox9
         '
@@ -1159,13 +1226,13 @@ Partial Class Main
         Me.TextBox9.Name = "TextBox9"
         Me.TextBox9.Size = New System.Drawing.Size(120, 20)
         '
-        'Label428
+        'Label429
         '
-        Me.Label428.Location = New System.Drawing.Point(237, 8)
-        Me.Label428.Name = "Label428"
-        Me.Label428.Size = New System.Drawing.Size(95, 20)
-        Me.Label428.AutoSize = False
-        Me.Label428.Text = "City"
+        Me.Label429.Location = New System.Drawing.Point(237, 8)
+        Me.Label429.Name = "Label429"
+        Me.Label429.Size = New System.Drawing.Size(95, 20)
+        Me.Label429.AutoSize = False
+        Me.Label429.Text = "City"
         '
         'TextBox10
         '
@@ -1173,13 +1240,13 @@ Partial Class Main
         Me.TextBox10.Name = "TextBox10"
         Me.TextBox10.Size = New System.Drawing.Size(120, 20)
         '
-        'Label429
+        'Label430
         '
-        Me.Label429.Location = New System.Drawing.Point(466, 8)
-        Me.Label429.Name = "Label429"
-        Me.Label429.Size = New System.Drawing.Size(95, 20)
-        Me.Label429.AutoSize = False
-        Me.Label429.Text = "State"
+        Me.Label430.Location = New System.Drawing.Point(466, 8)
+        Me.Label430.Name = "Label430"
+        Me.Label430.Size = New System.Drawing.Size(95, 20)
+        Me.Label430.AutoSize = False
+        Me.Label430.Text = "State"
         '
         'TextBox11
         '
@@ -1187,13 +1254,13 @@ Partial Class Main
         Me.TextBox11.Name = "TextBox11"
         Me.TextBox11.Size = New System.Drawing.Size(120, 20)
         '
-        'Label430
+        'Label431
         '
-        Me.Label430.Location = New System.Drawing.Point(695, 8)
-        Me.Label430.Name = "Label430"
-        Me.Label430.Size = New System.Drawing.Size(95, 20)
-        Me.Label430.AutoSize = False
-        Me.Label430.Text = "Zip"
+        Me.Label431.Location = New System.Drawing.Point(695, 8)
+        Me.Label431.Name = "Label431"
+        Me.Label431.Size = New System.Drawing.Size(95, 20)
+        Me.Label431.AutoSize = False
+        Me.Label431.Text = "Zip"
         '
         'TextBox12
         '
@@ -1201,13 +1268,13 @@ Partial Class Main
         Me.TextBox12.Name = "TextBox12"
         Me.TextBox12.Size = New System.Drawing.Size(120, 20)
         '
-        'Label431
+        'Label432
         '
-        Me.Label431.Location = New System.Drawing.Point(8, 34)
-        Me.Label431.Name = "Label431"
-        Me.Label431.Size = New System.Drawing.Size(95, 20)
-        Me.Label431.AutoSize = False
-        Me.Label431.Text = "Country"
+        Me.Label432.Location = New System.Drawing.Point(8, 34)
+        Me.Label432.Name = "Label432"
+        Me.Label432.Size = New System.Drawing.Size(95, 20)
+        Me.Label432.AutoSize = False
+        Me.Label432.Text = "Country"
         '
         'ComboBox29
         '
@@ -1215,13 +1282,13 @@ Partial Class Main
         Me.ComboBox29.Name = "ComboBox29"
         Me.ComboBox29.Size = New System.Drawing.Size(120, 21)
         '
-        'Label432
+        'Label433
         '
-        Me.Label432.Location = New System.Drawing.Point(237, 34)
-        Me.Label432.Name = "Label432"
-        Me.Label432.Size = New System.Drawing.Size(95, 20)
-        Me.Label432.AutoSize = False
-        Me.Label432.Text = "Home phone"
+        Me.Label433.Location = New System.Drawing.Point(237, 34)
+        Me.Label433.Name = "Label433"
+        Me.Label433.Size = New System.Drawing.Size(95, 20)
+        Me.Label433.AutoSize = False
+        Me.Label433.Text = "Home phone"
         '
         'TextBox23
         '
@@ -1229,13 +1296,13 @@ Partial Class Main
         Me.TextBox23.Name = "TextBox23"
         Me.TextBox23.Size = New System.Drawing.Size(120, 20)
         '
-        'Label433
+        'Label434
         '
-        Me.Label433.Location = New System.Drawing.Point(466, 34)
-        Me.Label433.Name = "Label433"
-        Me.Label433.Size = New System.Drawing.Size(95, 20)
-        Me.Label433.AutoSize = False
-        Me.Label433.Text = "Alt. phone"
+        Me.Label434.Location = New System.Drawing.Point(466, 34)
+        Me.Label434.Name = "Label434"
+        Me.Label434.Size = New System.Drawing.Size(95, 20)
+        Me.Label434.AutoSize = False
+        Me.Label434.Text = "Alt. phone"
         '
         'TextBox25
         '
@@ -1243,13 +1310,13 @@ Partial Class Main
         Me.TextBox25.Name = "TextBox25"
         Me.TextBox25.Size = New System.Drawing.Size(120, 20)
         '
-        'Label434
+        'Label435
         '
-        Me.Label434.Location = New System.Drawing.Point(695, 34)
-        Me.Label434.Name = "Label434"
-        Me.Label434.Size = New System.Drawing.Size(95, 20)
-        Me.Label434.AutoSize = False
-        Me.Label434.Text = "Work phone"
+        Me.Label435.Location = New System.Drawing.Point(695, 34)
+        Me.Label435.Name = "Label435"
+        Me.Label435.Size = New System.Drawing.Size(95, 20)
+        Me.Label435.AutoSize = False
+        Me.Label435.Text = "Work phone"
         '
         'TextBox27
         '
@@ -1257,13 +1324,13 @@ Partial Class Main
         Me.TextBox27.Name = "TextBox27"
         Me.TextBox27.Size = New System.Drawing.Size(120, 20)
         '
-        'Label435
+        'Label436
         '
-        Me.Label435.Location = New System.Drawing.Point(8, 61)
-        Me.Label435.Name = "Label435"
-        Me.Label435.Size = New System.Drawing.Size(95, 20)
-        Me.Label435.AutoSize = False
-        Me.Label435.Text = "Work ext."
+        Me.Label436.Location = New System.Drawing.Point(8, 61)
+        Me.Label436.Name = "Label436"
+        Me.Label436.Size = New System.Drawing.Size(95, 20)
+        Me.Label436.AutoSize = False
+        Me.Label436.Text = "Work ext."
         '
         'TextBox29
         '
@@ -1271,13 +1338,13 @@ Partial Class Main
         Me.TextBox29.Name = "TextBox29"
         Me.TextBox29.Size = New System.Drawing.Size(120, 20)
         '
-        'Label436
+        'Label437
         '
-        Me.Label436.Location = New System.Drawing.Point(237, 61)
-        Me.Label436.Name = "Label436"
-        Me.Label436.Size = New System.Drawing.Size(95, 20)
-        Me.Label436.AutoSize = False
-        Me.Label436.Text = "E-mail"
+        Me.Label437.Location = New System.Drawing.Point(237, 61)
+        Me.Label437.Name = "Label437"
+        Me.Label437.Size = New System.Drawing.Size(95, 20)
+        Me.Label437.AutoSize = False
+        Me.Label437.Text = "E-mail"
         '
         'TextBox26
         '
@@ -1285,13 +1352,13 @@ Partial Class Main
         Me.TextBox26.Name = "TextBox26"
         Me.TextBox26.Size = New System.Drawing.Size(120, 20)
         '
-        'Label437
+        'Label438
         '
-        Me.Label437.Location = New System.Drawing.Point(466, 61)
-        Me.Label437.Name = "Label437"
-        Me.Label437.Size = New System.Drawing.Size(95, 20)
-        Me.Label437.AutoSize = False
-        Me.Label437.Text = "Emergency"
+        Me.Label438.Location = New System.Drawing.Point(466, 61)
+        Me.Label438.Name = "Label438"
+        Me.Label438.Size = New System.Drawing.Size(95, 20)
+        Me.Label438.AutoSize = False
+        Me.Label438.Text = "Emergency"
         '
         'TextBox28
         '
@@ -1299,13 +1366,13 @@ Partial Class Main
         Me.TextBox28.Name = "TextBox28"
         Me.TextBox28.Size = New System.Drawing.Size(120, 20)
         '
-        'Label438
+        'Label439
         '
-        Me.Label438.Location = New System.Drawing.Point(695, 61)
-        Me.Label438.Name = "Label438"
-        Me.Label438.Size = New System.Drawing.Size(95, 20)
-        Me.Label438.AutoSize = False
-        Me.Label438.Text = "Company"
+        Me.Label439.Location = New System.Drawing.Point(695, 61)
+        Me.Label439.Name = "Label439"
+        Me.Label439.Size = New System.Drawing.Size(95, 20)
+        Me.Label439.AutoSize = False
+        Me.Label439.Text = "Company"
         '
         'TextBox7
         '
@@ -1313,13 +1380,13 @@ Partial Class Main
         Me.TextBox7.Name = "TextBox7"
         Me.TextBox7.Size = New System.Drawing.Size(120, 20)
         '
-        'Label439
+        'Label440
         '
-        Me.Label439.Location = New System.Drawing.Point(8, 8)
-        Me.Label439.Name = "Label439"
-        Me.Label439.Size = New System.Drawing.Size(95, 20)
-        Me.Label439.AutoSize = False
-        Me.Label439.Text = "Make"
+        Me.Label440.Location = New System.Drawing.Point(8, 8)
+        Me.Label440.Name = "Label440"
+        Me.Label440.Size = New System.Drawing.Size(95, 20)
+        Me.Label440.AutoSize = False
+        Me.Label440.Text = "Make"
         '
         'TextBox19
         '
@@ -1327,13 +1394,13 @@ Partial Class Main
         Me.TextBox19.Name = "TextBox19"
         Me.TextBox19.Size = New System.Drawing.Size(120, 20)
         '
-        'Label440
+        'Label441
         '
-        Me.Label440.Location = New System.Drawing.Point(237, 8)
-        Me.Label440.Name = "Label440"
-        Me.Label440.Size = New System.Drawing.Size(95, 20)
-        Me.Label440.AutoSize = False
-        Me.Label440.Text = "Model"
+        Me.Label441.Location = New System.Drawing.Point(237, 8)
+        Me.Label441.Name = "Label441"
+        Me.Label441.Size = New System.Drawing.Size(95, 20)
+        Me.Label441.AutoSize = False
+        Me.Label441.Text = "Model"
         '
         'TextBox18
         '
@@ -1341,13 +1408,13 @@ Partial Class Main
         Me.TextBox18.Name = "TextBox18"
         Me.TextBox18.Size = New System.Drawing.Size(120, 20)
         '
-        'Label441
+        'Label442
         '
-        Me.Label441.Location = New System.Drawing.Point(466, 8)
-        Me.Label441.Name = "Label441"
-        Me.Label441.Size = New System.Drawing.Size(95, 20)
-        Me.Label441.AutoSize = False
-        Me.Label441.Text = "Year"
+        Me.Label442.Location = New System.Drawing.Point(466, 8)
+        Me.Label442.Name = "Label442"
+        Me.Label442.Size = New System.Drawing.Size(95, 20)
+        Me.Label442.AutoSize = False
+        Me.Label442.Text = "Year"
         '
         'TextBox17
         '
@@ -1355,13 +1422,13 @@ Partial Class Main
         Me.TextBox17.Name = "TextBox17"
         Me.TextBox17.Size = New System.Drawing.Size(120, 20)
         '
-        'Label442
+        'Label443
         '
-        Me.Label442.Location = New System.Drawing.Point(695, 8)
-        Me.Label442.Name = "Label442"
-        Me.Label442.Size = New System.Drawing.Size(95, 20)
-        Me.Label442.AutoSize = False
-        Me.Label442.Text = "Color"
+        Me.Label443.Location = New System.Drawing.Point(695, 8)
+        Me.Label443.Name = "Label443"
+        Me.Label443.Size = New System.Drawing.Size(95, 20)
+        Me.Label443.AutoSize = False
+        Me.Label443.Text = "Color"
         '
         'TextBox16
         '
@@ -1369,13 +1436,13 @@ Partial Class Main
         Me.TextBox16.Name = "TextBox16"
         Me.TextBox16.Size = New System.Drawing.Size(120, 20)
         '
-        'Label443
+        'Label444
         '
-        Me.Label443.Location = New System.Drawing.Point(8, 34)
-        Me.Label443.Name = "Label443"
-        Me.Label443.Size = New System.Drawing.Size(95, 20)
-        Me.Label443.AutoSize = False
-        Me.Label443.Text = "Plate"
+        Me.Label444.Location = New System.Drawing.Point(8, 34)
+        Me.Label444.Name = "Label444"
+        Me.Label444.Size = New System.Drawing.Size(95, 20)
+        Me.Label444.AutoSize = False
+        Me.Label444.Text = "Plate"
         '
         'TextBox20
         '
@@ -1383,13 +1450,13 @@ Partial Class Main
         Me.TextBox20.Name = "TextBox20"
         Me.TextBox20.Size = New System.Drawing.Size(120, 20)
         '
-        'Label444
+        'Label445
         '
-        Me.Label444.Location = New System.Drawing.Point(8, 8)
-        Me.Label444.Name = "Label444"
-        Me.Label444.Size = New System.Drawing.Size(95, 20)
-        Me.Label444.AutoSize = False
-        Me.Label444.Text = "Driver's license"
+        Me.Label445.Location = New System.Drawing.Point(8, 8)
+        Me.Label445.Name = "Label445"
+        Me.Label445.Size = New System.Drawing.Size(95, 20)
+        Me.Label445.AutoSize = False
+        Me.Label445.Text = "Driver's license"
         '
         'TextBox3
         '
@@ -1397,13 +1464,13 @@ Partial Class Main
         Me.TextBox3.Name = "TextBox3"
         Me.TextBox3.Size = New System.Drawing.Size(120, 20)
         '
-        'Label445
+        'Label446
         '
-        Me.Label445.Location = New System.Drawing.Point(237, 8)
-        Me.Label445.Name = "Label445"
-        Me.Label445.Size = New System.Drawing.Size(95, 20)
-        Me.Label445.AutoSize = False
-        Me.Label445.Text = "Social security"
+        Me.Label446.Location = New System.Drawing.Point(237, 8)
+        Me.Label446.Name = "Label446"
+        Me.Label446.Size = New System.Drawing.Size(95, 20)
+        Me.Label446.AutoSize = False
+        Me.Label446.Text = "Social security"
         '
         'TextBox4
         '
@@ -1411,13 +1478,13 @@ Partial Class Main
         Me.TextBox4.Name = "TextBox4"
         Me.TextBox4.Size = New System.Drawing.Size(120, 20)
         '
-        'Label446
+        'Label447
         '
-        Me.Label446.Location = New System.Drawing.Point(8, 8)
-        Me.Label446.Name = "Label446"
-        Me.Label446.Size = New System.Drawing.Size(95, 20)
-        Me.Label446.AutoSize = False
-        Me.Label446.Text = "Last name"
+        Me.Label447.Location = New System.Drawing.Point(8, 8)
+        Me.Label447.Name = "Label447"
+        Me.Label447.Size = New System.Drawing.Size(95, 20)
+        Me.Label447.AutoSize = False
+        Me.Label447.Text = "Last name"
         '
         'TextBox65
         '
@@ -1425,13 +1492,13 @@ Partial Class Main
         Me.TextBox65.Name = "TextBox65"
         Me.TextBox65.Size = New System.Drawing.Size(120, 20)
         '
-        'Label447
+        'Label448
         '
-        Me.Label447.Location = New System.Drawing.Point(237, 8)
-        Me.Label447.Name = "Label447"
-        Me.Label447.Size = New System.Drawing.Size(95, 20)
-        Me.Label447.AutoSize = False
-        Me.Label447.Text = "First name"
+        Me.Label448.Location = New System.Drawing.Point(237, 8)
+        Me.Label448.Name = "Label448"
+        Me.Label448.Size = New System.Drawing.Size(95, 20)
+        Me.Label448.AutoSize = False
+        Me.Label448.Text = "First name"
         '
         'TextBox67
         '
@@ -1439,13 +1506,13 @@ Partial Class Main
         Me.TextBox67.Name = "TextBox67"
         Me.TextBox67.Size = New System.Drawing.Size(120, 20)
         '
-        'Label448
+        'Label449
         '
-        Me.Label448.Location = New System.Drawing.Point(466, 8)
-        Me.Label448.Name = "Label448"
-        Me.Label448.Size = New System.Drawing.Size(95, 20)
-        Me.Label448.AutoSize = False
-        Me.Label448.Text = "MI"
+        Me.Label449.Location = New System.Drawing.Point(466, 8)
+        Me.Label449.Name = "Label449"
+        Me.Label449.Size = New System.Drawing.Size(95, 20)
+        Me.Label449.AutoSize = False
+        Me.Label449.Text = "MI"
         '
         'TextBox14
         '
@@ -1453,13 +1520,13 @@ Partial Class Main
         Me.TextBox14.Name = "TextBox14"
         Me.TextBox14.Size = New System.Drawing.Size(30, 20)
         '
-        'Label449
+        'Label450
         '
-        Me.Label449.Location = New System.Drawing.Point(605, 8)
-        Me.Label449.Name = "Label449"
-        Me.Label449.Size = New System.Drawing.Size(95, 20)
-        Me.Label449.AutoSize = False
-        Me.Label449.Text = "Birth date"
+        Me.Label450.Location = New System.Drawing.Point(605, 8)
+        Me.Label450.Name = "Label450"
+        Me.Label450.Size = New System.Drawing.Size(95, 20)
+        Me.Label450.AutoSize = False
+        Me.Label450.Text = "Birth date"
         '
         'MaskedTextBox7
         '
@@ -1468,13 +1535,13 @@ Partial Class Main
         Me.MaskedTextBox7.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox7.Mask = "00/00/0000"
         '
-        'Label450
+        'Label451
         '
-        Me.Label450.Location = New System.Drawing.Point(794, 8)
-        Me.Label450.Name = "Label450"
-        Me.Label450.Size = New System.Drawing.Size(95, 20)
-        Me.Label450.AutoSize = False
-        Me.Label450.Text = "Phone"
+        Me.Label451.Location = New System.Drawing.Point(794, 8)
+        Me.Label451.Name = "Label451"
+        Me.Label451.Size = New System.Drawing.Size(95, 20)
+        Me.Label451.AutoSize = False
+        Me.Label451.Text = "Phone"
         '
         'MaskedTextBox4
         '
@@ -1483,13 +1550,13 @@ Partial Class Main
         Me.MaskedTextBox4.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox4.Mask = "(999) 000-0000"
         '
-        'Label451
+        'Label452
         '
-        Me.Label451.Location = New System.Drawing.Point(100, 34)
-        Me.Label451.Name = "Label451"
-        Me.Label451.Size = New System.Drawing.Size(95, 20)
-        Me.Label451.AutoSize = False
-        Me.Label451.Text = "Relation"
+        Me.Label452.Location = New System.Drawing.Point(100, 34)
+        Me.Label452.Name = "Label452"
+        Me.Label452.Size = New System.Drawing.Size(95, 20)
+        Me.Label452.AutoSize = False
+        Me.Label452.Text = "Relation"
         '
         'TextBox71
         '
@@ -1497,13 +1564,13 @@ Partial Class Main
         Me.TextBox71.Name = "TextBox71"
         Me.TextBox71.Size = New System.Drawing.Size(120, 20)
         '
-        'Label452
+        'Label453
         '
-        Me.Label452.Location = New System.Drawing.Point(329, 34)
-        Me.Label452.Name = "Label452"
-        Me.Label452.Size = New System.Drawing.Size(95, 20)
-        Me.Label452.AutoSize = False
-        Me.Label452.Text = "E-mail"
+        Me.Label453.Location = New System.Drawing.Point(329, 34)
+        Me.Label453.Name = "Label453"
+        Me.Label453.Size = New System.Drawing.Size(95, 20)
+        Me.Label453.AutoSize = False
+        Me.Label453.Text = "E-mail"
         '
         'TextBox64
         '
@@ -1511,13 +1578,13 @@ Partial Class Main
         Me.TextBox64.Name = "TextBox64"
         Me.TextBox64.Size = New System.Drawing.Size(120, 20)
         '
-        'Label453
+        'Label454
         '
-        Me.Label453.Location = New System.Drawing.Point(558, 34)
-        Me.Label453.Name = "Label453"
-        Me.Label453.Size = New System.Drawing.Size(95, 20)
-        Me.Label453.AutoSize = False
-        Me.Label453.Text = "Status"
+        Me.Label454.Location = New System.Drawing.Point(558, 34)
+        Me.Label454.Name = "Label454"
+        Me.Label454.Size = New System.Drawing.Size(95, 20)
+        Me.Label454.AutoSize = False
+        Me.Label454.Text = "Status"
         '
         'ComboBox37
         '
@@ -1525,13 +1592,13 @@ Partial Class Main
         Me.ComboBox37.Name = "ComboBox37"
         Me.ComboBox37.Size = New System.Drawing.Size(120, 21)
         '
-        'Label454
+        'Label455
         '
-        Me.Label454.Location = New System.Drawing.Point(787, 34)
-        Me.Label454.Name = "Label454"
-        Me.Label454.Size = New System.Drawing.Size(95, 20)
-        Me.Label454.AutoSize = False
-        Me.Label454.Text = "Card no."
+        Me.Label455.Location = New System.Drawing.Point(787, 34)
+        Me.Label455.Name = "Label455"
+        Me.Label455.Size = New System.Drawing.Size(95, 20)
+        Me.Label455.AutoSize = False
+        Me.Label455.Text = "Card no."
         '
         'TextBox116
         '
@@ -1539,13 +1606,13 @@ Partial Class Main
         Me.TextBox116.Name = "TextBox116"
         Me.TextBox116.Size = New System.Drawing.Size(120, 20)
         '
-        'Label455
+        'Label456
         '
-        Me.Label455.Location = New System.Drawing.Point(140, 61)
-        Me.Label455.Name = "Label455"
-        Me.Label455.Size = New System.Drawing.Size(95, 20)
-        Me.Label455.AutoSize = False
-        Me.Label455.Text = "Family expiry"
+        Me.Label456.Location = New System.Drawing.Point(140, 61)
+        Me.Label456.Name = "Label456"
+        Me.Label456.Size = New System.Drawing.Size(95, 20)
+        Me.Label456.AutoSize = False
+        Me.Label456.Text = "Family expiry"
         '
         'DateTimePicker7
         '
@@ -1564,13 +1631,13 @@ Partial Class Main
         Me.PictureBox4.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.PictureBox4.Visible = False
         '
-        'Label456
+        'Label457
         '
-        Me.Label456.Location = New System.Drawing.Point(8, 8)
-        Me.Label456.Name = "Label456"
-        Me.Label456.Size = New System.Drawing.Size(95, 20)
-        Me.Label456.AutoSize = False
-        Me.Label456.Text = "Pass"
+        Me.Label457.Location = New System.Drawing.Point(8, 8)
+        Me.Label457.Name = "Label457"
+        Me.Label457.Size = New System.Drawing.Size(95, 20)
+        Me.Label457.AutoSize = False
+        Me.Label457.Text = "Pass"
         '
         'ComboBox56
         '
@@ -1578,13 +1645,13 @@ Partial Class Main
         Me.ComboBox56.Name = "ComboBox56"
         Me.ComboBox56.Size = New System.Drawing.Size(200, 21)
         '
-        'Label457
+        'Label458
         '
-        Me.Label457.Location = New System.Drawing.Point(317, 8)
-        Me.Label457.Name = "Label457"
-        Me.Label457.Size = New System.Drawing.Size(95, 20)
-        Me.Label457.AutoSize = False
-        Me.Label457.Text = "Guests"
+        Me.Label458.Location = New System.Drawing.Point(317, 8)
+        Me.Label458.Name = "Label458"
+        Me.Label458.Size = New System.Drawing.Size(95, 20)
+        Me.Label458.AutoSize = False
+        Me.Label458.Text = "Guests"
         '
         'ComboBox70
         '
@@ -1592,13 +1659,13 @@ Partial Class Main
         Me.ComboBox70.Name = "ComboBox70"
         Me.ComboBox70.Size = New System.Drawing.Size(50, 21)
         '
-        'Label458
+        'Label459
         '
-        Me.Label458.Location = New System.Drawing.Point(8, 8)
-        Me.Label458.Name = "Label458"
-        Me.Label458.Size = New System.Drawing.Size(95, 20)
-        Me.Label458.AutoSize = False
-        Me.Label458.Text = "Type"
+        Me.Label459.Location = New System.Drawing.Point(8, 8)
+        Me.Label459.Name = "Label459"
+        Me.Label459.Size = New System.Drawing.Size(95, 20)
+        Me.Label459.AutoSize = False
+        Me.Label459.Text = "Type"
         '
         'ComboBox24
         '
@@ -1606,13 +1673,13 @@ Partial Class Main
         Me.ComboBox24.Name = "ComboBox24"
         Me.ComboBox24.Size = New System.Drawing.Size(120, 21)
         '
-        'Label459
+        'Label460
         '
-        Me.Label459.Location = New System.Drawing.Point(237, 8)
-        Me.Label459.Name = "Label459"
-        Me.Label459.Size = New System.Drawing.Size(95, 20)
-        Me.Label459.AutoSize = False
-        Me.Label459.Text = "Violation"
+        Me.Label460.Location = New System.Drawing.Point(237, 8)
+        Me.Label460.Name = "Label460"
+        Me.Label460.Size = New System.Drawing.Size(95, 20)
+        Me.Label460.AutoSize = False
+        Me.Label460.Text = "Violation"
         '
         'ComboBox79
         '
@@ -1620,13 +1687,13 @@ Partial Class Main
         Me.ComboBox79.Name = "ComboBox79"
         Me.ComboBox79.Size = New System.Drawing.Size(120, 21)
         '
-        'Label460
+        'Label461
         '
-        Me.Label460.Location = New System.Drawing.Point(466, 8)
-        Me.Label460.Name = "Label460"
-        Me.Label460.Size = New System.Drawing.Size(95, 20)
-        Me.Label460.AutoSize = False
-        Me.Label460.Text = "Department"
+        Me.Label461.Location = New System.Drawing.Point(466, 8)
+        Me.Label461.Name = "Label461"
+        Me.Label461.Size = New System.Drawing.Size(95, 20)
+        Me.Label461.AutoSize = False
+        Me.Label461.Text = "Department"
         '
         'ComboBox68
         '
@@ -1662,13 +1729,13 @@ Partial Class Main
         Me.ComboBox23.Name = "ComboBox23"
         Me.ComboBox23.Size = New System.Drawing.Size(120, 21)
         '
-        'Label461
+        'Label462
         '
-        Me.Label461.Location = New System.Drawing.Point(237, 35)
-        Me.Label461.Name = "Label461"
-        Me.Label461.Size = New System.Drawing.Size(95, 20)
-        Me.Label461.AutoSize = False
-        Me.Label461.Text = "Class"
+        Me.Label462.Location = New System.Drawing.Point(237, 35)
+        Me.Label462.Name = "Label462"
+        Me.Label462.Size = New System.Drawing.Size(95, 20)
+        Me.Label462.AutoSize = False
+        Me.Label462.Text = "Class"
         '
         'ComboBox22
         '
@@ -1732,13 +1799,13 @@ Partial Class Main
         Me.ComboBox72.Name = "ComboBox72"
         Me.ComboBox72.Size = New System.Drawing.Size(120, 21)
         '
-        'Label462
+        'Label463
         '
-        Me.Label462.Location = New System.Drawing.Point(466, 62)
-        Me.Label462.Name = "Label462"
-        Me.Label462.Size = New System.Drawing.Size(95, 20)
-        Me.Label462.AutoSize = False
-        Me.Label462.Text = "Pass type"
+        Me.Label463.Location = New System.Drawing.Point(466, 62)
+        Me.Label463.Name = "Label463"
+        Me.Label463.Size = New System.Drawing.Size(95, 20)
+        Me.Label463.AutoSize = False
+        Me.Label463.Text = "Pass type"
         '
         'ComboBox59
         '
@@ -1746,13 +1813,13 @@ Partial Class Main
         Me.ComboBox59.Name = "ComboBox59"
         Me.ComboBox59.Size = New System.Drawing.Size(120, 21)
         '
-        'Label463
+        'Label464
         '
-        Me.Label463.Location = New System.Drawing.Point(695, 62)
-        Me.Label463.Name = "Label463"
-        Me.Label463.Size = New System.Drawing.Size(95, 20)
-        Me.Label463.AutoSize = False
-        Me.Label463.Text = "Pass origin"
+        Me.Label464.Location = New System.Drawing.Point(695, 62)
+        Me.Label464.Name = "Label464"
+        Me.Label464.Size = New System.Drawing.Size(95, 20)
+        Me.Label464.AutoSize = False
+        Me.Label464.Text = "Pass origin"
         '
         'ComboBox69
         '
@@ -1768,13 +1835,13 @@ Partial Class Main
         Me.ListView1.View = System.Windows.Forms.View.Details
         Me.ListView1.FullRowSelect = True
         '
-        'Label464
+        'Label465
         '
-        Me.Label464.Location = New System.Drawing.Point(8, 8)
-        Me.Label464.Name = "Label464"
-        Me.Label464.Size = New System.Drawing.Size(95, 20)
-        Me.Label464.AutoSize = False
-        Me.Label464.Text = "Workstation"
+        Me.Label465.Location = New System.Drawing.Point(8, 8)
+        Me.Label465.Name = "Label465"
+        Me.Label465.Size = New System.Drawing.Size(95, 20)
+        Me.Label465.AutoSize = False
+        Me.Label465.Text = "Workstation"
         '
         'TextBox37
         '
@@ -1782,13 +1849,13 @@ Partial Class Main
         Me.TextBox37.Name = "TextBox37"
         Me.TextBox37.Size = New System.Drawing.Size(120, 20)
         '
-        'Label465
+        'Label466
         '
-        Me.Label465.Location = New System.Drawing.Point(237, 8)
-        Me.Label465.Name = "Label465"
-        Me.Label465.Size = New System.Drawing.Size(95, 20)
-        Me.Label465.AutoSize = False
-        Me.Label465.Text = "Password"
+        Me.Label466.Location = New System.Drawing.Point(237, 8)
+        Me.Label466.Name = "Label466"
+        Me.Label466.Size = New System.Drawing.Size(95, 20)
+        Me.Label466.AutoSize = False
+        Me.Label466.Text = "Password"
         '
         'TextBox39
         '
@@ -1824,13 +1891,13 @@ Partial Class Main
         Me.CheckBox17.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox17.Text = "Import/Export"
         '
-        'Label466
+        'Label467
         '
-        Me.Label466.Location = New System.Drawing.Point(8, 36)
-        Me.Label466.Name = "Label466"
-        Me.Label466.Size = New System.Drawing.Size(95, 20)
-        Me.Label466.AutoSize = False
-        Me.Label466.Text = "Custom 1 caption"
+        Me.Label467.Location = New System.Drawing.Point(8, 36)
+        Me.Label467.Name = "Label467"
+        Me.Label467.Size = New System.Drawing.Size(95, 20)
+        Me.Label467.AutoSize = False
+        Me.Label467.Text = "Custom 1 caption"
         '
         'TextBox73
         '
@@ -1838,13 +1905,13 @@ Partial Class Main
         Me.TextBox73.Name = "TextBox73"
         Me.TextBox73.Size = New System.Drawing.Size(120, 20)
         '
-        'Label467
+        'Label468
         '
-        Me.Label467.Location = New System.Drawing.Point(237, 36)
-        Me.Label467.Name = "Label467"
-        Me.Label467.Size = New System.Drawing.Size(95, 20)
-        Me.Label467.AutoSize = False
-        Me.Label467.Text = "Custom 2 caption"
+        Me.Label468.Location = New System.Drawing.Point(237, 36)
+        Me.Label468.Name = "Label468"
+        Me.Label468.Size = New System.Drawing.Size(95, 20)
+        Me.Label468.AutoSize = False
+        Me.Label468.Text = "Custom 2 caption"
         '
         'TextBox75
         '
@@ -1852,13 +1919,13 @@ Partial Class Main
         Me.TextBox75.Name = "TextBox75"
         Me.TextBox75.Size = New System.Drawing.Size(120, 20)
         '
-        'Label468
+        'Label469
         '
-        Me.Label468.Location = New System.Drawing.Point(8, 64)
-        Me.Label468.Name = "Label468"
-        Me.Label468.Size = New System.Drawing.Size(95, 20)
-        Me.Label468.AutoSize = False
-        Me.Label468.Text = "Box 1 caption"
+        Me.Label469.Location = New System.Drawing.Point(8, 64)
+        Me.Label469.Name = "Label469"
+        Me.Label469.Size = New System.Drawing.Size(95, 20)
+        Me.Label469.AutoSize = False
+        Me.Label469.Text = "Box 1 caption"
         '
         'TextBox87
         '
@@ -1866,13 +1933,13 @@ Partial Class Main
         Me.TextBox87.Name = "TextBox87"
         Me.TextBox87.Size = New System.Drawing.Size(120, 20)
         '
-        'Label469
+        'Label470
         '
-        Me.Label469.Location = New System.Drawing.Point(237, 64)
-        Me.Label469.Name = "Label469"
-        Me.Label469.Size = New System.Drawing.Size(95, 20)
-        Me.Label469.AutoSize = False
-        Me.Label469.Text = "Box 2 caption"
+        Me.Label470.Location = New System.Drawing.Point(237, 64)
+        Me.Label470.Name = "Label470"
+        Me.Label470.Size = New System.Drawing.Size(95, 20)
+        Me.Label470.AutoSize = False
+        Me.Label470.Text = "Box 2 caption"
         '
         'TextBox79
         '
@@ -1880,13 +1947,13 @@ Partial Class Main
         Me.TextBox79.Name = "TextBox79"
         Me.TextBox79.Size = New System.Drawing.Size(120, 20)
         '
-        'Label470
+        'Label471
         '
-        Me.Label470.Location = New System.Drawing.Point(466, 64)
-        Me.Label470.Name = "Label470"
-        Me.Label470.Size = New System.Drawing.Size(95, 20)
-        Me.Label470.AutoSize = False
-        Me.Label470.Text = "List 1 caption"
+        Me.Label471.Location = New System.Drawing.Point(466, 64)
+        Me.Label471.Name = "Label471"
+        Me.Label471.Size = New System.Drawing.Size(95, 20)
+        Me.Label471.AutoSize = False
+        Me.Label471.Text = "List 1 caption"
         '
         'TextBox78
         '
@@ -1894,13 +1961,13 @@ Partial Class Main
         Me.TextBox78.Name = "TextBox78"
         Me.TextBox78.Size = New System.Drawing.Size(120, 20)
         '
-        'Label471
+        'Label472
         '
-        Me.Label471.Location = New System.Drawing.Point(8, 92)
-        Me.Label471.Name = "Label471"
-        Me.Label471.Size = New System.Drawing.Size(95, 20)
-        Me.Label471.AutoSize = False
-        Me.Label471.Text = "List 2 caption"
+        Me.Label472.Location = New System.Drawing.Point(8, 92)
+        Me.Label472.Name = "Label472"
+        Me.Label472.Size = New System.Drawing.Size(95, 20)
+        Me.Label472.AutoSize = False
+        Me.Label472.Text = "List 2 caption"
         '
         'TextBox86
         '
@@ -1908,13 +1975,13 @@ Partial Class Main
         Me.TextBox86.Name = "TextBox86"
         Me.TextBox86.Size = New System.Drawing.Size(120, 20)
         '
-        'Label472
+        'Label473
         '
-        Me.Label472.Location = New System.Drawing.Point(237, 92)
-        Me.Label472.Name = "Label472"
-        Me.Label472.Size = New System.Drawing.Size(95, 20)
-        Me.Label472.AutoSize = False
-        Me.Label472.Text = "List 3 caption"
+        Me.Label473.Location = New System.Drawing.Point(237, 92)
+        Me.Label473.Name = "Label473"
+        Me.Label473.Size = New System.Drawing.Size(95, 20)
+        Me.Label473.AutoSize = False
+        Me.Label473.Text = "List 3 caption"
         '
         'TextBox89
         '
@@ -1922,13 +1989,13 @@ Partial Class Main
         Me.TextBox89.Name = "TextBox89"
         Me.TextBox89.Size = New System.Drawing.Size(120, 20)
         '
-        'Label473
+        'Label474
         '
-        Me.Label473.Location = New System.Drawing.Point(466, 92)
-        Me.Label473.Name = "Label473"
-        Me.Label473.Size = New System.Drawing.Size(95, 20)
-        Me.Label473.AutoSize = False
-        Me.Label473.Text = "List 4 caption"
+        Me.Label474.Location = New System.Drawing.Point(466, 92)
+        Me.Label474.Name = "Label474"
+        Me.Label474.Size = New System.Drawing.Size(95, 20)
+        Me.Label474.AutoSize = False
+        Me.Label474.Text = "List 4 caption"
         '
         'TextBox88
         '
@@ -2032,32 +2099,40 @@ Partial Class Main
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
     Friend WithEvents Button9 As System.Windows.Forms.Button
     Friend WithEvents Button56 As System.Windows.Forms.Button
-    Friend WithEvents Label300 As System.Windows.Forms.Label
     Friend WithEvents Label414 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox32 As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox301 As System.Windows.Forms.TextBox
+    Friend WithEvents Button306 As System.Windows.Forms.Button
+    Friend WithEvents Label300 As System.Windows.Forms.Label
+    Friend WithEvents Label302 As System.Windows.Forms.Label
+    Friend WithEvents Label301 As System.Windows.Forms.Label
     Friend WithEvents Label415 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox49 As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox32 As System.Windows.Forms.ComboBox
     Friend WithEvents Label416 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox50 As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox49 As System.Windows.Forms.ComboBox
     Friend WithEvents Label417 As System.Windows.Forms.Label
-    Friend WithEvents DateTimePicker8 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents ComboBox50 As System.Windows.Forms.ComboBox
     Friend WithEvents Label418 As System.Windows.Forms.Label
+    Friend WithEvents DateTimePicker8 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label419 As System.Windows.Forms.Label
     Friend WithEvents TextBox62 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox51 As System.Windows.Forms.CheckBox
     Friend WithEvents Label167 As System.Windows.Forms.Label
     Friend WithEvents ListBox5 As System.Windows.Forms.ListBox
+    Friend WithEvents Label303 As System.Windows.Forms.Label
     Friend WithEvents Label149 As System.Windows.Forms.Label
-    Friend WithEvents Label419 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox21 As System.Windows.Forms.ComboBox
+    Friend WithEvents Button307 As System.Windows.Forms.Button
+    Friend WithEvents Button308 As System.Windows.Forms.Button
     Friend WithEvents Label420 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox21 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label421 As System.Windows.Forms.Label
     Friend WithEvents ComboBox14 As System.Windows.Forms.ComboBox
     Friend WithEvents Label141 As System.Windows.Forms.Label
     Friend WithEvents ComboBox31 As System.Windows.Forms.ComboBox
     Friend WithEvents Label140 As System.Windows.Forms.Label
     Friend WithEvents ComboBox30 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label421 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox38 As System.Windows.Forms.ComboBox
     Friend WithEvents Label422 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox38 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label423 As System.Windows.Forms.Label
     Friend WithEvents ComboBox46 As System.Windows.Forms.ComboBox
     Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
     Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
@@ -2083,88 +2158,88 @@ Partial Class Main
     Friend WithEvents ComboBox48 As System.Windows.Forms.ComboBox
     Friend WithEvents Label203 As System.Windows.Forms.Label
     Friend WithEvents ComboBox47 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label423 As System.Windows.Forms.Label
-    Friend WithEvents TextBox43 As System.Windows.Forms.TextBox
     Friend WithEvents Label424 As System.Windows.Forms.Label
-    Friend WithEvents MaskedTextBox5 As System.Windows.Forms.MaskedTextBox
+    Friend WithEvents TextBox43 As System.Windows.Forms.TextBox
     Friend WithEvents Label425 As System.Windows.Forms.Label
-    Friend WithEvents MaskedTextBox6 As System.Windows.Forms.MaskedTextBox
+    Friend WithEvents MaskedTextBox5 As System.Windows.Forms.MaskedTextBox
     Friend WithEvents Label426 As System.Windows.Forms.Label
-    Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
+    Friend WithEvents MaskedTextBox6 As System.Windows.Forms.MaskedTextBox
     Friend WithEvents Label427 As System.Windows.Forms.Label
-    Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
+    Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
     Friend WithEvents Label428 As System.Windows.Forms.Label
-    Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
     Friend WithEvents Label429 As System.Windows.Forms.Label
-    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
     Friend WithEvents Label430 As System.Windows.Forms.Label
-    Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
     Friend WithEvents Label431 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox29 As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
     Friend WithEvents Label432 As System.Windows.Forms.Label
-    Friend WithEvents TextBox23 As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBox29 As System.Windows.Forms.ComboBox
     Friend WithEvents Label433 As System.Windows.Forms.Label
-    Friend WithEvents TextBox25 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox23 As System.Windows.Forms.TextBox
     Friend WithEvents Label434 As System.Windows.Forms.Label
-    Friend WithEvents TextBox27 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox25 As System.Windows.Forms.TextBox
     Friend WithEvents Label435 As System.Windows.Forms.Label
-    Friend WithEvents TextBox29 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox27 As System.Windows.Forms.TextBox
     Friend WithEvents Label436 As System.Windows.Forms.Label
-    Friend WithEvents TextBox26 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox29 As System.Windows.Forms.TextBox
     Friend WithEvents Label437 As System.Windows.Forms.Label
-    Friend WithEvents TextBox28 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox26 As System.Windows.Forms.TextBox
     Friend WithEvents Label438 As System.Windows.Forms.Label
-    Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox28 As System.Windows.Forms.TextBox
     Friend WithEvents Label439 As System.Windows.Forms.Label
-    Friend WithEvents TextBox19 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
     Friend WithEvents Label440 As System.Windows.Forms.Label
-    Friend WithEvents TextBox18 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox19 As System.Windows.Forms.TextBox
     Friend WithEvents Label441 As System.Windows.Forms.Label
-    Friend WithEvents TextBox17 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox18 As System.Windows.Forms.TextBox
     Friend WithEvents Label442 As System.Windows.Forms.Label
-    Friend WithEvents TextBox16 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox17 As System.Windows.Forms.TextBox
     Friend WithEvents Label443 As System.Windows.Forms.Label
-    Friend WithEvents TextBox20 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox16 As System.Windows.Forms.TextBox
     Friend WithEvents Label444 As System.Windows.Forms.Label
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox20 As System.Windows.Forms.TextBox
     Friend WithEvents Label445 As System.Windows.Forms.Label
-    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
     Friend WithEvents Label446 As System.Windows.Forms.Label
-    Friend WithEvents TextBox65 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents Label447 As System.Windows.Forms.Label
-    Friend WithEvents TextBox67 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox65 As System.Windows.Forms.TextBox
     Friend WithEvents Label448 As System.Windows.Forms.Label
-    Friend WithEvents TextBox14 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox67 As System.Windows.Forms.TextBox
     Friend WithEvents Label449 As System.Windows.Forms.Label
-    Friend WithEvents MaskedTextBox7 As System.Windows.Forms.MaskedTextBox
+    Friend WithEvents TextBox14 As System.Windows.Forms.TextBox
     Friend WithEvents Label450 As System.Windows.Forms.Label
-    Friend WithEvents MaskedTextBox4 As System.Windows.Forms.MaskedTextBox
+    Friend WithEvents MaskedTextBox7 As System.Windows.Forms.MaskedTextBox
     Friend WithEvents Label451 As System.Windows.Forms.Label
-    Friend WithEvents TextBox71 As System.Windows.Forms.TextBox
+    Friend WithEvents MaskedTextBox4 As System.Windows.Forms.MaskedTextBox
     Friend WithEvents Label452 As System.Windows.Forms.Label
-    Friend WithEvents TextBox64 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox71 As System.Windows.Forms.TextBox
     Friend WithEvents Label453 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox37 As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox64 As System.Windows.Forms.TextBox
     Friend WithEvents Label454 As System.Windows.Forms.Label
-    Friend WithEvents TextBox116 As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBox37 As System.Windows.Forms.ComboBox
     Friend WithEvents Label455 As System.Windows.Forms.Label
+    Friend WithEvents TextBox116 As System.Windows.Forms.TextBox
+    Friend WithEvents Label456 As System.Windows.Forms.Label
     Friend WithEvents DateTimePicker7 As System.Windows.Forms.DateTimePicker
     Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
-    Friend WithEvents Label456 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox56 As System.Windows.Forms.ComboBox
     Friend WithEvents Label457 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox70 As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox56 As System.Windows.Forms.ComboBox
     Friend WithEvents Label458 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox24 As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox70 As System.Windows.Forms.ComboBox
     Friend WithEvents Label459 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox79 As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox24 As System.Windows.Forms.ComboBox
     Friend WithEvents Label460 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox79 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label461 As System.Windows.Forms.Label
     Friend WithEvents ComboBox68 As System.Windows.Forms.ComboBox
     Friend WithEvents Label269 As System.Windows.Forms.Label
     Friend WithEvents ComboBox76 As System.Windows.Forms.ComboBox
     Friend WithEvents Label110 As System.Windows.Forms.Label
     Friend WithEvents ComboBox23 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label461 As System.Windows.Forms.Label
+    Friend WithEvents Label462 As System.Windows.Forms.Label
     Friend WithEvents ComboBox22 As System.Windows.Forms.ComboBox
     Friend WithEvents Label117 As System.Windows.Forms.Label
     Friend WithEvents ComboBox27 As System.Windows.Forms.ComboBox
@@ -2174,33 +2249,33 @@ Partial Class Main
     Friend WithEvents ComboBox54 As System.Windows.Forms.ComboBox
     Friend WithEvents Label185 As System.Windows.Forms.Label
     Friend WithEvents ComboBox72 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label462 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox59 As System.Windows.Forms.ComboBox
     Friend WithEvents Label463 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox59 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label464 As System.Windows.Forms.Label
     Friend WithEvents ComboBox69 As System.Windows.Forms.ComboBox
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
-    Friend WithEvents Label464 As System.Windows.Forms.Label
-    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
     Friend WithEvents Label465 As System.Windows.Forms.Label
+    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
+    Friend WithEvents Label466 As System.Windows.Forms.Label
     Friend WithEvents TextBox39 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox8 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox9 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox10 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox17 As System.Windows.Forms.CheckBox
-    Friend WithEvents Label466 As System.Windows.Forms.Label
-    Friend WithEvents TextBox73 As System.Windows.Forms.TextBox
     Friend WithEvents Label467 As System.Windows.Forms.Label
-    Friend WithEvents TextBox75 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox73 As System.Windows.Forms.TextBox
     Friend WithEvents Label468 As System.Windows.Forms.Label
-    Friend WithEvents TextBox87 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox75 As System.Windows.Forms.TextBox
     Friend WithEvents Label469 As System.Windows.Forms.Label
-    Friend WithEvents TextBox79 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox87 As System.Windows.Forms.TextBox
     Friend WithEvents Label470 As System.Windows.Forms.Label
-    Friend WithEvents TextBox78 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox79 As System.Windows.Forms.TextBox
     Friend WithEvents Label471 As System.Windows.Forms.Label
-    Friend WithEvents TextBox86 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox78 As System.Windows.Forms.TextBox
     Friend WithEvents Label472 As System.Windows.Forms.Label
-    Friend WithEvents TextBox89 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox86 As System.Windows.Forms.TextBox
     Friend WithEvents Label473 As System.Windows.Forms.Label
+    Friend WithEvents TextBox89 As System.Windows.Forms.TextBox
+    Friend WithEvents Label474 As System.Windows.Forms.Label
     Friend WithEvents TextBox88 As System.Windows.Forms.TextBox
 End Class

@@ -67,6 +67,12 @@ Public Class Main
         PopulateDefaultsForTrackScreen(Me)
         visitid = ""
         Label300.Text = ""
+        Label300.Tag = ""
+        Label301.Text = ""
+        Label302.Text = ""
+        Label303.Text = ""
+        ListBox5.Items.Clear()
+        evcsCount = 0
         Button9.Visible = True
         Button56.Visible = False
     End Sub
@@ -127,10 +133,97 @@ Public Class Main
         txtID.Tag = row("RELID").ToString.Trim
         Label12.Text = "(" & (i + 1) & " of " & profileCount & ")"
         ShowPhotos(profilearray(i).Image1, profilearray(i).Image2)
-        Button9.Visible = True
-        Button56.Visible = False
+        RefreshCheckin()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the member's check-in state: the latest activity visit (an open one shows Check out,
+    ''' closed by its workstation rule once due), the due time, the points and the events.
+    ''' </summary>
+    Private Sub RefreshCheckin()
         PopulateCheckinInfoA(txtID.Text.Trim, Me)
+        Button56.Visible = CStr(Label300.Tag).Length > 0
+        Button9.Visible = Not Button56.Visible
         DetermineCheckinoutStatusA(Me)
+        Dim due As String = If(Button56.Visible, GetCheckinoutStatus(CStr(Label300.Tag)), "")
+        Label302.Text = If(due.Length > 0, "Due out: " & due, "")
+        Label301.Text = "Points: " & GetMPoint(txtID.Text.Trim)
+        PopulateEventList(txtID.Text.Trim, Me)
+        Label303.Text = ""
+    End Sub
+
+    ''' <summary>
+    ''' Activity check-in: the visit note goes with it, the chosen custom values' points are added
+    ''' to the member's, and the notice is sent when this workstation asks for it.
+    ''' </summary>
+    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
+        If txtID.Text.Trim.Length = 0 Then Exit Sub
+        oNotes = TextBox301.Text
+        If CheckinA(Me) Then
+            Dim id As String = txtID.Text.Trim
+            If Not QuerySubTrack(id) Then AddSubTrack(TextBox40.Text.Trim.Replace("'", "''") & "'," & id & ",'','','','','")
+            UpdateMPoint(id, CStr(Val(GetMPoint(id)) + Val(GetPoint("TBL_CUSTOM_1", ComboBox3.Text)) + Val(GetPoint("TBL_CUSTOM_2", ComboBox4.Text))))
+            ErrorStatusLabel.Text = "Checked in."
+            If IsNotifySet("NOTIFY_A") AndAlso TextBox26.Text.Trim.Length > 0 Then SendEmail(TextBox26.Text.Trim, txtFname.Text, txtLname.Text, Me)
+        Else
+            ErrorStatusLabel.Text = "Check-in failed."
+        End If
+        TextBox301.Text = ""
+        RefreshCheckin()
+    End Sub
+
+    Private Sub Button56_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button56.Click
+        ErrorStatusLabel.Text = If(CheckoutA(visitid, Me), "Checked out.", "Check-out failed.")
+        RefreshCheckin()
+    End Sub
+
+    Private Sub Button306_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button306.Click
+        ErrorStatusLabel.Text = If(CheckOutEveryone(), "Everyone has been checked out.", "Nobody was checked out.")
+        If txtID.Text.Trim.Length > 0 Then RefreshCheckin()
+    End Sub
+
+    Private Sub ListBox5_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox5.SelectedIndexChanged
+        Dim i As Integer = ListBox5.SelectedIndex
+        If i < 0 Then Exit Sub
+        Dim nextDay As String = ComputeNextDay(i)
+        Label303.Text = "Next: " & If(nextDay.Length > 0, nextDay, evcsarray(i).DateVal)
+    End Sub
+
+    ''' <summary>
+    ''' Event check-in: the selected event, or the workstation's default event (Label149) when none is
+    ''' selected; one open event visit at a time, on a day the event runs.
+    ''' </summary>
+    Private Sub Button307_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button307.Click
+        If txtID.Text.Trim.Length = 0 Then Exit Sub
+        If ListBox5.SelectedIndex < 0 AndAlso Label149.Text.Contains(":") Then
+            For i As Integer = 0 To evcsCount - 1
+                If String.Compare(evcsarray(i).TypeVal & " - " & evcsarray(i).Descr, Label149.Text.Split(":"c)(1).Trim, True) = 0 Then ListBox5.SelectedIndex = i
+            Next
+        End If
+        Dim already As String = IsAlreadyIn(txtID.Text.Trim)
+        Dim refusal As String = If(already.Length > 0, "Already checked in to " & already & ".", IsValidDateorDay(ListBox5.SelectedIndex))
+        If refusal.Length > 0 Then
+            ErrorStatusLabel.Text = refusal
+            Exit Sub
+        End If
+        Dim eventName As String = ListBox5.Items(ListBox5.SelectedIndex).ToString
+        Dim noDefault As Boolean = CheckDefaultCheckin(Me) = "ABCDEF"
+        oNotes = TextBox301.Text
+        If CheckinE(Me) Then
+            ErrorStatusLabel.Text = "Checked in to " & eventName & "." & If(noDefault, " No visit yet to the " & Label149.Text & " event.", "")
+            If IsNotifySet("NOTIFY_E") AndAlso TextBox26.Text.Trim.Length > 0 Then SendAEEmail(TextBox26.Text.Trim, txtFname.Text, txtLname.Text, eventName, Me)
+        Else
+            ErrorStatusLabel.Text = "Check-in failed."
+        End If
+    End Sub
+
+    Private Sub Button308_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button308.Click
+        Dim visit As String = OpenEventVisit(txtID.Text.Trim)
+        If visit.Length = 0 Then
+            ErrorStatusLabel.Text = "Not checked in to an event."
+        Else
+            ErrorStatusLabel.Text = If(CheckoutE(visit, Me), "Checked out of the event.", "Check-out failed.")
+        End If
     End Sub
 
     Private Shared Function DateText(ByVal value As Object) As String

@@ -115,7 +115,6 @@ CREATE TABLE [dbo].[TBL_ASSIGN_EC] (
     [DESCR] nvarchar(255) NULL,
     [TYPE_VAL] nvarchar(255) NULL,
     [ID_NO] nvarchar(255) NULL,
-    [SECTION] nvarchar(255) NULL,
     [LOC] nvarchar(255) NULL,
     [EVDATE] nvarchar(255) NULL,
     [EVSTIME] nvarchar(255) NULL,

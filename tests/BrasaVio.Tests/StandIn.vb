@@ -80,3 +80,30 @@ Public Module StandIn
         Return "Data Source=" & Common.Transform(s.dpkey, "123") & ";Initial Catalog=BrasaVio;User ID=frontdesk;Password=desk"
     End Function
 End Module
+
+''' <summary>
+''' Starts the SMTP stand-in once, on port 587 with a certificate that Mono trusts (its setup.sh),
+''' and gives the folder where it keeps the messages it receives.
+''' </summary>
+Public Module SmtpStandIn
+    Private server As Process
+    Public ReadOnly MailFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "brasavio-test-mail")
+
+    Public Sub Start()
+        If server IsNot Nothing AndAlso Not server.HasExited Then Exit Sub
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim certDir As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".brasavio", "smtp")
+        Process.Start("bash", """" & IO.Path.Combine(dir, "setup.sh") & """ """ & certDir & """").WaitForExit()
+        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "SmtpStandIn.exe") & """ --cert """ & IO.Path.Combine(certDir, "smtp.pfx") & """ --mail """ & MailFolder & """")
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        server = Process.Start(info)
+        server.StandardOutput.ReadLine()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(s, e) If Not server.HasExited Then server.Kill()
+    End Sub
+
+    Public Function Received() As String()
+        If Not IO.Directory.Exists(MailFolder) Then Return New String() {}
+        Return IO.Directory.GetFiles(MailFolder).Select(Function(f) IO.File.ReadAllText(f)).ToArray()
+    End Function
+End Module
