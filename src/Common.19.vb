@@ -365,6 +365,7 @@ Partial Module Common
                             cmd.Parameters.AddWithValue("?", frm.DateTimePicker7.Value.ToString("MM/dd/yyyy"))
                             cmd.Parameters.AddWithValue("?", fid)
                             Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
+                            If rowsAffected > 0 Then UpdateFamilyPass = True
                             accdb.Close()
                         End If
                     Else
@@ -418,6 +419,7 @@ Partial Module Common
                                 cmd.Parameters.AddWithValue("@expdate", frm.DateTimePicker7.Value.ToString("MM/dd/yyyy"))
                                 cmd.Parameters.AddWithValue("@relid", fid)
                                 Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
+                                If rowsAffected > 0 Then UpdateFamilyPass = True
                                 sqldb.Close()
                             End If
                         End If

@@ -219,4 +219,62 @@ Partial Module Common
         End Try
     End Function
 
+    ''' <summary>
+    ''' Lists the member's violations in lst (VISIT_IN - V_TYPE - V_ASSIGN, newest first) and sets
+    ''' Label167 to "Count: N", N being the violations that were not excused.
+    ''' </summary>
+    Public Sub PopulateViolationList(ByVal id As String, ByVal lst As ListBox, ByVal frm As Main)
+        lst.Items.Clear()
+        frm.Label167.Text = "Count: 0"
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT VISIT_IN,V_TYPE,V_ASSIGN,V_EXCUSED FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_V") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@mid"
+                p.Value = CLng(id)
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                Dim count As Integer = 0
+                While rdr.Read()
+                    lst.Items.Add(rdr("VISIT_IN").ToString.Trim & " - " & rdr("V_TYPE").ToString.Trim & " - " & rdr("V_ASSIGN").ToString.Trim)
+                    If rdr("V_EXCUSED").ToString.Trim <> "yes" Then count += 1
+                End While
+                rdr.Close()
+                con.Close()
+                frm.Label167.Text = "Count: " & count
+            End If
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Lists the members of a family (TBL_MEMBERS.RelID = relid) in lst as "MEMBER_ID - FNAME LNAME".
+    ''' </summary>
+    Public Sub PopulateFamilyList(ByVal relid As String, ByVal lst As ListBox)
+        lst.Items.Clear()
+        If relid.Trim.Length = 0 Then Exit Sub
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim cmd As IDbCommand = con.CreateCommand()
+                cmd.CommandText = "SELECT MEMBER_ID,FNAME,LNAME FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID=" & If(svr.Length = 0, "?", "@relid") & " ORDER BY MEMBER_ID"
+                Dim p As IDbDataParameter = cmd.CreateParameter()
+                p.ParameterName = "@relid"
+                p.Value = relid.Trim
+                cmd.Parameters.Add(p)
+                Dim rdr As IDataReader = cmd.ExecuteReader()
+                While rdr.Read()
+                    lst.Items.Add(rdr("MEMBER_ID").ToString & " - " & rdr("FNAME").ToString.Trim & " " & rdr("LNAME").ToString.Trim)
+                End While
+                rdr.Close()
+                con.Close()
+            End If
+        Catch
+        End Try
+    End Sub
+
 End Module

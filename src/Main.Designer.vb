@@ -91,24 +91,27 @@ Partial Class Main
         Me.Label302 = New System.Windows.Forms.Label()
         Me.Label301 = New System.Windows.Forms.Label()
         Me.Label415 = New System.Windows.Forms.Label()
-        Me.ComboBox32 = New System.Windows.Forms.ComboBox()
-        Me.Label416 = New System.Windows.Forms.Label()
         Me.ComboBox49 = New System.Windows.Forms.ComboBox()
-        Me.Label417 = New System.Windows.Forms.Label()
+        Me.Label416 = New System.Windows.Forms.Label()
         Me.ComboBox50 = New System.Windows.Forms.ComboBox()
-        Me.Label418 = New System.Windows.Forms.Label()
+        Me.Label417 = New System.Windows.Forms.Label()
         Me.DateTimePicker8 = New System.Windows.Forms.DateTimePicker()
-        Me.Label419 = New System.Windows.Forms.Label()
+        Me.Label418 = New System.Windows.Forms.Label()
         Me.TextBox62 = New System.Windows.Forms.TextBox()
         Me.CheckBox51 = New System.Windows.Forms.CheckBox()
         Me.Label167 = New System.Windows.Forms.Label()
+        Me.Button309 = New System.Windows.Forms.Button()
+        Me.ListBox301 = New System.Windows.Forms.ListBox()
+        Me.Button310 = New System.Windows.Forms.Button()
         Me.ListBox5 = New System.Windows.Forms.ListBox()
         Me.Label303 = New System.Windows.Forms.Label()
         Me.Label149 = New System.Windows.Forms.Label()
         Me.Button307 = New System.Windows.Forms.Button()
         Me.Button308 = New System.Windows.Forms.Button()
-        Me.Label420 = New System.Windows.Forms.Label()
+        Me.Label419 = New System.Windows.Forms.Label()
         Me.ComboBox21 = New System.Windows.Forms.ComboBox()
+        Me.Label420 = New System.Windows.Forms.Label()
+        Me.ComboBox32 = New System.Windows.Forms.ComboBox()
         Me.Label421 = New System.Windows.Forms.Label()
         Me.ComboBox14 = New System.Windows.Forms.ComboBox()
         Me.Label141 = New System.Windows.Forms.Label()
@@ -210,6 +213,12 @@ Partial Class Main
         Me.Label456 = New System.Windows.Forms.Label()
         Me.DateTimePicker7 = New System.Windows.Forms.DateTimePicker()
         Me.PictureBox4 = New System.Windows.Forms.PictureBox()
+        Me.Button311 = New System.Windows.Forms.Button()
+        Me.ListBox302 = New System.Windows.Forms.ListBox()
+        Me.Button312 = New System.Windows.Forms.Button()
+        Me.Button313 = New System.Windows.Forms.Button()
+        Me.Button314 = New System.Windows.Forms.Button()
+        Me.Button315 = New System.Windows.Forms.Button()
         Me.Label457 = New System.Windows.Forms.Label()
         Me.ComboBox56 = New System.Windows.Forms.ComboBox()
         Me.Label458 = New System.Windows.Forms.Label()
@@ -611,36 +620,36 @@ Partial Class Main
         Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302, Me.Label301})
         Me.GroupBox17.Location = New System.Drawing.Point(8, 232)
         Me.GroupBox17.Name = "GroupBox17"
-        Me.GroupBox17.Size = New System.Drawing.Size(300, 190)
+        Me.GroupBox17.Size = New System.Drawing.Size(300, 250)
         Me.GroupBox17.Text = "Attendance/Activity"
         '
         'GroupBox18
         '
-        Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label415, Me.ComboBox32, Me.Label416, Me.ComboBox49, Me.Label417, Me.ComboBox50, Me.Label418, Me.DateTimePicker8, Me.Label419, Me.TextBox62, Me.CheckBox51, Me.Label167})
+        Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label415, Me.ComboBox49, Me.Label416, Me.ComboBox50, Me.Label417, Me.DateTimePicker8, Me.Label418, Me.TextBox62, Me.CheckBox51, Me.Label167, Me.Button309, Me.ListBox301, Me.Button310})
         Me.GroupBox18.Location = New System.Drawing.Point(320, 232)
         Me.GroupBox18.Name = "GroupBox18"
-        Me.GroupBox18.Size = New System.Drawing.Size(300, 190)
+        Me.GroupBox18.Size = New System.Drawing.Size(300, 300)
         Me.GroupBox18.Text = "Violation"
         '
         'GroupBox19
         '
-        Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label303, Me.Label149, Me.Button307, Me.Button308, Me.Label420, Me.ComboBox21})
-        Me.GroupBox19.Location = New System.Drawing.Point(8, 428)
+        Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label303, Me.Label149, Me.Button307, Me.Button308, Me.Label419, Me.ComboBox21})
+        Me.GroupBox19.Location = New System.Drawing.Point(8, 538)
         Me.GroupBox19.Name = "GroupBox19"
-        Me.GroupBox19.Size = New System.Drawing.Size(300, 190)
+        Me.GroupBox19.Size = New System.Drawing.Size(300, 250)
         Me.GroupBox19.Text = "Event/Course"
         '
         'GroupBox20
         '
-        Me.GroupBox20.Location = New System.Drawing.Point(320, 428)
+        Me.GroupBox20.Location = New System.Drawing.Point(320, 538)
         Me.GroupBox20.Name = "GroupBox20"
         Me.GroupBox20.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox20.Text = "Points"
         '
         'GroupBox21
         '
-        Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label421, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label422, Me.ComboBox38, Me.Label423, Me.ComboBox46})
-        Me.GroupBox21.Location = New System.Drawing.Point(8, 624)
+        Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label420, Me.ComboBox32, Me.Label421, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label422, Me.ComboBox38, Me.Label423, Me.ComboBox46})
+        Me.GroupBox21.Location = New System.Drawing.Point(8, 794)
         Me.GroupBox21.Name = "GroupBox21"
         Me.GroupBox21.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox21.Text = "Search"
@@ -648,7 +657,7 @@ Partial Class Main
         'TabControl2
         '
         Me.TabControl2.Controls.AddRange(New System.Windows.Forms.Control() {Me.TabPage6, Me.TabPage7, Me.TabPage8, Me.TabPage9, Me.TabPage10, Me.TabPage11, Me.TabPage12, Me.TabPage13})
-        Me.TabControl2.Location = New System.Drawing.Point(8, 822)
+        Me.TabControl2.Location = New System.Drawing.Point(8, 992)
         Me.TabControl2.Name = "TabControl2"
         Me.TabControl2.Size = New System.Drawing.Size(960, 230)
         '
@@ -779,13 +788,13 @@ Partial Class Main
         Me.Label415.Name = "Label415"
         Me.Label415.Size = New System.Drawing.Size(95, 20)
         Me.Label415.AutoSize = False
-        Me.Label415.Text = "Type"
+        Me.Label415.Text = "Violation"
         '
-        'ComboBox32
+        'ComboBox49
         '
-        Me.ComboBox32.Location = New System.Drawing.Point(105, 22)
-        Me.ComboBox32.Name = "ComboBox32"
-        Me.ComboBox32.Size = New System.Drawing.Size(120, 21)
+        Me.ComboBox49.Location = New System.Drawing.Point(105, 22)
+        Me.ComboBox49.Name = "ComboBox49"
+        Me.ComboBox49.Size = New System.Drawing.Size(120, 21)
         '
         'Label416
         '
@@ -793,13 +802,13 @@ Partial Class Main
         Me.Label416.Name = "Label416"
         Me.Label416.Size = New System.Drawing.Size(95, 20)
         Me.Label416.AutoSize = False
-        Me.Label416.Text = "Violation"
+        Me.Label416.Text = "Assignment"
         '
-        'ComboBox49
+        'ComboBox50
         '
-        Me.ComboBox49.Location = New System.Drawing.Point(105, 49)
-        Me.ComboBox49.Name = "ComboBox49"
-        Me.ComboBox49.Size = New System.Drawing.Size(120, 21)
+        Me.ComboBox50.Location = New System.Drawing.Point(105, 49)
+        Me.ComboBox50.Name = "ComboBox50"
+        Me.ComboBox50.Size = New System.Drawing.Size(120, 21)
         '
         'Label417
         '
@@ -807,58 +816,66 @@ Partial Class Main
         Me.Label417.Name = "Label417"
         Me.Label417.Size = New System.Drawing.Size(95, 20)
         Me.Label417.AutoSize = False
-        Me.Label417.Text = "Assignment"
-        '
-        'ComboBox50
-        '
-        Me.ComboBox50.Location = New System.Drawing.Point(105, 76)
-        Me.ComboBox50.Name = "ComboBox50"
-        Me.ComboBox50.Size = New System.Drawing.Size(120, 21)
-        '
-        'Label418
-        '
-        Me.Label418.Location = New System.Drawing.Point(8, 103)
-        Me.Label418.Name = "Label418"
-        Me.Label418.Size = New System.Drawing.Size(95, 20)
-        Me.Label418.AutoSize = False
-        Me.Label418.Text = "When"
+        Me.Label417.Text = "When"
         '
         'DateTimePicker8
         '
-        Me.DateTimePicker8.Location = New System.Drawing.Point(105, 103)
+        Me.DateTimePicker8.Location = New System.Drawing.Point(105, 76)
         Me.DateTimePicker8.Name = "DateTimePicker8"
         Me.DateTimePicker8.Size = New System.Drawing.Size(160, 20)
         Me.DateTimePicker8.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.DateTimePicker8.CustomFormat = "MM/dd/yyyy hh:mm tt"
         '
-        'Label419
+        'Label418
         '
-        Me.Label419.Location = New System.Drawing.Point(8, 129)
-        Me.Label419.Name = "Label419"
-        Me.Label419.Size = New System.Drawing.Size(95, 20)
-        Me.Label419.AutoSize = False
-        Me.Label419.Text = "Note"
+        Me.Label418.Location = New System.Drawing.Point(8, 102)
+        Me.Label418.Name = "Label418"
+        Me.Label418.Size = New System.Drawing.Size(95, 20)
+        Me.Label418.AutoSize = False
+        Me.Label418.Text = "Note"
         '
         'TextBox62
         '
-        Me.TextBox62.Location = New System.Drawing.Point(105, 129)
+        Me.TextBox62.Location = New System.Drawing.Point(105, 102)
         Me.TextBox62.Name = "TextBox62"
         Me.TextBox62.Size = New System.Drawing.Size(120, 20)
         '
         'CheckBox51
         '
-        Me.CheckBox51.Location = New System.Drawing.Point(8, 155)
+        Me.CheckBox51.Location = New System.Drawing.Point(8, 128)
         Me.CheckBox51.Name = "CheckBox51"
         Me.CheckBox51.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox51.Text = "Excused"
         '
         'Label167
         '
-        Me.Label167.Location = New System.Drawing.Point(130, 155)
+        Me.Label167.Location = New System.Drawing.Point(130, 128)
         Me.Label167.Name = "Label167"
         Me.Label167.Size = New System.Drawing.Size(120, 20)
         Me.Label167.AutoSize = True
         Me.Label167.Text = "Count: 0"
+        '
+        'Button309
+        '
+        Me.Button309.Location = New System.Drawing.Point(8, 154)
+        Me.Button309.Name = "Button309"
+        Me.Button309.Size = New System.Drawing.Size(90, 24)
+        Me.Button309.Text = "Record"
+        Me.Button309.UseVisualStyleBackColor = True
+        '
+        'ListBox301
+        '
+        Me.ListBox301.Location = New System.Drawing.Point(8, 184)
+        Me.ListBox301.Name = "ListBox301"
+        Me.ListBox301.Size = New System.Drawing.Size(280, 40)
+        '
+        'Button310
+        '
+        Me.Button310.Location = New System.Drawing.Point(8, 230)
+        Me.Button310.Name = "Button310"
+        Me.Button310.Size = New System.Drawing.Size(90, 24)
+        Me.Button310.Text = "Delete"
+        Me.Button310.UseVisualStyleBackColor = True
         '
         'ListBox5
         '
@@ -896,13 +913,13 @@ Partial Class Main
         Me.Button308.Text = "Check out"
         Me.Button308.UseVisualStyleBackColor = True
         '
-        'Label420
+        'Label419
         '
-        Me.Label420.Location = New System.Drawing.Point(8, 164)
-        Me.Label420.Name = "Label420"
-        Me.Label420.Size = New System.Drawing.Size(95, 20)
-        Me.Label420.AutoSize = False
-        Me.Label420.Text = "Type"
+        Me.Label419.Location = New System.Drawing.Point(8, 164)
+        Me.Label419.Name = "Label419"
+        Me.Label419.Size = New System.Drawing.Size(95, 20)
+        Me.Label419.AutoSize = False
+        Me.Label419.Text = "Type"
         '
         'ComboBox21
         '
@@ -910,9 +927,23 @@ Partial Class Main
         Me.ComboBox21.Name = "ComboBox21"
         Me.ComboBox21.Size = New System.Drawing.Size(120, 21)
         '
+        'Label420
+        '
+        Me.Label420.Location = New System.Drawing.Point(8, 22)
+        Me.Label420.Name = "Label420"
+        Me.Label420.Size = New System.Drawing.Size(95, 20)
+        Me.Label420.AutoSize = False
+        Me.Label420.Text = "Violation type"
+        '
+        'ComboBox32
+        '
+        Me.ComboBox32.Location = New System.Drawing.Point(105, 22)
+        Me.ComboBox32.Name = "ComboBox32"
+        Me.ComboBox32.Size = New System.Drawing.Size(120, 21)
+        '
         'Label421
         '
-        Me.Label421.Location = New System.Drawing.Point(8, 22)
+        Me.Label421.Location = New System.Drawing.Point(8, 49)
         Me.Label421.Name = "Label421"
         Me.Label421.Size = New System.Drawing.Size(95, 20)
         Me.Label421.AutoSize = False
@@ -920,13 +951,13 @@ Partial Class Main
         '
         'ComboBox14
         '
-        Me.ComboBox14.Location = New System.Drawing.Point(105, 22)
+        Me.ComboBox14.Location = New System.Drawing.Point(105, 49)
         Me.ComboBox14.Name = "ComboBox14"
         Me.ComboBox14.Size = New System.Drawing.Size(120, 21)
         '
         'Label141
         '
-        Me.Label141.Location = New System.Drawing.Point(8, 49)
+        Me.Label141.Location = New System.Drawing.Point(8, 76)
         Me.Label141.Name = "Label141"
         Me.Label141.Size = New System.Drawing.Size(95, 20)
         Me.Label141.AutoSize = False
@@ -934,13 +965,13 @@ Partial Class Main
         '
         'ComboBox31
         '
-        Me.ComboBox31.Location = New System.Drawing.Point(105, 49)
+        Me.ComboBox31.Location = New System.Drawing.Point(105, 76)
         Me.ComboBox31.Name = "ComboBox31"
         Me.ComboBox31.Size = New System.Drawing.Size(120, 21)
         '
         'Label140
         '
-        Me.Label140.Location = New System.Drawing.Point(8, 76)
+        Me.Label140.Location = New System.Drawing.Point(8, 103)
         Me.Label140.Name = "Label140"
         Me.Label140.Size = New System.Drawing.Size(95, 20)
         Me.Label140.AutoSize = False
@@ -948,13 +979,13 @@ Partial Class Main
         '
         'ComboBox30
         '
-        Me.ComboBox30.Location = New System.Drawing.Point(105, 76)
+        Me.ComboBox30.Location = New System.Drawing.Point(105, 103)
         Me.ComboBox30.Name = "ComboBox30"
         Me.ComboBox30.Size = New System.Drawing.Size(120, 21)
         '
         'Label422
         '
-        Me.Label422.Location = New System.Drawing.Point(8, 103)
+        Me.Label422.Location = New System.Drawing.Point(8, 130)
         Me.Label422.Name = "Label422"
         Me.Label422.Size = New System.Drawing.Size(95, 20)
         Me.Label422.AutoSize = False
@@ -962,13 +993,13 @@ Partial Class Main
         '
         'ComboBox38
         '
-        Me.ComboBox38.Location = New System.Drawing.Point(105, 103)
+        Me.ComboBox38.Location = New System.Drawing.Point(105, 130)
         Me.ComboBox38.Name = "ComboBox38"
         Me.ComboBox38.Size = New System.Drawing.Size(120, 21)
         '
         'Label423
         '
-        Me.Label423.Location = New System.Drawing.Point(8, 130)
+        Me.Label423.Location = New System.Drawing.Point(8, 157)
         Me.Label423.Name = "Label423"
         Me.Label423.Size = New System.Drawing.Size(95, 20)
         Me.Label423.AutoSize = False
@@ -976,7 +1007,7 @@ Partial Class Main
         '
         'ComboBox46
         '
-        Me.ComboBox46.Location = New System.Drawing.Point(105, 130)
+        Me.ComboBox46.Location = New System.Drawing.Point(105, 157)
         Me.ComboBox46.Name = "ComboBox46"
         Me.ComboBox46.Size = New System.Drawing.Size(120, 21)
         '
@@ -1021,7 +1052,7 @@ Partial Class Main
         '
         'TabPage11
         '
-        Me.TabPage11.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label447, Me.TextBox65, Me.Label448, Me.TextBox67, Me.Label449, Me.TextBox14, Me.Label450, Me.MaskedTextBox7, Me.Label451, Me.MaskedTextBox4, Me.Label452, Me.TextBox71, Me.Label453, Me.TextBox64, Me.Label454, Me.ComboBox37, Me.Label455, Me.TextBox116, Me.Label456, Me.DateTimePicker7, Me.PictureBox4})
+        Me.TabPage11.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label447, Me.TextBox65, Me.Label448, Me.TextBox67, Me.Label449, Me.TextBox14, Me.Label450, Me.MaskedTextBox7, Me.Label451, Me.MaskedTextBox4, Me.Label452, Me.TextBox71, Me.Label453, Me.TextBox64, Me.Label454, Me.ComboBox37, Me.Label455, Me.TextBox116, Me.Label456, Me.DateTimePicker7, Me.PictureBox4, Me.Button311, Me.ListBox302, Me.Button312, Me.Button313, Me.Button314, Me.Button315})
         Me.TabPage11.Name = "TabPage11"
         Me.TabPage11.Text = "FAMILY"
         Me.TabPage11.AutoScroll = True
@@ -1556,7 +1587,7 @@ Partial Class Main
         Me.Label452.Name = "Label452"
         Me.Label452.Size = New System.Drawing.Size(95, 20)
         Me.Label452.AutoSize = False
-        Me.Label452.Text = "Relation"
+        Me.Label452.Text = "E-mail"
         '
         'TextBox71
         '
@@ -1570,7 +1601,7 @@ Partial Class Main
         Me.Label453.Name = "Label453"
         Me.Label453.Size = New System.Drawing.Size(95, 20)
         Me.Label453.AutoSize = False
-        Me.Label453.Text = "E-mail"
+        Me.Label453.Text = "Notes"
         '
         'TextBox64
         '
@@ -1630,6 +1661,52 @@ Partial Class Main
         Me.PictureBox4.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
         Me.PictureBox4.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.PictureBox4.Visible = False
+        '
+        'Button311
+        '
+        Me.Button311.Location = New System.Drawing.Point(541, 61)
+        Me.Button311.Name = "Button311"
+        Me.Button311.Size = New System.Drawing.Size(110, 24)
+        Me.Button311.Text = "Add to family"
+        Me.Button311.UseVisualStyleBackColor = True
+        '
+        'ListBox302
+        '
+        Me.ListBox302.Location = New System.Drawing.Point(8, 209)
+        Me.ListBox302.Name = "ListBox302"
+        Me.ListBox302.Size = New System.Drawing.Size(300, 80)
+        '
+        'Button312
+        '
+        Me.Button312.Location = New System.Drawing.Point(320, 209)
+        Me.Button312.Name = "Button312"
+        Me.Button312.Size = New System.Drawing.Size(90, 24)
+        Me.Button312.Text = "Check in"
+        Me.Button312.UseVisualStyleBackColor = True
+        '
+        'Button313
+        '
+        Me.Button313.Location = New System.Drawing.Point(422, 209)
+        Me.Button313.Name = "Button313"
+        Me.Button313.Size = New System.Drawing.Size(100, 24)
+        Me.Button313.Text = "Set expiry"
+        Me.Button313.UseVisualStyleBackColor = True
+        '
+        'Button314
+        '
+        Me.Button314.Location = New System.Drawing.Point(534, 209)
+        Me.Button314.Name = "Button314"
+        Me.Button314.Size = New System.Drawing.Size(100, 24)
+        Me.Button314.Text = "Deactivate"
+        Me.Button314.UseVisualStyleBackColor = True
+        '
+        'Button315
+        '
+        Me.Button315.Location = New System.Drawing.Point(646, 209)
+        Me.Button315.Name = "Button315"
+        Me.Button315.Size = New System.Drawing.Size(100, 24)
+        Me.Button315.Text = "Delete family"
+        Me.Button315.UseVisualStyleBackColor = True
         '
         'Label457
         '
@@ -2106,24 +2183,27 @@ Partial Class Main
     Friend WithEvents Label302 As System.Windows.Forms.Label
     Friend WithEvents Label301 As System.Windows.Forms.Label
     Friend WithEvents Label415 As System.Windows.Forms.Label
-    Friend WithEvents ComboBox32 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label416 As System.Windows.Forms.Label
     Friend WithEvents ComboBox49 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label417 As System.Windows.Forms.Label
+    Friend WithEvents Label416 As System.Windows.Forms.Label
     Friend WithEvents ComboBox50 As System.Windows.Forms.ComboBox
-    Friend WithEvents Label418 As System.Windows.Forms.Label
+    Friend WithEvents Label417 As System.Windows.Forms.Label
     Friend WithEvents DateTimePicker8 As System.Windows.Forms.DateTimePicker
-    Friend WithEvents Label419 As System.Windows.Forms.Label
+    Friend WithEvents Label418 As System.Windows.Forms.Label
     Friend WithEvents TextBox62 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox51 As System.Windows.Forms.CheckBox
     Friend WithEvents Label167 As System.Windows.Forms.Label
+    Friend WithEvents Button309 As System.Windows.Forms.Button
+    Friend WithEvents ListBox301 As System.Windows.Forms.ListBox
+    Friend WithEvents Button310 As System.Windows.Forms.Button
     Friend WithEvents ListBox5 As System.Windows.Forms.ListBox
     Friend WithEvents Label303 As System.Windows.Forms.Label
     Friend WithEvents Label149 As System.Windows.Forms.Label
     Friend WithEvents Button307 As System.Windows.Forms.Button
     Friend WithEvents Button308 As System.Windows.Forms.Button
-    Friend WithEvents Label420 As System.Windows.Forms.Label
+    Friend WithEvents Label419 As System.Windows.Forms.Label
     Friend WithEvents ComboBox21 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label420 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox32 As System.Windows.Forms.ComboBox
     Friend WithEvents Label421 As System.Windows.Forms.Label
     Friend WithEvents ComboBox14 As System.Windows.Forms.ComboBox
     Friend WithEvents Label141 As System.Windows.Forms.Label
@@ -2225,6 +2305,12 @@ Partial Class Main
     Friend WithEvents Label456 As System.Windows.Forms.Label
     Friend WithEvents DateTimePicker7 As System.Windows.Forms.DateTimePicker
     Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
+    Friend WithEvents Button311 As System.Windows.Forms.Button
+    Friend WithEvents ListBox302 As System.Windows.Forms.ListBox
+    Friend WithEvents Button312 As System.Windows.Forms.Button
+    Friend WithEvents Button313 As System.Windows.Forms.Button
+    Friend WithEvents Button314 As System.Windows.Forms.Button
+    Friend WithEvents Button315 As System.Windows.Forms.Button
     Friend WithEvents Label457 As System.Windows.Forms.Label
     Friend WithEvents ComboBox56 As System.Windows.Forms.ComboBox
     Friend WithEvents Label458 As System.Windows.Forms.Label

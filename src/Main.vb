@@ -30,6 +30,8 @@ Public Class Main
         RetrieveCustomNamesAndValuesV(Me)
         RetrieveCustomNamesAndValues(Me)
         GetDefaultE(Me)
+        ComboBox49.Items.Clear()
+        ComboBox49.Items.AddRange(ComboBox32.Items.Cast(Of Object).ToArray())
         ClearTrack()
         AdjustTabDisplay(Me)
         If Not (dall Or dreports) Then TabControl1.TabPages.Remove(TabPage2)
@@ -72,6 +74,10 @@ Public Class Main
         Label302.Text = ""
         Label303.Text = ""
         ListBox5.Items.Clear()
+        ListBox301.Items.Clear()
+        ListBox302.Items.Clear()
+        ComboBox56.Items.Clear()
+        Label167.Text = "Count: 0"
         evcsCount = 0
         Button9.Visible = True
         Button56.Visible = False
@@ -150,6 +156,75 @@ Public Class Main
         Label301.Text = "Points: " & GetMPoint(txtID.Text.Trim)
         PopulateEventList(txtID.Text.Trim, Me)
         Label303.Text = ""
+        PopulateViolationList(txtID.Text.Trim, ListBox301, Me)
+        PopulateFamilyList(CStr(txtID.Tag), ListBox302)
+        ComboBox56.Items.Clear()
+        RetrievePassList(txtID.Text.Trim, Me, CStr(txtID.Tag))
+    End Sub
+
+    ''' <summary>
+    ''' Records a violation for the shown member (an assignment also schedules its Detention event)
+    ''' and sends the notice when this workstation asks for it.
+    ''' </summary>
+    Private Sub Button309_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button309.Click
+        If txtID.Text.Trim.Length = 0 Then Exit Sub
+        If AddMemberViolation(Me) Then
+            ErrorStatusLabel.Text = "Violation recorded."
+            If IsNotifySet("NOTIFY_V") AndAlso TextBox26.Text.Trim.Length > 0 Then SendVEmail(TextBox26.Text.Trim, txtFname.Text, txtLname.Text, ComboBox49.Text, ComboBox50.Text, TextBox62.Text, Label167.Text, Me)
+        Else
+            ErrorStatusLabel.Text = "The violation could not be recorded."
+        End If
+        RefreshCheckin()
+    End Sub
+
+    Private Sub Button310_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button310.Click
+        If ListBox301.SelectedIndex < 0 Then Exit Sub
+        Dim visitIn As String = ListBox301.SelectedItem.ToString.Split(New String() {" - "}, StringSplitOptions.None)(0)
+        ErrorStatusLabel.Text = If(DeleteEntryV(txtID.Text.Trim, visitIn), "Violation deleted.", "The violation could not be deleted.")
+        RefreshCheckin()
+    End Sub
+
+    ''' <summary>
+    ''' Adds the family fields as a member of the shown member's family.
+    ''' </summary>
+    Private Sub Button311_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button311.Click
+        If txtID.Text.Trim.Length = 0 Then Exit Sub
+        ErrorStatusLabel.Text = If(AddFamily(Me), "Family member added.", "The family member could not be added.")
+        PopulateFamilyList(CStr(txtID.Tag), ListBox302)
+    End Sub
+
+    Private Sub ListBox302_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox302.SelectedIndexChanged
+        If ListBox302.SelectedIndex >= 0 Then TextBox14.Tag = ListBox302.SelectedItem.ToString.Split(" "c)(0)
+    End Sub
+
+    Private Sub Button312_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button312.Click
+        If ListBox302.SelectedIndex < 0 Then Exit Sub
+        oNotes = TextBox301.Text
+        ErrorStatusLabel.Text = If(FamilyCheckIn(Me), "Family member checked in.", "Check-in failed.")
+    End Sub
+
+    Private Sub Button313_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button313.Click
+        ErrorStatusLabel.Text = If(UpdateFamilyPass(Me, CStr(txtID.Tag)), "The family's expiry date is set.", "No family member was changed.")
+    End Sub
+
+    Private Sub Button314_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button314.Click
+        ErrorStatusLabel.Text = If(DeactivateFam(CStr(txtID.Tag)), "The family is deactivated.", "No family member was changed.")
+    End Sub
+
+    Private Sub Button315_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button315.Click
+        If DeleteFamily(CStr(txtID.Tag)) Then
+            ClearTrack()
+            ErrorStatusLabel.Text = "The family is deleted."
+        Else
+            ErrorStatusLabel.Text = "No family member was deleted."
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Choosing a pass shows the guest visits left on it.
+    ''' </summary>
+    Private Sub ComboBox56_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox56.SelectedIndexChanged
+        If ComboBox56.SelectedIndex >= 0 AndAlso RetrievePRecord(Me) Then ErrorStatusLabel.Text = "Guest visits left: " & ap & " (used " & pu & ")."
     End Sub
 
     ''' <summary>
