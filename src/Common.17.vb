@@ -432,7 +432,7 @@ Partial Module Common
     ''' on SQL Server, table names must either resolve under the Initial Catalog or be qualified by
     ''' the caller.
     ''' </summary>
-    Public Function PopulateReport(sql As String, obj As Main) As DataTable
+    Public Function PopulateReport(sql As String, obj As Main, Optional values As Object() = Nothing) As DataTable
         Try
             ' Assigning Nothing first makes every path that never reaches a Load return Nothing.
             PopulateReport = Nothing
@@ -454,6 +454,7 @@ Partial Module Common
                         If cnAccess.State = ConnectionState.Open Then
                             Dim cnsql As String = sql
                             Dim cmd As New OleDbCommand(cnsql, cnAccess)
+                            If values IsNot Nothing Then For i As Integer = 0 To values.Length - 1 : cmd.Parameters.AddWithValue("@p" & i, values(i)) : Next
                             Dim rd As OleDbDataReader = cmd.ExecuteReader
                             If rd.HasRows Then
                                 Dim dataTable As New DataTable()
@@ -512,6 +513,7 @@ Partial Module Common
                             If cnSQLS.State = ConnectionState.Open Then
                                 cnsql = sql
                                 Dim cmds As New SqlCommand(cnsql, cnSQLS)
+                                If values IsNot Nothing Then For i As Integer = 0 To values.Length - 1 : cmds.Parameters.AddWithValue("@p" & i, values(i)) : Next
                                 Dim rd As SqlDataReader = cmds.ExecuteReader
                                 If rd.HasRows Then
                                     Dim dataTable As New DataTable()

@@ -114,7 +114,7 @@ Partial Module Common
                 ' the first on the right gives "3-1".
                 Dim lnk As String = (obj2.SelectedIndex + 1).ToString & "-" & (obj3.SelectedIndex + 1).ToString
                 If str.Length > 0 Then
-                    If str.IndexOf(lnk) = -1 Then
+                    If Not ("," & str.Replace(" ", "") & ",").Contains("," & lnk & ",") Then
                         ' The field-reuse check runs only after the exact-pair check, so a
                         ' repeated pair reports 2, not 1.
                         If SubStringCount(str, obj2.SelectedIndex + 1, 0) = 0 And SubStringCount(str, obj3.SelectedIndex + 1, 1) = 0 Then

@@ -31,7 +31,7 @@ Partial Module Common
                                 Dim instmt = Common.sqlinsarray(n).Split("|")
                                 If Common.ValidateAuxId(instmt(1).Trim, -1) Then  'check the aux id already exists
                                     'update
-                                    If instmt.Count > 2 Then
+                                    If Common.sqluparray(n).Split("|").Count > 1 Then
                                         If connImp.State = ConnectionState.Open Then
                                             imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
                                             Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")
@@ -161,7 +161,7 @@ Partial Module Common
                                     Dim instmt = Common.sqlinsarray(n).Split("|")
                                     If Common.ValidateAuxId(instmt(1).Trim, -1) Then  'check the aux id already exists
                                         'update
-                                        If instmt.Count > 2 Then
+                                        If Common.sqluparray(n).Split("|").Count > 1 Then
                                             If connImp.State = ConnectionState.Open Then
                                                 imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
                                                 Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")

@@ -292,6 +292,7 @@ Partial Module Common
                 Dim tstr As String = obj3.Text.Trim()
                 tstr = tstr.Substring(0, tstr.LastIndexOf("\") + 1)
                 sqlinsarraycount = 0
+                sqluparraycount = 0
                 ReDim sqlinsarray(num_rows)
                 ReDim sqluparray(num_rows)
                 For i As Integer = 1 To num_rows
@@ -518,7 +519,7 @@ Partial Module Common
                         End If
                         If photo_2.Trim.Length > 0 Then
                             fstring &= ",PHOTO_2"
-                            vstring &= ",@photo2"
+                            vstring &= If(photo_1.Trim.Length > 0, ",@photo2", ",@photo1")
                         End If
 
                         If Transform(My.Settings.dtkey, "123") = "A" Then

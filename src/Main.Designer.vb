@@ -247,30 +247,63 @@ Partial Class Main
         Me.ComboBox59 = New System.Windows.Forms.ComboBox()
         Me.Label464 = New System.Windows.Forms.Label()
         Me.ComboBox69 = New System.Windows.Forms.ComboBox()
-        Me.ListView1 = New System.Windows.Forms.ListView()
         Me.Label465 = New System.Windows.Forms.Label()
-        Me.TextBox37 = New System.Windows.Forms.TextBox()
+        Me.DateTimePicker301 = New System.Windows.Forms.DateTimePicker()
         Me.Label466 = New System.Windows.Forms.Label()
+        Me.DateTimePicker302 = New System.Windows.Forms.DateTimePicker()
+        Me.Button323 = New System.Windows.Forms.Button()
+        Me.Label467 = New System.Windows.Forms.Label()
+        Me.TextBox305 = New System.Windows.Forms.TextBox()
+        Me.Label468 = New System.Windows.Forms.Label()
+        Me.TextBox306 = New System.Windows.Forms.TextBox()
+        Me.Button324 = New System.Windows.Forms.Button()
+        Me.Button325 = New System.Windows.Forms.Button()
+        Me.Button326 = New System.Windows.Forms.Button()
+        Me.ListView1 = New System.Windows.Forms.ListView()
+        Me.Label469 = New System.Windows.Forms.Label()
+        Me.TextBox302 = New System.Windows.Forms.TextBox()
+        Me.Button316 = New System.Windows.Forms.Button()
+        Me.Button317 = New System.Windows.Forms.Button()
+        Me.Label470 = New System.Windows.Forms.Label()
+        Me.ListBox303 = New System.Windows.Forms.ListBox()
+        Me.Label471 = New System.Windows.Forms.Label()
+        Me.ListBox304 = New System.Windows.Forms.ListBox()
+        Me.Button318 = New System.Windows.Forms.Button()
+        Me.Label472 = New System.Windows.Forms.Label()
+        Me.TextBox303 = New System.Windows.Forms.TextBox()
+        Me.Button319 = New System.Windows.Forms.Button()
+        Me.Label473 = New System.Windows.Forms.Label()
+        Me.ListBox305 = New System.Windows.Forms.ListBox()
+        Me.Button320 = New System.Windows.Forms.Button()
+        Me.Label474 = New System.Windows.Forms.Label()
+        Me.ListBox306 = New System.Windows.Forms.ListBox()
+        Me.Label475 = New System.Windows.Forms.Label()
+        Me.TextBox304 = New System.Windows.Forms.TextBox()
+        Me.Button321 = New System.Windows.Forms.Button()
+        Me.Button322 = New System.Windows.Forms.Button()
+        Me.Label476 = New System.Windows.Forms.Label()
+        Me.TextBox37 = New System.Windows.Forms.TextBox()
+        Me.Label477 = New System.Windows.Forms.Label()
         Me.TextBox39 = New System.Windows.Forms.TextBox()
         Me.CheckBox8 = New System.Windows.Forms.CheckBox()
         Me.CheckBox9 = New System.Windows.Forms.CheckBox()
         Me.CheckBox10 = New System.Windows.Forms.CheckBox()
         Me.CheckBox17 = New System.Windows.Forms.CheckBox()
-        Me.Label467 = New System.Windows.Forms.Label()
+        Me.Label478 = New System.Windows.Forms.Label()
         Me.TextBox73 = New System.Windows.Forms.TextBox()
-        Me.Label468 = New System.Windows.Forms.Label()
+        Me.Label479 = New System.Windows.Forms.Label()
         Me.TextBox75 = New System.Windows.Forms.TextBox()
-        Me.Label469 = New System.Windows.Forms.Label()
+        Me.Label480 = New System.Windows.Forms.Label()
         Me.TextBox87 = New System.Windows.Forms.TextBox()
-        Me.Label470 = New System.Windows.Forms.Label()
+        Me.Label481 = New System.Windows.Forms.Label()
         Me.TextBox79 = New System.Windows.Forms.TextBox()
-        Me.Label471 = New System.Windows.Forms.Label()
+        Me.Label482 = New System.Windows.Forms.Label()
         Me.TextBox78 = New System.Windows.Forms.TextBox()
-        Me.Label472 = New System.Windows.Forms.Label()
+        Me.Label483 = New System.Windows.Forms.Label()
         Me.TextBox86 = New System.Windows.Forms.TextBox()
-        Me.Label473 = New System.Windows.Forms.Label()
+        Me.Label484 = New System.Windows.Forms.Label()
         Me.TextBox89 = New System.Windows.Forms.TextBox()
-        Me.Label474 = New System.Windows.Forms.Label()
+        Me.Label485 = New System.Windows.Forms.Label()
         Me.TextBox88 = New System.Windows.Forms.TextBox()
         Me.StatusStrip1.SuspendLayout()
         Me.TabControl1.SuspendLayout()
@@ -321,7 +354,7 @@ Partial Class Main
         '
         'TabPage2
         '
-        Me.TabPage2.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label459, Me.ComboBox24, Me.Label460, Me.ComboBox79, Me.Label461, Me.ComboBox68, Me.Label269, Me.ComboBox76, Me.Label110, Me.ComboBox23, Me.Label462, Me.ComboBox22, Me.Label117, Me.ComboBox27, Me.Label261, Me.ComboBox28, Me.Label189, Me.ComboBox54, Me.Label185, Me.ComboBox72, Me.Label463, Me.ComboBox59, Me.Label464, Me.ComboBox69, Me.ListView1})
+        Me.TabPage2.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label459, Me.ComboBox24, Me.Label460, Me.ComboBox79, Me.Label461, Me.ComboBox68, Me.Label269, Me.ComboBox76, Me.Label110, Me.ComboBox23, Me.Label462, Me.ComboBox22, Me.Label117, Me.ComboBox27, Me.Label261, Me.ComboBox28, Me.Label189, Me.ComboBox54, Me.Label185, Me.ComboBox72, Me.Label463, Me.ComboBox59, Me.Label464, Me.ComboBox69, Me.Label465, Me.DateTimePicker301, Me.Label466, Me.DateTimePicker302, Me.Button323, Me.Label467, Me.TextBox305, Me.Label468, Me.TextBox306, Me.Button324, Me.Button325, Me.Button326, Me.ListView1})
         Me.TabPage2.Name = "TabPage2"
         Me.TabPage2.Text = "Reports"
         Me.TabPage2.AutoScroll = True
@@ -329,6 +362,7 @@ Partial Class Main
         '
         'TabPage3
         '
+        Me.TabPage3.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label469, Me.TextBox302, Me.Button316, Me.Button317, Me.Label470, Me.ListBox303, Me.Label471, Me.ListBox304, Me.Button318, Me.Label472, Me.TextBox303, Me.Button319})
         Me.TabPage3.Name = "TabPage3"
         Me.TabPage3.Text = "Import"
         Me.TabPage3.AutoScroll = True
@@ -336,6 +370,7 @@ Partial Class Main
         '
         'TabPage4
         '
+        Me.TabPage4.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label473, Me.ListBox305, Me.Button320, Me.Label474, Me.ListBox306, Me.Label475, Me.TextBox304, Me.Button321, Me.Button322})
         Me.TabPage4.Name = "TabPage4"
         Me.TabPage4.Text = "Export"
         Me.TabPage4.AutoScroll = True
@@ -343,7 +378,7 @@ Partial Class Main
         '
         'TabPage5
         '
-        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label465, Me.TextBox37, Me.Label466, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Label467, Me.TextBox73, Me.Label468, Me.TextBox75, Me.Label469, Me.TextBox87, Me.Label470, Me.TextBox79, Me.Label471, Me.TextBox78, Me.Label472, Me.TextBox86, Me.Label473, Me.TextBox89, Me.Label474, Me.TextBox88})
+        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label476, Me.TextBox37, Me.Label477, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Label478, Me.TextBox73, Me.Label479, Me.TextBox75, Me.Label480, Me.TextBox87, Me.Label481, Me.TextBox79, Me.Label482, Me.TextBox78, Me.Label483, Me.TextBox86, Me.Label484, Me.TextBox89, Me.Label485, Me.TextBox88})
         Me.TabPage5.Name = "TabPage5"
         Me.TabPage5.Text = "Administration"
         Me.TabPage5.AutoScroll = True
@@ -1904,21 +1939,268 @@ Partial Class Main
         Me.ComboBox69.Name = "ComboBox69"
         Me.ComboBox69.Size = New System.Drawing.Size(120, 21)
         '
+        'Label465
+        '
+        Me.Label465.Location = New System.Drawing.Point(8, 89)
+        Me.Label465.Name = "Label465"
+        Me.Label465.Size = New System.Drawing.Size(95, 20)
+        Me.Label465.AutoSize = False
+        Me.Label465.Text = "From"
+        '
+        'DateTimePicker301
+        '
+        Me.DateTimePicker301.Location = New System.Drawing.Point(105, 89)
+        Me.DateTimePicker301.Name = "DateTimePicker301"
+        Me.DateTimePicker301.Size = New System.Drawing.Size(160, 20)
+        Me.DateTimePicker301.Format = System.Windows.Forms.DateTimePickerFormat.Custom
+        Me.DateTimePicker301.CustomFormat = "MM/dd/yyyy hh:mm tt"
+        '
+        'Label466
+        '
+        Me.Label466.Location = New System.Drawing.Point(277, 89)
+        Me.Label466.Name = "Label466"
+        Me.Label466.Size = New System.Drawing.Size(95, 20)
+        Me.Label466.AutoSize = False
+        Me.Label466.Text = "To"
+        '
+        'DateTimePicker302
+        '
+        Me.DateTimePicker302.Location = New System.Drawing.Point(374, 89)
+        Me.DateTimePicker302.Name = "DateTimePicker302"
+        Me.DateTimePicker302.Size = New System.Drawing.Size(160, 20)
+        Me.DateTimePicker302.Format = System.Windows.Forms.DateTimePickerFormat.Custom
+        Me.DateTimePicker302.CustomFormat = "MM/dd/yyyy hh:mm tt"
+        '
+        'Button323
+        '
+        Me.Button323.Location = New System.Drawing.Point(546, 89)
+        Me.Button323.Name = "Button323"
+        Me.Button323.Size = New System.Drawing.Size(90, 24)
+        Me.Button323.Text = "Run"
+        Me.Button323.UseVisualStyleBackColor = True
+        '
+        'Label467
+        '
+        Me.Label467.Location = New System.Drawing.Point(8, 121)
+        Me.Label467.Name = "Label467"
+        Me.Label467.Size = New System.Drawing.Size(95, 20)
+        Me.Label467.AutoSize = False
+        Me.Label467.Text = "Title"
+        '
+        'TextBox305
+        '
+        Me.TextBox305.Location = New System.Drawing.Point(105, 121)
+        Me.TextBox305.Name = "TextBox305"
+        Me.TextBox305.Size = New System.Drawing.Size(200, 20)
+        '
+        'Label468
+        '
+        Me.Label468.Location = New System.Drawing.Point(317, 121)
+        Me.Label468.Name = "Label468"
+        Me.Label468.Size = New System.Drawing.Size(95, 20)
+        Me.Label468.AutoSize = False
+        Me.Label468.Text = "File"
+        '
+        'TextBox306
+        '
+        Me.TextBox306.Location = New System.Drawing.Point(414, 121)
+        Me.TextBox306.Name = "TextBox306"
+        Me.TextBox306.Size = New System.Drawing.Size(300, 20)
+        '
+        'Button324
+        '
+        Me.Button324.Location = New System.Drawing.Point(726, 121)
+        Me.Button324.Name = "Button324"
+        Me.Button324.Size = New System.Drawing.Size(90, 24)
+        Me.Button324.Text = "Browse..."
+        Me.Button324.UseVisualStyleBackColor = True
+        '
+        'Button325
+        '
+        Me.Button325.Location = New System.Drawing.Point(828, 121)
+        Me.Button325.Name = "Button325"
+        Me.Button325.Size = New System.Drawing.Size(90, 24)
+        Me.Button325.Text = "Save CSV"
+        Me.Button325.UseVisualStyleBackColor = True
+        '
+        'Button326
+        '
+        Me.Button326.Location = New System.Drawing.Point(8, 151)
+        Me.Button326.Name = "Button326"
+        Me.Button326.Size = New System.Drawing.Size(90, 24)
+        Me.Button326.Text = "Save PDF"
+        Me.Button326.UseVisualStyleBackColor = True
+        '
         'ListView1
         '
-        Me.ListView1.Location = New System.Drawing.Point(8, 91)
+        Me.ListView1.Location = New System.Drawing.Point(8, 183)
         Me.ListView1.Name = "ListView1"
         Me.ListView1.Size = New System.Drawing.Size(960, 380)
         Me.ListView1.View = System.Windows.Forms.View.Details
         Me.ListView1.FullRowSelect = True
         '
-        'Label465
+        'Label469
         '
-        Me.Label465.Location = New System.Drawing.Point(8, 8)
-        Me.Label465.Name = "Label465"
-        Me.Label465.Size = New System.Drawing.Size(95, 20)
-        Me.Label465.AutoSize = False
-        Me.Label465.Text = "Workstation"
+        Me.Label469.Location = New System.Drawing.Point(8, 8)
+        Me.Label469.Name = "Label469"
+        Me.Label469.Size = New System.Drawing.Size(95, 20)
+        Me.Label469.AutoSize = False
+        Me.Label469.Text = "CSV file"
+        '
+        'TextBox302
+        '
+        Me.TextBox302.Location = New System.Drawing.Point(105, 8)
+        Me.TextBox302.Name = "TextBox302"
+        Me.TextBox302.Size = New System.Drawing.Size(400, 20)
+        '
+        'Button316
+        '
+        Me.Button316.Location = New System.Drawing.Point(517, 8)
+        Me.Button316.Name = "Button316"
+        Me.Button316.Size = New System.Drawing.Size(90, 24)
+        Me.Button316.Text = "Browse..."
+        Me.Button316.UseVisualStyleBackColor = True
+        '
+        'Button317
+        '
+        Me.Button317.Location = New System.Drawing.Point(619, 8)
+        Me.Button317.Name = "Button317"
+        Me.Button317.Size = New System.Drawing.Size(90, 24)
+        Me.Button317.Text = "Read"
+        Me.Button317.UseVisualStyleBackColor = True
+        '
+        'Label470
+        '
+        Me.Label470.Location = New System.Drawing.Point(8, 40)
+        Me.Label470.Name = "Label470"
+        Me.Label470.Size = New System.Drawing.Size(95, 20)
+        Me.Label470.AutoSize = False
+        Me.Label470.Text = "Member fields"
+        '
+        'ListBox303
+        '
+        Me.ListBox303.Location = New System.Drawing.Point(105, 40)
+        Me.ListBox303.Name = "ListBox303"
+        Me.ListBox303.Size = New System.Drawing.Size(250, 300)
+        '
+        'Label471
+        '
+        Me.Label471.Location = New System.Drawing.Point(367, 40)
+        Me.Label471.Name = "Label471"
+        Me.Label471.Size = New System.Drawing.Size(95, 20)
+        Me.Label471.AutoSize = False
+        Me.Label471.Text = "CSV columns"
+        '
+        'ListBox304
+        '
+        Me.ListBox304.Location = New System.Drawing.Point(464, 40)
+        Me.ListBox304.Name = "ListBox304"
+        Me.ListBox304.Size = New System.Drawing.Size(250, 300)
+        '
+        'Button318
+        '
+        Me.Button318.Location = New System.Drawing.Point(726, 40)
+        Me.Button318.Name = "Button318"
+        Me.Button318.Size = New System.Drawing.Size(90, 24)
+        Me.Button318.Text = "Link"
+        Me.Button318.UseVisualStyleBackColor = True
+        '
+        'Label472
+        '
+        Me.Label472.Location = New System.Drawing.Point(8, 348)
+        Me.Label472.Name = "Label472"
+        Me.Label472.Size = New System.Drawing.Size(95, 20)
+        Me.Label472.AutoSize = False
+        Me.Label472.Text = "Link map"
+        '
+        'TextBox303
+        '
+        Me.TextBox303.Location = New System.Drawing.Point(105, 348)
+        Me.TextBox303.Name = "TextBox303"
+        Me.TextBox303.Size = New System.Drawing.Size(500, 20)
+        '
+        'Button319
+        '
+        Me.Button319.Location = New System.Drawing.Point(617, 348)
+        Me.Button319.Name = "Button319"
+        Me.Button319.Size = New System.Drawing.Size(90, 24)
+        Me.Button319.Text = "Import"
+        Me.Button319.UseVisualStyleBackColor = True
+        '
+        'Label473
+        '
+        Me.Label473.Location = New System.Drawing.Point(8, 8)
+        Me.Label473.Name = "Label473"
+        Me.Label473.Size = New System.Drawing.Size(95, 20)
+        Me.Label473.AutoSize = False
+        Me.Label473.Text = "Member fields"
+        '
+        'ListBox305
+        '
+        Me.ListBox305.Location = New System.Drawing.Point(105, 8)
+        Me.ListBox305.Name = "ListBox305"
+        Me.ListBox305.Size = New System.Drawing.Size(250, 300)
+        Me.ListBox305.SelectionMode = System.Windows.Forms.SelectionMode.MultiExtended
+        '
+        'Button320
+        '
+        Me.Button320.Location = New System.Drawing.Point(367, 8)
+        Me.Button320.Name = "Button320"
+        Me.Button320.Size = New System.Drawing.Size(90, 24)
+        Me.Button320.Text = "Add >"
+        Me.Button320.UseVisualStyleBackColor = True
+        '
+        'Label474
+        '
+        Me.Label474.Location = New System.Drawing.Point(469, 8)
+        Me.Label474.Name = "Label474"
+        Me.Label474.Size = New System.Drawing.Size(95, 20)
+        Me.Label474.AutoSize = False
+        Me.Label474.Text = "Export"
+        '
+        'ListBox306
+        '
+        Me.ListBox306.Location = New System.Drawing.Point(566, 8)
+        Me.ListBox306.Name = "ListBox306"
+        Me.ListBox306.Size = New System.Drawing.Size(250, 300)
+        '
+        'Label475
+        '
+        Me.Label475.Location = New System.Drawing.Point(8, 316)
+        Me.Label475.Name = "Label475"
+        Me.Label475.Size = New System.Drawing.Size(95, 20)
+        Me.Label475.AutoSize = False
+        Me.Label475.Text = "Folder"
+        '
+        'TextBox304
+        '
+        Me.TextBox304.Location = New System.Drawing.Point(105, 316)
+        Me.TextBox304.Name = "TextBox304"
+        Me.TextBox304.Size = New System.Drawing.Size(400, 20)
+        '
+        'Button321
+        '
+        Me.Button321.Location = New System.Drawing.Point(517, 316)
+        Me.Button321.Name = "Button321"
+        Me.Button321.Size = New System.Drawing.Size(90, 24)
+        Me.Button321.Text = "Browse..."
+        Me.Button321.UseVisualStyleBackColor = True
+        '
+        'Button322
+        '
+        Me.Button322.Location = New System.Drawing.Point(619, 316)
+        Me.Button322.Name = "Button322"
+        Me.Button322.Size = New System.Drawing.Size(90, 24)
+        Me.Button322.Text = "Export"
+        Me.Button322.UseVisualStyleBackColor = True
+        '
+        'Label476
+        '
+        Me.Label476.Location = New System.Drawing.Point(8, 8)
+        Me.Label476.Name = "Label476"
+        Me.Label476.Size = New System.Drawing.Size(95, 20)
+        Me.Label476.AutoSize = False
+        Me.Label476.Text = "Workstation"
         '
         'TextBox37
         '
@@ -1926,13 +2208,13 @@ Partial Class Main
         Me.TextBox37.Name = "TextBox37"
         Me.TextBox37.Size = New System.Drawing.Size(120, 20)
         '
-        'Label466
+        'Label477
         '
-        Me.Label466.Location = New System.Drawing.Point(237, 8)
-        Me.Label466.Name = "Label466"
-        Me.Label466.Size = New System.Drawing.Size(95, 20)
-        Me.Label466.AutoSize = False
-        Me.Label466.Text = "Password"
+        Me.Label477.Location = New System.Drawing.Point(237, 8)
+        Me.Label477.Name = "Label477"
+        Me.Label477.Size = New System.Drawing.Size(95, 20)
+        Me.Label477.AutoSize = False
+        Me.Label477.Text = "Password"
         '
         'TextBox39
         '
@@ -1968,13 +2250,13 @@ Partial Class Main
         Me.CheckBox17.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox17.Text = "Import/Export"
         '
-        'Label467
+        'Label478
         '
-        Me.Label467.Location = New System.Drawing.Point(8, 36)
-        Me.Label467.Name = "Label467"
-        Me.Label467.Size = New System.Drawing.Size(95, 20)
-        Me.Label467.AutoSize = False
-        Me.Label467.Text = "Custom 1 caption"
+        Me.Label478.Location = New System.Drawing.Point(8, 36)
+        Me.Label478.Name = "Label478"
+        Me.Label478.Size = New System.Drawing.Size(95, 20)
+        Me.Label478.AutoSize = False
+        Me.Label478.Text = "Custom 1 caption"
         '
         'TextBox73
         '
@@ -1982,13 +2264,13 @@ Partial Class Main
         Me.TextBox73.Name = "TextBox73"
         Me.TextBox73.Size = New System.Drawing.Size(120, 20)
         '
-        'Label468
+        'Label479
         '
-        Me.Label468.Location = New System.Drawing.Point(237, 36)
-        Me.Label468.Name = "Label468"
-        Me.Label468.Size = New System.Drawing.Size(95, 20)
-        Me.Label468.AutoSize = False
-        Me.Label468.Text = "Custom 2 caption"
+        Me.Label479.Location = New System.Drawing.Point(237, 36)
+        Me.Label479.Name = "Label479"
+        Me.Label479.Size = New System.Drawing.Size(95, 20)
+        Me.Label479.AutoSize = False
+        Me.Label479.Text = "Custom 2 caption"
         '
         'TextBox75
         '
@@ -1996,13 +2278,13 @@ Partial Class Main
         Me.TextBox75.Name = "TextBox75"
         Me.TextBox75.Size = New System.Drawing.Size(120, 20)
         '
-        'Label469
+        'Label480
         '
-        Me.Label469.Location = New System.Drawing.Point(8, 64)
-        Me.Label469.Name = "Label469"
-        Me.Label469.Size = New System.Drawing.Size(95, 20)
-        Me.Label469.AutoSize = False
-        Me.Label469.Text = "Box 1 caption"
+        Me.Label480.Location = New System.Drawing.Point(8, 64)
+        Me.Label480.Name = "Label480"
+        Me.Label480.Size = New System.Drawing.Size(95, 20)
+        Me.Label480.AutoSize = False
+        Me.Label480.Text = "Box 1 caption"
         '
         'TextBox87
         '
@@ -2010,13 +2292,13 @@ Partial Class Main
         Me.TextBox87.Name = "TextBox87"
         Me.TextBox87.Size = New System.Drawing.Size(120, 20)
         '
-        'Label470
+        'Label481
         '
-        Me.Label470.Location = New System.Drawing.Point(237, 64)
-        Me.Label470.Name = "Label470"
-        Me.Label470.Size = New System.Drawing.Size(95, 20)
-        Me.Label470.AutoSize = False
-        Me.Label470.Text = "Box 2 caption"
+        Me.Label481.Location = New System.Drawing.Point(237, 64)
+        Me.Label481.Name = "Label481"
+        Me.Label481.Size = New System.Drawing.Size(95, 20)
+        Me.Label481.AutoSize = False
+        Me.Label481.Text = "Box 2 caption"
         '
         'TextBox79
         '
@@ -2024,13 +2306,13 @@ Partial Class Main
         Me.TextBox79.Name = "TextBox79"
         Me.TextBox79.Size = New System.Drawing.Size(120, 20)
         '
-        'Label471
+        'Label482
         '
-        Me.Label471.Location = New System.Drawing.Point(466, 64)
-        Me.Label471.Name = "Label471"
-        Me.Label471.Size = New System.Drawing.Size(95, 20)
-        Me.Label471.AutoSize = False
-        Me.Label471.Text = "List 1 caption"
+        Me.Label482.Location = New System.Drawing.Point(466, 64)
+        Me.Label482.Name = "Label482"
+        Me.Label482.Size = New System.Drawing.Size(95, 20)
+        Me.Label482.AutoSize = False
+        Me.Label482.Text = "List 1 caption"
         '
         'TextBox78
         '
@@ -2038,13 +2320,13 @@ Partial Class Main
         Me.TextBox78.Name = "TextBox78"
         Me.TextBox78.Size = New System.Drawing.Size(120, 20)
         '
-        'Label472
+        'Label483
         '
-        Me.Label472.Location = New System.Drawing.Point(8, 92)
-        Me.Label472.Name = "Label472"
-        Me.Label472.Size = New System.Drawing.Size(95, 20)
-        Me.Label472.AutoSize = False
-        Me.Label472.Text = "List 2 caption"
+        Me.Label483.Location = New System.Drawing.Point(8, 92)
+        Me.Label483.Name = "Label483"
+        Me.Label483.Size = New System.Drawing.Size(95, 20)
+        Me.Label483.AutoSize = False
+        Me.Label483.Text = "List 2 caption"
         '
         'TextBox86
         '
@@ -2052,13 +2334,13 @@ Partial Class Main
         Me.TextBox86.Name = "TextBox86"
         Me.TextBox86.Size = New System.Drawing.Size(120, 20)
         '
-        'Label473
+        'Label484
         '
-        Me.Label473.Location = New System.Drawing.Point(237, 92)
-        Me.Label473.Name = "Label473"
-        Me.Label473.Size = New System.Drawing.Size(95, 20)
-        Me.Label473.AutoSize = False
-        Me.Label473.Text = "List 3 caption"
+        Me.Label484.Location = New System.Drawing.Point(237, 92)
+        Me.Label484.Name = "Label484"
+        Me.Label484.Size = New System.Drawing.Size(95, 20)
+        Me.Label484.AutoSize = False
+        Me.Label484.Text = "List 3 caption"
         '
         'TextBox89
         '
@@ -2066,13 +2348,13 @@ Partial Class Main
         Me.TextBox89.Name = "TextBox89"
         Me.TextBox89.Size = New System.Drawing.Size(120, 20)
         '
-        'Label474
+        'Label485
         '
-        Me.Label474.Location = New System.Drawing.Point(466, 92)
-        Me.Label474.Name = "Label474"
-        Me.Label474.Size = New System.Drawing.Size(95, 20)
-        Me.Label474.AutoSize = False
-        Me.Label474.Text = "List 4 caption"
+        Me.Label485.Location = New System.Drawing.Point(466, 92)
+        Me.Label485.Name = "Label485"
+        Me.Label485.Size = New System.Drawing.Size(95, 20)
+        Me.Label485.AutoSize = False
+        Me.Label485.Text = "List 4 caption"
         '
         'TextBox88
         '
@@ -2339,29 +2621,62 @@ Partial Class Main
     Friend WithEvents ComboBox59 As System.Windows.Forms.ComboBox
     Friend WithEvents Label464 As System.Windows.Forms.Label
     Friend WithEvents ComboBox69 As System.Windows.Forms.ComboBox
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
     Friend WithEvents Label465 As System.Windows.Forms.Label
-    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
+    Friend WithEvents DateTimePicker301 As System.Windows.Forms.DateTimePicker
     Friend WithEvents Label466 As System.Windows.Forms.Label
+    Friend WithEvents DateTimePicker302 As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Button323 As System.Windows.Forms.Button
+    Friend WithEvents Label467 As System.Windows.Forms.Label
+    Friend WithEvents TextBox305 As System.Windows.Forms.TextBox
+    Friend WithEvents Label468 As System.Windows.Forms.Label
+    Friend WithEvents TextBox306 As System.Windows.Forms.TextBox
+    Friend WithEvents Button324 As System.Windows.Forms.Button
+    Friend WithEvents Button325 As System.Windows.Forms.Button
+    Friend WithEvents Button326 As System.Windows.Forms.Button
+    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents Label469 As System.Windows.Forms.Label
+    Friend WithEvents TextBox302 As System.Windows.Forms.TextBox
+    Friend WithEvents Button316 As System.Windows.Forms.Button
+    Friend WithEvents Button317 As System.Windows.Forms.Button
+    Friend WithEvents Label470 As System.Windows.Forms.Label
+    Friend WithEvents ListBox303 As System.Windows.Forms.ListBox
+    Friend WithEvents Label471 As System.Windows.Forms.Label
+    Friend WithEvents ListBox304 As System.Windows.Forms.ListBox
+    Friend WithEvents Button318 As System.Windows.Forms.Button
+    Friend WithEvents Label472 As System.Windows.Forms.Label
+    Friend WithEvents TextBox303 As System.Windows.Forms.TextBox
+    Friend WithEvents Button319 As System.Windows.Forms.Button
+    Friend WithEvents Label473 As System.Windows.Forms.Label
+    Friend WithEvents ListBox305 As System.Windows.Forms.ListBox
+    Friend WithEvents Button320 As System.Windows.Forms.Button
+    Friend WithEvents Label474 As System.Windows.Forms.Label
+    Friend WithEvents ListBox306 As System.Windows.Forms.ListBox
+    Friend WithEvents Label475 As System.Windows.Forms.Label
+    Friend WithEvents TextBox304 As System.Windows.Forms.TextBox
+    Friend WithEvents Button321 As System.Windows.Forms.Button
+    Friend WithEvents Button322 As System.Windows.Forms.Button
+    Friend WithEvents Label476 As System.Windows.Forms.Label
+    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
+    Friend WithEvents Label477 As System.Windows.Forms.Label
     Friend WithEvents TextBox39 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox8 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox9 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox10 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox17 As System.Windows.Forms.CheckBox
-    Friend WithEvents Label467 As System.Windows.Forms.Label
+    Friend WithEvents Label478 As System.Windows.Forms.Label
     Friend WithEvents TextBox73 As System.Windows.Forms.TextBox
-    Friend WithEvents Label468 As System.Windows.Forms.Label
+    Friend WithEvents Label479 As System.Windows.Forms.Label
     Friend WithEvents TextBox75 As System.Windows.Forms.TextBox
-    Friend WithEvents Label469 As System.Windows.Forms.Label
+    Friend WithEvents Label480 As System.Windows.Forms.Label
     Friend WithEvents TextBox87 As System.Windows.Forms.TextBox
-    Friend WithEvents Label470 As System.Windows.Forms.Label
+    Friend WithEvents Label481 As System.Windows.Forms.Label
     Friend WithEvents TextBox79 As System.Windows.Forms.TextBox
-    Friend WithEvents Label471 As System.Windows.Forms.Label
+    Friend WithEvents Label482 As System.Windows.Forms.Label
     Friend WithEvents TextBox78 As System.Windows.Forms.TextBox
-    Friend WithEvents Label472 As System.Windows.Forms.Label
+    Friend WithEvents Label483 As System.Windows.Forms.Label
     Friend WithEvents TextBox86 As System.Windows.Forms.TextBox
-    Friend WithEvents Label473 As System.Windows.Forms.Label
+    Friend WithEvents Label484 As System.Windows.Forms.Label
     Friend WithEvents TextBox89 As System.Windows.Forms.TextBox
-    Friend WithEvents Label474 As System.Windows.Forms.Label
+    Friend WithEvents Label485 As System.Windows.Forms.Label
     Friend WithEvents TextBox88 As System.Windows.Forms.TextBox
 End Class

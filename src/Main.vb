@@ -361,4 +361,162 @@ Public Class Main
         End If
     End Sub
 
+    ''' <summary>
+    ''' Opening the report screen loads its captions and filter lists; the export screen lists the
+    ''' member columns.
+    ''' </summary>
+    Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        If TabControl1.SelectedTab Is TabPage2 Then RetrieveReportLabelsAndValues(Me)
+        If TabControl1.SelectedTab Is TabPage4 Then
+            ListBox305.Items.Clear()
+            PopulateExportFields(ListBox305)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The report's query: the visits of the type chosen (activity, events and departments, or
+    ''' violations) between the two dates, with their members, narrowed by every filter that is set.
+    ''' Its values go into values, as @p0, @p1, ...
+    ''' </summary>
+    Private Function ReportQuery(ByVal values As List(Of Object)) As String
+        Dim db As String = "[" & Transform(My.Settings.dsvr, "123") & "].[dbo]."
+        Dim kind As String = ComboBox24.Text.Trim
+        Dim sql As String
+        If ComboBox79.Text.Trim.Length > 0 Then
+            sql = "SELECT M.MEMBER_ID,M.LNAME,M.FNAME,V.V_TYPE,V.V_ASSIGN,V.V_EXCUSED,V.VISIT_IN,V.VISIT_NOTE FROM " & db & "[TBL_VISIT_HISTORY_V] V"
+        ElseIf kind.EndsWith("[E]") OrElse kind.EndsWith("[C]") Then
+            sql = "SELECT M.MEMBER_ID,M.LNAME,M.FNAME,V.TYPE_VAL,V.ASSIGN_VAL,V.VISIT_IN,V.VISIT_OUT,V.VISIT_NOTE FROM " & db & "[TBL_VISIT_HISTORY_E] V"
+        Else
+            sql = "SELECT M.MEMBER_ID,M.LNAME,M.FNAME,V.CUSTOM_1,V.CUSTOM_2,V.PASS,V.GUESTS,V.VISIT_IN,V.VISIT_OUT,V.VISIT_NOTE FROM " & db & "[TBL_VISIT_HISTORY_A] V"
+        End If
+        sql &= " INNER JOIN " & db & "[TBL_MEMBERS] M ON V.MEMBER_ID=M.MEMBER_ID LEFT JOIN " & db & "[TBL_MEMBERS_SM] S ON S.MEMBER_ID=M.MEMBER_ID" &
+            " WHERE CAST(V.VISIT_IN AS DATE) >= @p0 AND CAST(V.VISIT_IN AS DATE) <= @p1"
+        values.Add(DateTimePicker301.Value.Date)
+        values.Add(DateTimePicker302.Value.Date)
+        Dim filters As Object(,) = {{ComboBox76, "M.CUSTOM_1"}, {ComboBox23, "M.CUSTOM_2"}, {ComboBox22, "M.CLASS"}, {ComboBox27, "M.LIST_1"},
+            {ComboBox28, "M.LIST_2"}, {ComboBox54, "S.LIST_3"}, {ComboBox72, "S.LIST_4"}, {ComboBox79, "V.V_TYPE"}}
+        For i As Integer = 0 To filters.GetUpperBound(0)
+            Dim value As String = CType(filters(i, 0), ComboBox).Text.Trim
+            If value.Length > 0 Then
+                sql &= " AND " & CStr(filters(i, 1)) & "=@p" & values.Count
+                values.Add(value)
+            End If
+        Next
+        If ComboBox79.Text.Trim.Length = 0 AndAlso kind.Length > 0 Then
+            sql &= " AND (V.TYPE_VAL=@p" & values.Count & " OR V.TYPE_VAL=@p" & (values.Count + 1) & ")"
+            values.Add(kind)
+            values.Add(kind.Substring(0, kind.Length - 3))
+        ElseIf ComboBox79.Text.Trim.Length = 0 Then
+            If ComboBox59.Text.Trim = "None" Then
+                sql &= " AND (V.PASS IS NULL OR V.PASS='')"
+            ElseIf ComboBox59.Text.Trim.Length > 0 Then
+                sql &= " AND V.PASS LIKE @p" & values.Count
+                values.Add(ComboBox59.Text.Trim & " - %")
+            End If
+            If ComboBox69.Text.Trim.Length > 0 Then
+                sql &= " AND V.PASS LIKE @p" & values.Count
+                values.Add("% - %" & ComboBox69.Text.Trim & "%")
+            End If
+        End If
+        Return sql & " ORDER BY V.VISIT_ID"
+    End Function
+
+    Private Sub Button323_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button323.Click
+        Dim values As New List(Of Object)
+        Dim table As DataTable = PopulateReport(ReportQuery(values), Me, values.ToArray())
+        If table IsNot Nothing Then
+            For Each column As DataColumn In table.Columns
+                ListView1.Columns.Add(column.ColumnName, 110)
+            Next
+            For Each row As DataRow In table.Rows
+                ListView1.Items.Add(New ListViewItem(row.ItemArray.Select(Function(v) v.ToString).ToArray()))
+            Next
+        End If
+        ErrorStatusLabel.Text = ListView1.Items.Count & " row(s)."
+    End Sub
+
+    Private Sub Button324_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button324.Click
+        Using dialog As New SaveFileDialog()
+            If dialog.ShowDialog(Me) = DialogResult.OK Then TextBox306.Text = dialog.FileName
+        End Using
+    End Sub
+
+    Private Sub Button325_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button325.Click, Button326.Click
+        Dim done As Boolean = If(sender Is Button325, ExportToCsv(TextBox306.Text.Trim, ListView1), ExportToPdf(TextBox306.Text.Trim, ListView1, TextBox305.Text))
+        ErrorStatusLabel.Text = If(done, "The report is saved.", "The report could not be saved.")
+    End Sub
+
+    ''' <summary>
+    ''' Import: the CSV's folder becomes the working folder, where LoadData and InsertImportedData
+    ''' look for the photo files that the CSV names.
+    ''' </summary>
+    Private Sub Button316_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button316.Click
+        Using dialog As New OpenFileDialog()
+            dialog.Filter = "CSV files|*.csv|All files|*.*"
+            If dialog.ShowDialog(Me) = DialogResult.OK Then TextBox302.Text = dialog.FileName
+        End Using
+    End Sub
+
+    Private Sub Button317_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button317.Click
+        ListBox303.Items.Clear()
+        ListBox304.Items.Clear()
+        TextBox303.Text = ""
+        If Not ValidateLocation(TextBox302.Text.Trim) Then
+            ErrorStatusLabel.Text = "The CSV file was not found."
+            Exit Sub
+        End If
+        IO.Directory.SetCurrentDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(TextBox302.Text.Trim)))
+        ReadCSVFile(TextBox302.Text.Trim)
+        PopulateMemberFields(ListBox303)
+        PopulateCSVColumns(ListBox304)
+        ErrorStatusLabel.Text = num_rows & " row(s) read."
+    End Sub
+
+    Private Sub Button318_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button318.Click
+        Dim messages As String() = {"Linked.", "One of these fields is already linked.", "This pair is already linked.", "Choose a member field and a CSV column.", "The link could not be made."}
+        ErrorStatusLabel.Text = messages(Link(TextBox303, ListBox303, ListBox304))
+    End Sub
+
+    Private Sub Button319_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button319.Click
+        If Not ValidateChars(TextBox303) Then
+            ErrorStatusLabel.Text = "The link map may only hold digits, ""-"" and "","" ."
+            Exit Sub
+        End If
+        Dim problem As String = ValidateLinks(TextBox303, ListBox303, ListBox304)
+        If problem.Length > 0 Then
+            ErrorStatusLabel.Text = problem
+        ElseIf Not LoadData(TextBox303.Text, ListBox303, TextBox302) Then
+            ErrorStatusLabel.Text = "The CSV could not be loaded: every row needs its card number, first and last name."
+        Else
+            Dim counts As String() = InsertImportedData(TextBox302).Split("*"c)
+            ErrorStatusLabel.Text = "Added " & counts(0) & ", failed " & counts(1) & ", updated " & counts(2) & "."
+        End If
+    End Sub
+
+    Private Sub Button320_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button320.Click
+        For Each item As Object In ListBox305.SelectedItems
+            If Not ListBox306.Items.Contains(item) Then ListBox306.Items.Add(item)
+        Next
+    End Sub
+
+    Private Sub Button321_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button321.Click
+        Using dialog As New FolderBrowserDialog()
+            If dialog.ShowDialog(Me) = DialogResult.OK Then TextBox304.Text = dialog.SelectedPath
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Export: members.csv and the photos go to the chosen folder, which becomes the working folder
+    ''' that ExportData writes the photos to.
+    ''' </summary>
+    Private Sub Button322_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button322.Click
+        If Not ValidateLocation2(TextBox304.Text.Trim) OrElse ListBox306.Items.Count = 0 Then
+            ErrorStatusLabel.Text = "Choose the columns and an existing folder."
+            Exit Sub
+        End If
+        IO.Directory.SetCurrentDirectory(TextBox304.Text.Trim)
+        Dim file As New TextBox With {.Text = IO.Path.Combine(TextBox304.Text.Trim, "members.csv")}
+        ErrorStatusLabel.Text = ExportData(ListBox306, file) & " member(s) exported."
+    End Sub
+
 End Class
