@@ -1,11 +1,13 @@
 #!/bin/bash
 # Builds BrasaVio, starts the SQL Server stand-in (stubs/SqlServer) on port 1433 and the SMTP stand-in
-# (stubs/SmtpServer) on port 587, and then the program.
+# (stubs/SmtpServer) on port 587 and the licensing stand-in (stubs/Licensing) on port 8085, and then
+# the program, whose licence calls reach that stand-in through http_proxy.
 set -e
 cd "$(dirname "$0")"
 dotnet build src -v q -nologo >/dev/null
 dotnet build stubs/SqlServer -v q -nologo >/dev/null
 dotnet build stubs/SmtpServer -v q -nologo >/dev/null
+dotnet build stubs/Licensing -v q -nologo >/dev/null
 stubs/SmtpServer/setup.sh
 export LANG=en_US.UTF-8 MONO_IOMAP=all
 DATA=${BRASAVIO_DATA:-$HOME/.brasavio/brasavio.db}
@@ -15,6 +17,8 @@ mono stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe --data "$DATA" --login
 SERVER=$!
 mono stubs/SmtpServer/bin/Debug/net48/SmtpStandIn.exe --cert "$HOME/.brasavio/smtp/smtp.pfx" --mail "$HOME/.brasavio/mail" &
 SMTP=$!
-trap 'kill $SERVER $SMTP' EXIT
+mono stubs/Licensing/bin/Debug/net48/LicensingStandIn.exe --port 8085 &
+LICENSING=$!
+trap 'kill $SERVER $SMTP $LICENSING' EXIT
 sleep 2
-mono src/bin/Debug/net48/BrasaVio.exe
+http_proxy=http://127.0.0.1:8085 mono src/bin/Debug/net48/BrasaVio.exe

@@ -231,7 +231,6 @@ Partial Module Common
                             Dim sqldb As New SqlConnection(srtcon)
                             sqldb.Open()
                             If sqldb.State = ConnectionState.Open Then
-                                ted = ted.AddDays(-1)
                                 Dim getData As String = "Update TBL_VISIT_HISTORY_E SET VISIT_OUT = @visitout,VISIT_STATUS='" & co & "' WHERE CAST(VISIT_IN AS DATE) < @today AND (VISIT_OUT IS NULL OR VISIT_OUT='')"
                                 Dim cmd As New SqlCommand(getData, sqldb)
                                 cmd.Parameters.AddWithValue("@visitout", CStr(ted))

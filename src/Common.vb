@@ -157,7 +157,7 @@ Partial Module Common
             Using wb As New WebClient()
                 Dim json As String = wb.DownloadString("http://licensing.example/api/PT/Ping")
                 Dim response = JsonConvert.DeserializeObject(Of Object)(json)
-                Dim apiResponse As String = vbCrLf + response("result")
+                Dim apiResponse As String = vbCrLf & response("result")
                 If apiResponse.Trim = "true" Then
                     Return True
                 Else
@@ -177,7 +177,7 @@ Partial Module Common
             Using wb As New WebClient()
                 Dim json As String = wb.DownloadString("http://licensing.example/api/PT/ExpDate?actkey=" & actkey & "&devid=" & macstr)
                 Dim response = JsonConvert.DeserializeObject(Of Object)(json)
-                Dim apiResponse As String = vbCrLf + response("result")
+                Dim apiResponse As String = vbCrLf & response("result")
                 rstring = apiResponse
                 Return rstring
             End Using

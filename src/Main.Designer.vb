@@ -282,29 +282,58 @@ Partial Class Main
         Me.Button321 = New System.Windows.Forms.Button()
         Me.Button322 = New System.Windows.Forms.Button()
         Me.Label476 = New System.Windows.Forms.Label()
-        Me.TextBox37 = New System.Windows.Forms.TextBox()
+        Me.ComboBox301 = New System.Windows.Forms.ComboBox()
         Me.Label477 = New System.Windows.Forms.Label()
+        Me.TextBox37 = New System.Windows.Forms.TextBox()
+        Me.Label478 = New System.Windows.Forms.Label()
         Me.TextBox39 = New System.Windows.Forms.TextBox()
         Me.CheckBox8 = New System.Windows.Forms.CheckBox()
         Me.CheckBox9 = New System.Windows.Forms.CheckBox()
         Me.CheckBox10 = New System.Windows.Forms.CheckBox()
         Me.CheckBox17 = New System.Windows.Forms.CheckBox()
-        Me.Label478 = New System.Windows.Forms.Label()
-        Me.TextBox73 = New System.Windows.Forms.TextBox()
+        Me.Button327 = New System.Windows.Forms.Button()
         Me.Label479 = New System.Windows.Forms.Label()
-        Me.TextBox75 = New System.Windows.Forms.TextBox()
+        Me.TextBox73 = New System.Windows.Forms.TextBox()
         Me.Label480 = New System.Windows.Forms.Label()
-        Me.TextBox87 = New System.Windows.Forms.TextBox()
+        Me.TextBox75 = New System.Windows.Forms.TextBox()
         Me.Label481 = New System.Windows.Forms.Label()
-        Me.TextBox79 = New System.Windows.Forms.TextBox()
+        Me.TextBox87 = New System.Windows.Forms.TextBox()
         Me.Label482 = New System.Windows.Forms.Label()
-        Me.TextBox78 = New System.Windows.Forms.TextBox()
+        Me.TextBox79 = New System.Windows.Forms.TextBox()
         Me.Label483 = New System.Windows.Forms.Label()
-        Me.TextBox86 = New System.Windows.Forms.TextBox()
+        Me.TextBox78 = New System.Windows.Forms.TextBox()
         Me.Label484 = New System.Windows.Forms.Label()
-        Me.TextBox89 = New System.Windows.Forms.TextBox()
+        Me.TextBox86 = New System.Windows.Forms.TextBox()
         Me.Label485 = New System.Windows.Forms.Label()
+        Me.TextBox89 = New System.Windows.Forms.TextBox()
+        Me.Label486 = New System.Windows.Forms.Label()
         Me.TextBox88 = New System.Windows.Forms.TextBox()
+        Me.Button329 = New System.Windows.Forms.Button()
+        Me.Label487 = New System.Windows.Forms.Label()
+        Me.ComboBox302 = New System.Windows.Forms.ComboBox()
+        Me.ListBox307 = New System.Windows.Forms.ListBox()
+        Me.Label488 = New System.Windows.Forms.Label()
+        Me.TextBox307 = New System.Windows.Forms.TextBox()
+        Me.Button330 = New System.Windows.Forms.Button()
+        Me.Button331 = New System.Windows.Forms.Button()
+        Me.Button332 = New System.Windows.Forms.Button()
+        Me.Button333 = New System.Windows.Forms.Button()
+        Me.Button334 = New System.Windows.Forms.Button()
+        Me.Label489 = New System.Windows.Forms.Label()
+        Me.TextBox308 = New System.Windows.Forms.TextBox()
+        Me.Label490 = New System.Windows.Forms.Label()
+        Me.TextBox309 = New System.Windows.Forms.TextBox()
+        Me.CheckBox301 = New System.Windows.Forms.CheckBox()
+        Me.Label491 = New System.Windows.Forms.Label()
+        Me.TextBox310 = New System.Windows.Forms.TextBox()
+        Me.Label492 = New System.Windows.Forms.Label()
+        Me.TextBox311 = New System.Windows.Forms.TextBox()
+        Me.Button335 = New System.Windows.Forms.Button()
+        Me.Button336 = New System.Windows.Forms.Button()
+        Me.Label493 = New System.Windows.Forms.Label()
+        Me.TextBox312 = New System.Windows.Forms.TextBox()
+        Me.Button337 = New System.Windows.Forms.Button()
+        Me.Label304 = New System.Windows.Forms.Label()
         Me.StatusStrip1.SuspendLayout()
         Me.TabControl1.SuspendLayout()
         Me.TabPage1.SuspendLayout()
@@ -378,7 +407,7 @@ Partial Class Main
         '
         'TabPage5
         '
-        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label476, Me.TextBox37, Me.Label477, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Label478, Me.TextBox73, Me.Label479, Me.TextBox75, Me.Label480, Me.TextBox87, Me.Label481, Me.TextBox79, Me.Label482, Me.TextBox78, Me.Label483, Me.TextBox86, Me.Label484, Me.TextBox89, Me.Label485, Me.TextBox88})
+        Me.TabPage5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label476, Me.ComboBox301, Me.Label477, Me.TextBox37, Me.Label478, Me.TextBox39, Me.CheckBox8, Me.CheckBox9, Me.CheckBox10, Me.CheckBox17, Me.Button327, Me.Label479, Me.TextBox73, Me.Label480, Me.TextBox75, Me.Label481, Me.TextBox87, Me.Label482, Me.TextBox79, Me.Label483, Me.TextBox78, Me.Label484, Me.TextBox86, Me.Label485, Me.TextBox89, Me.Label486, Me.TextBox88, Me.Button329, Me.Label487, Me.ComboBox302, Me.ListBox307, Me.Label488, Me.TextBox307, Me.Button330, Me.Button331, Me.Button332, Me.Button333, Me.Button334, Me.Label489, Me.TextBox308, Me.Label490, Me.TextBox309, Me.CheckBox301, Me.Label491, Me.TextBox310, Me.Label492, Me.TextBox311, Me.Button335, Me.Button336, Me.Label493, Me.TextBox312, Me.Button337, Me.Label304})
         Me.TabPage5.Name = "TabPage5"
         Me.TabPage5.Text = "Administration"
         Me.TabPage5.AutoScroll = True
@@ -2200,13 +2229,13 @@ Partial Class Main
         Me.Label476.Name = "Label476"
         Me.Label476.Size = New System.Drawing.Size(95, 20)
         Me.Label476.AutoSize = False
-        Me.Label476.Text = "Workstation"
+        Me.Label476.Text = "Choose"
         '
-        'TextBox37
+        'ComboBox301
         '
-        Me.TextBox37.Location = New System.Drawing.Point(105, 8)
-        Me.TextBox37.Name = "TextBox37"
-        Me.TextBox37.Size = New System.Drawing.Size(120, 20)
+        Me.ComboBox301.Location = New System.Drawing.Point(105, 8)
+        Me.ComboBox301.Name = "ComboBox301"
+        Me.ComboBox301.Size = New System.Drawing.Size(120, 21)
         '
         'Label477
         '
@@ -2214,153 +2243,365 @@ Partial Class Main
         Me.Label477.Name = "Label477"
         Me.Label477.Size = New System.Drawing.Size(95, 20)
         Me.Label477.AutoSize = False
-        Me.Label477.Text = "Password"
+        Me.Label477.Text = "Workstation"
+        '
+        'TextBox37
+        '
+        Me.TextBox37.Location = New System.Drawing.Point(334, 8)
+        Me.TextBox37.Name = "TextBox37"
+        Me.TextBox37.Size = New System.Drawing.Size(120, 20)
+        '
+        'Label478
+        '
+        Me.Label478.Location = New System.Drawing.Point(466, 8)
+        Me.Label478.Name = "Label478"
+        Me.Label478.Size = New System.Drawing.Size(95, 20)
+        Me.Label478.AutoSize = False
+        Me.Label478.Text = "Password"
         '
         'TextBox39
         '
-        Me.TextBox39.Location = New System.Drawing.Point(334, 8)
+        Me.TextBox39.Location = New System.Drawing.Point(563, 8)
         Me.TextBox39.Name = "TextBox39"
         Me.TextBox39.Size = New System.Drawing.Size(120, 20)
         '
         'CheckBox8
         '
-        Me.CheckBox8.Location = New System.Drawing.Point(466, 8)
+        Me.CheckBox8.Location = New System.Drawing.Point(695, 8)
         Me.CheckBox8.Name = "CheckBox8"
         Me.CheckBox8.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox8.Text = "All"
         '
         'CheckBox9
         '
-        Me.CheckBox9.Location = New System.Drawing.Point(588, 8)
+        Me.CheckBox9.Location = New System.Drawing.Point(817, 8)
         Me.CheckBox9.Name = "CheckBox9"
         Me.CheckBox9.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox9.Text = "Administration"
         '
         'CheckBox10
         '
-        Me.CheckBox10.Location = New System.Drawing.Point(710, 8)
+        Me.CheckBox10.Location = New System.Drawing.Point(8, 35)
         Me.CheckBox10.Name = "CheckBox10"
         Me.CheckBox10.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox10.Text = "Reports"
         '
         'CheckBox17
         '
-        Me.CheckBox17.Location = New System.Drawing.Point(832, 8)
+        Me.CheckBox17.Location = New System.Drawing.Point(130, 35)
         Me.CheckBox17.Name = "CheckBox17"
         Me.CheckBox17.Size = New System.Drawing.Size(110, 20)
         Me.CheckBox17.Text = "Import/Export"
         '
-        'Label478
+        'Button327
         '
-        Me.Label478.Location = New System.Drawing.Point(8, 36)
-        Me.Label478.Name = "Label478"
-        Me.Label478.Size = New System.Drawing.Size(95, 20)
-        Me.Label478.AutoSize = False
-        Me.Label478.Text = "Custom 1 caption"
-        '
-        'TextBox73
-        '
-        Me.TextBox73.Location = New System.Drawing.Point(105, 36)
-        Me.TextBox73.Name = "TextBox73"
-        Me.TextBox73.Size = New System.Drawing.Size(120, 20)
+        Me.Button327.Location = New System.Drawing.Point(252, 35)
+        Me.Button327.Name = "Button327"
+        Me.Button327.Size = New System.Drawing.Size(120, 24)
+        Me.Button327.Text = "Save workstation"
+        Me.Button327.UseVisualStyleBackColor = True
         '
         'Label479
         '
-        Me.Label479.Location = New System.Drawing.Point(237, 36)
+        Me.Label479.Location = New System.Drawing.Point(8, 67)
         Me.Label479.Name = "Label479"
         Me.Label479.Size = New System.Drawing.Size(95, 20)
         Me.Label479.AutoSize = False
-        Me.Label479.Text = "Custom 2 caption"
+        Me.Label479.Text = "Custom 1 caption"
         '
-        'TextBox75
+        'TextBox73
         '
-        Me.TextBox75.Location = New System.Drawing.Point(334, 36)
-        Me.TextBox75.Name = "TextBox75"
-        Me.TextBox75.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox73.Location = New System.Drawing.Point(105, 67)
+        Me.TextBox73.Name = "TextBox73"
+        Me.TextBox73.Size = New System.Drawing.Size(120, 20)
         '
         'Label480
         '
-        Me.Label480.Location = New System.Drawing.Point(8, 64)
+        Me.Label480.Location = New System.Drawing.Point(237, 67)
         Me.Label480.Name = "Label480"
         Me.Label480.Size = New System.Drawing.Size(95, 20)
         Me.Label480.AutoSize = False
-        Me.Label480.Text = "Box 1 caption"
+        Me.Label480.Text = "Custom 2 caption"
         '
-        'TextBox87
+        'TextBox75
         '
-        Me.TextBox87.Location = New System.Drawing.Point(105, 64)
-        Me.TextBox87.Name = "TextBox87"
-        Me.TextBox87.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox75.Location = New System.Drawing.Point(334, 67)
+        Me.TextBox75.Name = "TextBox75"
+        Me.TextBox75.Size = New System.Drawing.Size(120, 20)
         '
         'Label481
         '
-        Me.Label481.Location = New System.Drawing.Point(237, 64)
+        Me.Label481.Location = New System.Drawing.Point(8, 95)
         Me.Label481.Name = "Label481"
         Me.Label481.Size = New System.Drawing.Size(95, 20)
         Me.Label481.AutoSize = False
-        Me.Label481.Text = "Box 2 caption"
+        Me.Label481.Text = "Box 1 caption"
         '
-        'TextBox79
+        'TextBox87
         '
-        Me.TextBox79.Location = New System.Drawing.Point(334, 64)
-        Me.TextBox79.Name = "TextBox79"
-        Me.TextBox79.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox87.Location = New System.Drawing.Point(105, 95)
+        Me.TextBox87.Name = "TextBox87"
+        Me.TextBox87.Size = New System.Drawing.Size(120, 20)
         '
         'Label482
         '
-        Me.Label482.Location = New System.Drawing.Point(466, 64)
+        Me.Label482.Location = New System.Drawing.Point(237, 95)
         Me.Label482.Name = "Label482"
         Me.Label482.Size = New System.Drawing.Size(95, 20)
         Me.Label482.AutoSize = False
-        Me.Label482.Text = "List 1 caption"
+        Me.Label482.Text = "Box 2 caption"
         '
-        'TextBox78
+        'TextBox79
         '
-        Me.TextBox78.Location = New System.Drawing.Point(563, 64)
-        Me.TextBox78.Name = "TextBox78"
-        Me.TextBox78.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox79.Location = New System.Drawing.Point(334, 95)
+        Me.TextBox79.Name = "TextBox79"
+        Me.TextBox79.Size = New System.Drawing.Size(120, 20)
         '
         'Label483
         '
-        Me.Label483.Location = New System.Drawing.Point(8, 92)
+        Me.Label483.Location = New System.Drawing.Point(466, 95)
         Me.Label483.Name = "Label483"
         Me.Label483.Size = New System.Drawing.Size(95, 20)
         Me.Label483.AutoSize = False
-        Me.Label483.Text = "List 2 caption"
+        Me.Label483.Text = "List 1 caption"
         '
-        'TextBox86
+        'TextBox78
         '
-        Me.TextBox86.Location = New System.Drawing.Point(105, 92)
-        Me.TextBox86.Name = "TextBox86"
-        Me.TextBox86.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox78.Location = New System.Drawing.Point(563, 95)
+        Me.TextBox78.Name = "TextBox78"
+        Me.TextBox78.Size = New System.Drawing.Size(120, 20)
         '
         'Label484
         '
-        Me.Label484.Location = New System.Drawing.Point(237, 92)
+        Me.Label484.Location = New System.Drawing.Point(8, 123)
         Me.Label484.Name = "Label484"
         Me.Label484.Size = New System.Drawing.Size(95, 20)
         Me.Label484.AutoSize = False
-        Me.Label484.Text = "List 3 caption"
+        Me.Label484.Text = "List 2 caption"
         '
-        'TextBox89
+        'TextBox86
         '
-        Me.TextBox89.Location = New System.Drawing.Point(334, 92)
-        Me.TextBox89.Name = "TextBox89"
-        Me.TextBox89.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox86.Location = New System.Drawing.Point(105, 123)
+        Me.TextBox86.Name = "TextBox86"
+        Me.TextBox86.Size = New System.Drawing.Size(120, 20)
         '
         'Label485
         '
-        Me.Label485.Location = New System.Drawing.Point(466, 92)
+        Me.Label485.Location = New System.Drawing.Point(237, 123)
         Me.Label485.Name = "Label485"
         Me.Label485.Size = New System.Drawing.Size(95, 20)
         Me.Label485.AutoSize = False
-        Me.Label485.Text = "List 4 caption"
+        Me.Label485.Text = "List 3 caption"
+        '
+        'TextBox89
+        '
+        Me.TextBox89.Location = New System.Drawing.Point(334, 123)
+        Me.TextBox89.Name = "TextBox89"
+        Me.TextBox89.Size = New System.Drawing.Size(120, 20)
+        '
+        'Label486
+        '
+        Me.Label486.Location = New System.Drawing.Point(466, 123)
+        Me.Label486.Name = "Label486"
+        Me.Label486.Size = New System.Drawing.Size(95, 20)
+        Me.Label486.AutoSize = False
+        Me.Label486.Text = "List 4 caption"
         '
         'TextBox88
         '
-        Me.TextBox88.Location = New System.Drawing.Point(563, 92)
+        Me.TextBox88.Location = New System.Drawing.Point(563, 123)
         Me.TextBox88.Name = "TextBox88"
         Me.TextBox88.Size = New System.Drawing.Size(120, 20)
+        '
+        'Button329
+        '
+        Me.Button329.Location = New System.Drawing.Point(695, 123)
+        Me.Button329.Name = "Button329"
+        Me.Button329.Size = New System.Drawing.Size(110, 24)
+        Me.Button329.Text = "Save captions"
+        Me.Button329.UseVisualStyleBackColor = True
+        '
+        'Label487
+        '
+        Me.Label487.Location = New System.Drawing.Point(8, 155)
+        Me.Label487.Name = "Label487"
+        Me.Label487.Size = New System.Drawing.Size(95, 20)
+        Me.Label487.AutoSize = False
+        Me.Label487.Text = "List"
+        '
+        'ComboBox302
+        '
+        Me.ComboBox302.Location = New System.Drawing.Point(105, 155)
+        Me.ComboBox302.Name = "ComboBox302"
+        Me.ComboBox302.Size = New System.Drawing.Size(150, 21)
+        '
+        'ListBox307
+        '
+        Me.ListBox307.Location = New System.Drawing.Point(267, 155)
+        Me.ListBox307.Name = "ListBox307"
+        Me.ListBox307.Size = New System.Drawing.Size(200, 80)
+        '
+        'Label488
+        '
+        Me.Label488.Location = New System.Drawing.Point(479, 155)
+        Me.Label488.Name = "Label488"
+        Me.Label488.Size = New System.Drawing.Size(95, 20)
+        Me.Label488.AutoSize = False
+        Me.Label488.Text = "New value"
+        '
+        'TextBox307
+        '
+        Me.TextBox307.Location = New System.Drawing.Point(576, 155)
+        Me.TextBox307.Name = "TextBox307"
+        Me.TextBox307.Size = New System.Drawing.Size(120, 20)
+        '
+        'Button330
+        '
+        Me.Button330.Location = New System.Drawing.Point(708, 155)
+        Me.Button330.Name = "Button330"
+        Me.Button330.Size = New System.Drawing.Size(90, 24)
+        Me.Button330.Text = "Add value"
+        Me.Button330.UseVisualStyleBackColor = True
+        '
+        'Button331
+        '
+        Me.Button331.Location = New System.Drawing.Point(8, 243)
+        Me.Button331.Name = "Button331"
+        Me.Button331.Size = New System.Drawing.Size(120, 24)
+        Me.Button331.Text = "Close old visits"
+        Me.Button331.UseVisualStyleBackColor = True
+        '
+        'Button332
+        '
+        Me.Button332.Location = New System.Drawing.Point(140, 243)
+        Me.Button332.Name = "Button332"
+        Me.Button332.Size = New System.Drawing.Size(120, 24)
+        Me.Button332.Text = "Correct status"
+        Me.Button332.UseVisualStyleBackColor = True
+        '
+        'Button333
+        '
+        Me.Button333.Location = New System.Drawing.Point(272, 243)
+        Me.Button333.Name = "Button333"
+        Me.Button333.Size = New System.Drawing.Size(120, 24)
+        Me.Button333.Text = "Delete violations"
+        Me.Button333.UseVisualStyleBackColor = True
+        '
+        'Button334
+        '
+        Me.Button334.Location = New System.Drawing.Point(404, 243)
+        Me.Button334.Name = "Button334"
+        Me.Button334.Size = New System.Drawing.Size(120, 24)
+        Me.Button334.Text = "Reset passes"
+        Me.Button334.UseVisualStyleBackColor = True
+        '
+        'Label489
+        '
+        Me.Label489.Location = New System.Drawing.Point(8, 275)
+        Me.Label489.Name = "Label489"
+        Me.Label489.Size = New System.Drawing.Size(95, 20)
+        Me.Label489.AutoSize = False
+        Me.Label489.Text = "SQL Server"
+        '
+        'TextBox308
+        '
+        Me.TextBox308.Location = New System.Drawing.Point(105, 275)
+        Me.TextBox308.Name = "TextBox308"
+        Me.TextBox308.Size = New System.Drawing.Size(120, 20)
+        '
+        'Label490
+        '
+        Me.Label490.Location = New System.Drawing.Point(237, 275)
+        Me.Label490.Name = "Label490"
+        Me.Label490.Size = New System.Drawing.Size(95, 20)
+        Me.Label490.AutoSize = False
+        Me.Label490.Text = "Database"
+        '
+        'TextBox309
+        '
+        Me.TextBox309.Location = New System.Drawing.Point(334, 275)
+        Me.TextBox309.Name = "TextBox309"
+        Me.TextBox309.Size = New System.Drawing.Size(120, 20)
+        '
+        'CheckBox301
+        '
+        Me.CheckBox301.Location = New System.Drawing.Point(466, 275)
+        Me.CheckBox301.Name = "CheckBox301"
+        Me.CheckBox301.Size = New System.Drawing.Size(110, 20)
+        Me.CheckBox301.Text = "Windows login"
+        '
+        'Label491
+        '
+        Me.Label491.Location = New System.Drawing.Point(588, 275)
+        Me.Label491.Name = "Label491"
+        Me.Label491.Size = New System.Drawing.Size(95, 20)
+        Me.Label491.AutoSize = False
+        Me.Label491.Text = "User"
+        '
+        'TextBox310
+        '
+        Me.TextBox310.Location = New System.Drawing.Point(685, 275)
+        Me.TextBox310.Name = "TextBox310"
+        Me.TextBox310.Size = New System.Drawing.Size(120, 20)
+        '
+        'Label492
+        '
+        Me.Label492.Location = New System.Drawing.Point(817, 275)
+        Me.Label492.Name = "Label492"
+        Me.Label492.Size = New System.Drawing.Size(95, 20)
+        Me.Label492.AutoSize = False
+        Me.Label492.Text = "Password"
+        '
+        'TextBox311
+        '
+        Me.TextBox311.Location = New System.Drawing.Point(8, 301)
+        Me.TextBox311.Name = "TextBox311"
+        Me.TextBox311.Size = New System.Drawing.Size(120, 20)
+        '
+        'Button335
+        '
+        Me.Button335.Location = New System.Drawing.Point(140, 301)
+        Me.Button335.Name = "Button335"
+        Me.Button335.Size = New System.Drawing.Size(90, 24)
+        Me.Button335.Text = "Test"
+        Me.Button335.UseVisualStyleBackColor = True
+        '
+        'Button336
+        '
+        Me.Button336.Location = New System.Drawing.Point(242, 301)
+        Me.Button336.Name = "Button336"
+        Me.Button336.Size = New System.Drawing.Size(110, 24)
+        Me.Button336.Text = "Save settings"
+        Me.Button336.UseVisualStyleBackColor = True
+        '
+        'Label493
+        '
+        Me.Label493.Location = New System.Drawing.Point(8, 333)
+        Me.Label493.Name = "Label493"
+        Me.Label493.Size = New System.Drawing.Size(95, 20)
+        Me.Label493.AutoSize = False
+        Me.Label493.Text = "Activation key"
+        '
+        'TextBox312
+        '
+        Me.TextBox312.Location = New System.Drawing.Point(105, 333)
+        Me.TextBox312.Name = "TextBox312"
+        Me.TextBox312.Size = New System.Drawing.Size(200, 20)
+        '
+        'Button337
+        '
+        Me.Button337.Location = New System.Drawing.Point(317, 333)
+        Me.Button337.Name = "Button337"
+        Me.Button337.Size = New System.Drawing.Size(110, 24)
+        Me.Button337.Text = "Check licence"
+        Me.Button337.UseVisualStyleBackColor = True
+        '
+        'Label304
+        '
+        Me.Label304.Location = New System.Drawing.Point(439, 333)
+        Me.Label304.Name = "Label304"
+        Me.Label304.Size = New System.Drawing.Size(120, 20)
+        Me.Label304.AutoSize = True
         '
         'Main
         '
@@ -2656,27 +2897,56 @@ Partial Class Main
     Friend WithEvents Button321 As System.Windows.Forms.Button
     Friend WithEvents Button322 As System.Windows.Forms.Button
     Friend WithEvents Label476 As System.Windows.Forms.Label
-    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBox301 As System.Windows.Forms.ComboBox
     Friend WithEvents Label477 As System.Windows.Forms.Label
+    Friend WithEvents TextBox37 As System.Windows.Forms.TextBox
+    Friend WithEvents Label478 As System.Windows.Forms.Label
     Friend WithEvents TextBox39 As System.Windows.Forms.TextBox
     Friend WithEvents CheckBox8 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox9 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox10 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox17 As System.Windows.Forms.CheckBox
-    Friend WithEvents Label478 As System.Windows.Forms.Label
-    Friend WithEvents TextBox73 As System.Windows.Forms.TextBox
+    Friend WithEvents Button327 As System.Windows.Forms.Button
     Friend WithEvents Label479 As System.Windows.Forms.Label
-    Friend WithEvents TextBox75 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox73 As System.Windows.Forms.TextBox
     Friend WithEvents Label480 As System.Windows.Forms.Label
-    Friend WithEvents TextBox87 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox75 As System.Windows.Forms.TextBox
     Friend WithEvents Label481 As System.Windows.Forms.Label
-    Friend WithEvents TextBox79 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox87 As System.Windows.Forms.TextBox
     Friend WithEvents Label482 As System.Windows.Forms.Label
-    Friend WithEvents TextBox78 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox79 As System.Windows.Forms.TextBox
     Friend WithEvents Label483 As System.Windows.Forms.Label
-    Friend WithEvents TextBox86 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox78 As System.Windows.Forms.TextBox
     Friend WithEvents Label484 As System.Windows.Forms.Label
-    Friend WithEvents TextBox89 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox86 As System.Windows.Forms.TextBox
     Friend WithEvents Label485 As System.Windows.Forms.Label
+    Friend WithEvents TextBox89 As System.Windows.Forms.TextBox
+    Friend WithEvents Label486 As System.Windows.Forms.Label
     Friend WithEvents TextBox88 As System.Windows.Forms.TextBox
+    Friend WithEvents Button329 As System.Windows.Forms.Button
+    Friend WithEvents Label487 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox302 As System.Windows.Forms.ComboBox
+    Friend WithEvents ListBox307 As System.Windows.Forms.ListBox
+    Friend WithEvents Label488 As System.Windows.Forms.Label
+    Friend WithEvents TextBox307 As System.Windows.Forms.TextBox
+    Friend WithEvents Button330 As System.Windows.Forms.Button
+    Friend WithEvents Button331 As System.Windows.Forms.Button
+    Friend WithEvents Button332 As System.Windows.Forms.Button
+    Friend WithEvents Button333 As System.Windows.Forms.Button
+    Friend WithEvents Button334 As System.Windows.Forms.Button
+    Friend WithEvents Label489 As System.Windows.Forms.Label
+    Friend WithEvents TextBox308 As System.Windows.Forms.TextBox
+    Friend WithEvents Label490 As System.Windows.Forms.Label
+    Friend WithEvents TextBox309 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox301 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label491 As System.Windows.Forms.Label
+    Friend WithEvents TextBox310 As System.Windows.Forms.TextBox
+    Friend WithEvents Label492 As System.Windows.Forms.Label
+    Friend WithEvents TextBox311 As System.Windows.Forms.TextBox
+    Friend WithEvents Button335 As System.Windows.Forms.Button
+    Friend WithEvents Button336 As System.Windows.Forms.Button
+    Friend WithEvents Label493 As System.Windows.Forms.Label
+    Friend WithEvents TextBox312 As System.Windows.Forms.TextBox
+    Friend WithEvents Button337 As System.Windows.Forms.Button
+    Friend WithEvents Label304 As System.Windows.Forms.Label
 End Class

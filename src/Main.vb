@@ -24,14 +24,7 @@ Public Class Main
     ''' </summary>
     Public Sub StartLoad()
         If Not CheckDB("TBL_ASSIGN_PG", "LOGIN") Then UpdateDB()
-        RetrieveLabelsAndValues(Me)
-        RetrieveCustomLabelsAndValues(Me)
-        RetrieveCustomNamesAndValuesA(Me)
-        RetrieveCustomNamesAndValuesV(Me)
-        RetrieveCustomNamesAndValues(Me)
-        GetDefaultE(Me)
-        ComboBox49.Items.Clear()
-        ComboBox49.Items.AddRange(ComboBox32.Items.Cast(Of Object).ToArray())
+        LoadCaptionsAndLists()
         ClearTrack()
         AdjustTabDisplay(Me)
         If Not (dall Or dreports) Then TabControl1.TabPages.Remove(TabPage2)
@@ -40,6 +33,20 @@ Public Class Main
             TabControl1.TabPages.Remove(TabPage4)
         End If
         If Not (dall Or dadmin) Then TabControl1.TabPages.Remove(TabPage5)
+    End Sub
+
+    ''' <summary>
+    ''' Loads the member screen's captions and drop-down lists from the database.
+    ''' </summary>
+    Private Sub LoadCaptionsAndLists()
+        RetrieveLabelsAndValues(Me)
+        RetrieveCustomLabelsAndValues(Me)
+        RetrieveCustomNamesAndValuesA(Me)
+        RetrieveCustomNamesAndValuesV(Me)
+        RetrieveCustomNamesAndValues(Me)
+        GetDefaultE(Me)
+        ComboBox49.Items.Clear()
+        ComboBox49.Items.AddRange(ComboBox32.Items.Cast(Of Object).ToArray())
     End Sub
 
     ''' <summary>
@@ -367,6 +374,7 @@ Public Class Main
     ''' </summary>
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TabControl1.SelectedIndexChanged
         If TabControl1.SelectedTab Is TabPage2 Then RetrieveReportLabelsAndValues(Me)
+        If TabControl1.SelectedTab Is TabPage5 Then LoadAdministration()
         If TabControl1.SelectedTab Is TabPage4 Then
             ListBox305.Items.Clear()
             PopulateExportFields(ListBox305)
@@ -517,6 +525,150 @@ Public Class Main
         IO.Directory.SetCurrentDirectory(TextBox304.Text.Trim)
         Dim file As New TextBox With {.Text = IO.Path.Combine(TextBox304.Text.Trim, "members.csv")}
         ErrorStatusLabel.Text = ExportData(ListBox306, file) & " member(s) exported."
+    End Sub
+
+    ''' <summary>
+    ''' The list editor's tables: caption, table and column.
+    ''' </summary>
+    Private ReadOnly ListTables As String(,) = {{"Custom 1", "TBL_CUSTOM_1", "CUSTOM_VAL"}, {"Custom 2", "TBL_CUSTOM_2", "CUSTOM_VAL"},
+        {"Classification", "TBL_CLASSIFICATION", "CLASS_VAL"}, {"List 1", "TBL_LIST_1", "LIST_VAL"}, {"List 2", "TBL_LIST_2", "LIST_VAL"},
+        {"List 3", "TBL_LIST_3", "LIST_VAL"}, {"List 4", "TBL_LIST_4", "LIST_VAL"}, {"Pass types", "TBL_PASS_T", "PT_VAL"},
+        {"Pass origins", "TBL_PASS_O", "PO_VAL"}, {"Violation types", "TBL_VIOLATION_TYPE", "VIOLATION_TYPE"},
+        {"Event types", "TBL_EVENT_TYPE", "EVENT_TYPE"}, {"Departments", "TBL_DEPARTMENT", "DEPT_VAL"}}
+
+    ''' <summary>
+    ''' Opening the administration screen loads the workstations, the captions, the list tables and
+    ''' the database settings.
+    ''' </summary>
+    Private Sub LoadAdministration()
+        ComboBox301.Items.Clear()
+        Dim table As DataTable = QueryWorkstaion()
+        If table IsNot Nothing Then
+            For Each row As DataRow In table.Rows
+                ComboBox301.Items.Add(row("WNAME").ToString.Trim)
+            Next
+        End If
+        RetrieveMiscLabel("TBL_LABEL_TEXT", "CUSTOM_1,CUSTOM_2", Me)
+        RetrieveMiscLabel("TBL_LABEL_TEXT", "BOX_1,LIST_1,LIST_2", Me)
+        RetrieveMiscLabel("TBL_LABEL_TEXT_SM", "", Me)
+        ComboBox302.Items.Clear()
+        For i As Integer = 0 To ListTables.GetUpperBound(0)
+            ComboBox302.Items.Add(ListTables(i, 0))
+        Next
+        TextBox308.Text = Transform(My.Settings.dpkey, "123")
+        TextBox309.Text = Transform(My.Settings.dsvr, "123")
+        CheckBox301.Checked = Transform(My.Settings.daun, "123") = "yes"
+        TextBox310.Text = Transform(My.Settings.dun, "123")
+        TextBox311.Text = Transform(My.Settings.dpwd, "123")
+    End Sub
+
+    Private Sub ComboBox301_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox301.SelectedIndexChanged
+        For Each row As DataRow In QueryWorkstaion().Rows
+            If row("WNAME").ToString.Trim = ComboBox301.Text Then
+                TextBox37.Text = row("WNAME").ToString.Trim
+                TextBox39.Text = row("WPASS").ToString
+                CheckBox8.Checked = Convert.ToBoolean(row("DALL"))
+                CheckBox9.Checked = Convert.ToBoolean(row("DADMIN"))
+                CheckBox10.Checked = Convert.ToBoolean(row("DREPORTS"))
+                CheckBox17.Checked = Convert.ToBoolean(row("DIMPEXP"))
+            End If
+        Next
+    End Sub
+
+    Private Sub Button327_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button327.Click
+        ErrorStatusLabel.Text = If(UpdateWrkStn("TBL_WORKSTATION", Me), "The workstation is saved.", "The workstation could not be saved.")
+    End Sub
+
+    ''' <summary>
+    ''' Saves each caption into row 1 of its table (TBL_LABEL_TEXT, or TBL_LABEL_TEXT_SM for lists 3
+    ''' and 4), adding the row when the table has none yet, and shows them on the member screen.
+    ''' </summary>
+    Private Sub Button329_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button329.Click
+        Dim captions As Object(,) = {{TextBox73, "TBL_LABEL_TEXT", "CUSTOM_1"}, {TextBox75, "TBL_LABEL_TEXT", "CUSTOM_2"},
+            {TextBox87, "TBL_LABEL_TEXT", "BOX_1"}, {TextBox79, "TBL_LABEL_TEXT", "LIST_1"}, {TextBox78, "TBL_LABEL_TEXT", "LIST_2"},
+            {TextBox86, "TBL_LABEL_TEXT", "BOX_2"}, {TextBox89, "TBL_LABEL_TEXT_SM", "LIST_3"}, {TextBox88, "TBL_LABEL_TEXT_SM", "LIST_4"}}
+        For i As Integer = 0 To captions.GetUpperBound(0)
+            Dim text As String = "'" & CType(captions(i, 0), TextBox).Text.Trim.Replace("'", "''") & "'"
+            Dim firstRow As New TextBox()
+            RetrieveLabel(CStr(captions(i, 1)), "ID", firstRow)
+            If firstRow.Text.Length = 0 Then
+                InsertLogin(CStr(captions(i, 1)), CStr(captions(i, 2)), text)
+            Else
+                UpdateLogin(CStr(captions(i, 1)), CStr(captions(i, 2)), text, "1")
+            End If
+        Next
+        LoadCaptionsAndLists()
+        ErrorStatusLabel.Text = "The captions are saved."
+    End Sub
+
+    Private Sub ComboBox302_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox302.SelectedIndexChanged
+        If ComboBox302.SelectedIndex >= 0 Then RetrieveLOV(ListTables(ComboBox302.SelectedIndex, 1), ListTables(ComboBox302.SelectedIndex, 2), ListBox307)
+    End Sub
+
+    Private Sub Button330_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button330.Click
+        Dim i As Integer = ComboBox302.SelectedIndex
+        Dim value As String = TextBox307.Text.Trim
+        If i < 0 OrElse value.Length = 0 Then Exit Sub
+        If CheckDuplicate(ListBox307, value) Then
+            ErrorStatusLabel.Text = "The value is already in the list."
+            Exit Sub
+        End If
+        InsertLogin(ListTables(i, 1), ListTables(i, 2), "'" & value.Replace("'", "''") & "'")
+        RetrieveLOV(ListTables(i, 1), ListTables(i, 2), ListBox307)
+        LoadCaptionsAndLists()
+        TextBox307.Text = ""
+        ErrorStatusLabel.Text = "The value is added."
+    End Sub
+
+    Private Sub Button331_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button331.Click
+        CleanupHistory()
+        ErrorStatusLabel.Text = "Visits left open from earlier days are closed."
+    End Sub
+
+    Private Sub Button332_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button332.Click
+        ErrorStatusLabel.Text = If(CorrectStatus(), "Member status now follows the expiry dates.", "No member status needed a change.")
+    End Sub
+
+    Private Sub Button333_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button333.Click
+        ErrorStatusLabel.Text = If(DeleteVioHistory(), "The violation history is deleted.", "There was no violation history to delete.")
+    End Sub
+
+    Private Sub Button334_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button334.Click
+        ErrorStatusLabel.Text = If(ResetAllPasses(), "Every pass's guest visits are reset.", "There were no passes to reset.")
+    End Sub
+
+    Private Sub Button335_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button335.Click
+        Dim ok As Boolean = TestDBSB(TextBox308.Text.Trim, CheckBox301.Checked, TextBox309.Text.Trim, TextBox310.Text.Trim, TextBox311.Text)
+        ErrorStatusLabel.Text = If(ok, "The connection succeeded.", "The connection failed.")
+    End Sub
+
+    ''' <summary>
+    ''' Stores the SQL Server settings, transformed as every reader expects, and writes opscfg.txt.
+    ''' </summary>
+    Private Sub Button336_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button336.Click
+        My.Settings.dtkey = Transform("S", "123")
+        My.Settings.dpkey = Transform(TextBox308.Text.Trim, "123")
+        My.Settings.dsvr = Transform(TextBox309.Text.Trim, "123")
+        My.Settings.daun = Transform(If(CheckBox301.Checked, "yes", "no"), "123")
+        My.Settings.dun = Transform(TextBox310.Text.Trim, "123")
+        My.Settings.dpwd = Transform(TextBox311.Text, "123")
+        My.Settings.Save()
+        SetConfigurationSettings()
+        ErrorStatusLabel.Text = "The database settings are saved."
+    End Sub
+
+    ''' <summary>
+    ''' Asks the licensing server about the activation key: the expiry date it gives, or that the
+    ''' licence is not confirmed, or that the server is not reachable.
+    ''' </summary>
+    Private Sub Button337_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button337.Click
+        smaexpdate = ""
+        If Not CheckConnection() Then
+            Label304.Text = "The licensing server is not reachable."
+        Else
+            smaexpdate = GetExpDate(TextBox312.Text.Trim).Trim
+            Label304.Text = If(smaexpdate.Length > 0, "Licensed until " & smaexpdate & ".", "The licence is not confirmed.")
+        End If
     End Sub
 
 End Class
