@@ -10,6 +10,8 @@ dotnet build stubs/SmtpServer -v q -nologo >/dev/null
 dotnet build stubs/Licensing -v q -nologo >/dev/null
 stubs/SmtpServer/setup.sh
 export LANG=en_US.UTF-8 MONO_IOMAP=all
+export BRASAVIO_SCAN_DIR=${BRASAVIO_SCAN_DIR:-$HOME/.brasavio/card}
+mkdir -p "$BRASAVIO_SCAN_DIR"
 DATA=${BRASAVIO_DATA:-$HOME/.brasavio/brasavio.db}
 mkdir -p "$(dirname "$DATA")"
 [ -f /opscfg.txt ] || printf 'dtkey=S\ndpkey=localhost\ndsvr=BrasaVio\ndaun=no\ndun=frontdesk\ndpwd=desk\n' > /opscfg.txt

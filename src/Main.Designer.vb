@@ -55,6 +55,8 @@ Partial Class Main
         Me.Button303 = New System.Windows.Forms.Button()
         Me.Button304 = New System.Windows.Forms.Button()
         Me.Button305 = New System.Windows.Forms.Button()
+        Me.Button338 = New System.Windows.Forms.Button()
+        Me.Button339 = New System.Windows.Forms.Button()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.Label408 = New System.Windows.Forms.Label()
         Me.ComboBox10 = New System.Windows.Forms.ComboBox()
@@ -375,7 +377,7 @@ Partial Class Main
         '
         'TabPage1
         '
-        Me.TabPage1.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label400, Me.txtLname, Me.Label401, Me.txtFname, Me.Label402, Me.TextBox24, Me.Label403, Me.txtDob, Me.Label404, Me.TextBox40, Me.Label405, Me.txtID, Me.Label406, Me.TextBox63, Me.Label407, Me.TextBox8, Me.Button16, Me.Button301, Me.Label12, Me.Button302, Me.Button303, Me.Button304, Me.Button305, Me.Label8, Me.Label408, Me.ComboBox10, Me.Label409, Me.ComboBox7, Me.Label410, Me.ComboBox8, Me.Label411, Me.MaskedTextBox3, Me.Label412, Me.MaskedTextBox2, Me.Label413, Me.ComboBox35, Me.GroupBox17, Me.GroupBox18, Me.GroupBox19, Me.GroupBox20, Me.GroupBox21, Me.TabControl2, Me.imgClient, Me.imgClient2, Me.PictureBox2, Me.Label92})
+        Me.TabPage1.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label400, Me.txtLname, Me.Label401, Me.txtFname, Me.Label402, Me.TextBox24, Me.Label403, Me.txtDob, Me.Label404, Me.TextBox40, Me.Label405, Me.txtID, Me.Label406, Me.TextBox63, Me.Label407, Me.TextBox8, Me.Button16, Me.Button301, Me.Label12, Me.Button302, Me.Button303, Me.Button304, Me.Button305, Me.Button338, Me.Button339, Me.Label8, Me.Label408, Me.ComboBox10, Me.Label409, Me.ComboBox7, Me.Label410, Me.ComboBox8, Me.Label411, Me.MaskedTextBox3, Me.Label412, Me.MaskedTextBox2, Me.Label413, Me.ComboBox35, Me.GroupBox17, Me.GroupBox18, Me.GroupBox19, Me.GroupBox20, Me.GroupBox21, Me.TabControl2, Me.imgClient, Me.imgClient2, Me.PictureBox2, Me.Label92})
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Text = "Members"
         Me.TabPage1.AutoScroll = True
@@ -585,9 +587,25 @@ Partial Class Main
         Me.Button305.Text = "Save"
         Me.Button305.UseVisualStyleBackColor = True
         '
+        'Button338
+        '
+        Me.Button338.Location = New System.Drawing.Point(8, 146)
+        Me.Button338.Name = "Button338"
+        Me.Button338.Size = New System.Drawing.Size(90, 24)
+        Me.Button338.Text = "Scan"
+        Me.Button338.UseVisualStyleBackColor = True
+        '
+        'Button339
+        '
+        Me.Button339.Location = New System.Drawing.Point(110, 146)
+        Me.Button339.Name = "Button339"
+        Me.Button339.Size = New System.Drawing.Size(90, 24)
+        Me.Button339.Text = "Scan image"
+        Me.Button339.UseVisualStyleBackColor = True
+        '
         'Label8
         '
-        Me.Label8.Location = New System.Drawing.Point(8, 146)
+        Me.Label8.Location = New System.Drawing.Point(212, 146)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(120, 20)
         Me.Label8.AutoSize = True
@@ -595,7 +613,7 @@ Partial Class Main
         '
         'Label408
         '
-        Me.Label408.Location = New System.Drawing.Point(8, 174)
+        Me.Label408.Location = New System.Drawing.Point(8, 178)
         Me.Label408.Name = "Label408"
         Me.Label408.Size = New System.Drawing.Size(95, 20)
         Me.Label408.AutoSize = False
@@ -603,13 +621,13 @@ Partial Class Main
         '
         'ComboBox10
         '
-        Me.ComboBox10.Location = New System.Drawing.Point(105, 174)
+        Me.ComboBox10.Location = New System.Drawing.Point(105, 178)
         Me.ComboBox10.Name = "ComboBox10"
         Me.ComboBox10.Size = New System.Drawing.Size(120, 21)
         '
         'Label409
         '
-        Me.Label409.Location = New System.Drawing.Point(237, 174)
+        Me.Label409.Location = New System.Drawing.Point(237, 178)
         Me.Label409.Name = "Label409"
         Me.Label409.Size = New System.Drawing.Size(95, 20)
         Me.Label409.AutoSize = False
@@ -617,13 +635,13 @@ Partial Class Main
         '
         'ComboBox7
         '
-        Me.ComboBox7.Location = New System.Drawing.Point(334, 174)
+        Me.ComboBox7.Location = New System.Drawing.Point(334, 178)
         Me.ComboBox7.Name = "ComboBox7"
         Me.ComboBox7.Size = New System.Drawing.Size(120, 21)
         '
         'Label410
         '
-        Me.Label410.Location = New System.Drawing.Point(466, 174)
+        Me.Label410.Location = New System.Drawing.Point(466, 178)
         Me.Label410.Name = "Label410"
         Me.Label410.Size = New System.Drawing.Size(95, 20)
         Me.Label410.AutoSize = False
@@ -631,13 +649,13 @@ Partial Class Main
         '
         'ComboBox8
         '
-        Me.ComboBox8.Location = New System.Drawing.Point(563, 174)
+        Me.ComboBox8.Location = New System.Drawing.Point(563, 178)
         Me.ComboBox8.Name = "ComboBox8"
         Me.ComboBox8.Size = New System.Drawing.Size(120, 21)
         '
         'Label411
         '
-        Me.Label411.Location = New System.Drawing.Point(8, 203)
+        Me.Label411.Location = New System.Drawing.Point(8, 207)
         Me.Label411.Name = "Label411"
         Me.Label411.Size = New System.Drawing.Size(95, 20)
         Me.Label411.AutoSize = False
@@ -645,14 +663,14 @@ Partial Class Main
         '
         'MaskedTextBox3
         '
-        Me.MaskedTextBox3.Location = New System.Drawing.Point(105, 203)
+        Me.MaskedTextBox3.Location = New System.Drawing.Point(105, 207)
         Me.MaskedTextBox3.Name = "MaskedTextBox3"
         Me.MaskedTextBox3.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox3.Mask = "00/00/0000"
         '
         'Label412
         '
-        Me.Label412.Location = New System.Drawing.Point(197, 203)
+        Me.Label412.Location = New System.Drawing.Point(197, 207)
         Me.Label412.Name = "Label412"
         Me.Label412.Size = New System.Drawing.Size(95, 20)
         Me.Label412.AutoSize = False
@@ -660,14 +678,14 @@ Partial Class Main
         '
         'MaskedTextBox2
         '
-        Me.MaskedTextBox2.Location = New System.Drawing.Point(294, 203)
+        Me.MaskedTextBox2.Location = New System.Drawing.Point(294, 207)
         Me.MaskedTextBox2.Name = "MaskedTextBox2"
         Me.MaskedTextBox2.Size = New System.Drawing.Size(80, 20)
         Me.MaskedTextBox2.Mask = "00/00/0000"
         '
         'Label413
         '
-        Me.Label413.Location = New System.Drawing.Point(386, 203)
+        Me.Label413.Location = New System.Drawing.Point(386, 207)
         Me.Label413.Name = "Label413"
         Me.Label413.Size = New System.Drawing.Size(95, 20)
         Me.Label413.AutoSize = False
@@ -675,14 +693,14 @@ Partial Class Main
         '
         'ComboBox35
         '
-        Me.ComboBox35.Location = New System.Drawing.Point(483, 203)
+        Me.ComboBox35.Location = New System.Drawing.Point(483, 207)
         Me.ComboBox35.Name = "ComboBox35"
         Me.ComboBox35.Size = New System.Drawing.Size(120, 21)
         '
         'GroupBox17
         '
         Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302, Me.Label301})
-        Me.GroupBox17.Location = New System.Drawing.Point(8, 232)
+        Me.GroupBox17.Location = New System.Drawing.Point(8, 236)
         Me.GroupBox17.Name = "GroupBox17"
         Me.GroupBox17.Size = New System.Drawing.Size(300, 250)
         Me.GroupBox17.Text = "Attendance/Activity"
@@ -690,7 +708,7 @@ Partial Class Main
         'GroupBox18
         '
         Me.GroupBox18.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label415, Me.ComboBox49, Me.Label416, Me.ComboBox50, Me.Label417, Me.DateTimePicker8, Me.Label418, Me.TextBox62, Me.CheckBox51, Me.Label167, Me.Button309, Me.ListBox301, Me.Button310})
-        Me.GroupBox18.Location = New System.Drawing.Point(320, 232)
+        Me.GroupBox18.Location = New System.Drawing.Point(320, 236)
         Me.GroupBox18.Name = "GroupBox18"
         Me.GroupBox18.Size = New System.Drawing.Size(300, 300)
         Me.GroupBox18.Text = "Violation"
@@ -698,14 +716,14 @@ Partial Class Main
         'GroupBox19
         '
         Me.GroupBox19.Controls.AddRange(New System.Windows.Forms.Control() {Me.ListBox5, Me.Label303, Me.Label149, Me.Button307, Me.Button308, Me.Label419, Me.ComboBox21})
-        Me.GroupBox19.Location = New System.Drawing.Point(8, 538)
+        Me.GroupBox19.Location = New System.Drawing.Point(8, 542)
         Me.GroupBox19.Name = "GroupBox19"
         Me.GroupBox19.Size = New System.Drawing.Size(300, 250)
         Me.GroupBox19.Text = "Event/Course"
         '
         'GroupBox20
         '
-        Me.GroupBox20.Location = New System.Drawing.Point(320, 538)
+        Me.GroupBox20.Location = New System.Drawing.Point(320, 542)
         Me.GroupBox20.Name = "GroupBox20"
         Me.GroupBox20.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox20.Text = "Points"
@@ -713,7 +731,7 @@ Partial Class Main
         'GroupBox21
         '
         Me.GroupBox21.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label420, Me.ComboBox32, Me.Label421, Me.ComboBox14, Me.Label141, Me.ComboBox31, Me.Label140, Me.ComboBox30, Me.Label422, Me.ComboBox38, Me.Label423, Me.ComboBox46})
-        Me.GroupBox21.Location = New System.Drawing.Point(8, 794)
+        Me.GroupBox21.Location = New System.Drawing.Point(8, 798)
         Me.GroupBox21.Name = "GroupBox21"
         Me.GroupBox21.Size = New System.Drawing.Size(300, 190)
         Me.GroupBox21.Text = "Search"
@@ -721,7 +739,7 @@ Partial Class Main
         'TabControl2
         '
         Me.TabControl2.Controls.AddRange(New System.Windows.Forms.Control() {Me.TabPage6, Me.TabPage7, Me.TabPage8, Me.TabPage9, Me.TabPage10, Me.TabPage11, Me.TabPage12, Me.TabPage13})
-        Me.TabControl2.Location = New System.Drawing.Point(8, 992)
+        Me.TabControl2.Location = New System.Drawing.Point(8, 996)
         Me.TabControl2.Name = "TabControl2"
         Me.TabControl2.Size = New System.Drawing.Size(960, 230)
         '
@@ -2670,6 +2688,8 @@ Partial Class Main
     Friend WithEvents Button303 As System.Windows.Forms.Button
     Friend WithEvents Button304 As System.Windows.Forms.Button
     Friend WithEvents Button305 As System.Windows.Forms.Button
+    Friend WithEvents Button338 As System.Windows.Forms.Button
+    Friend WithEvents Button339 As System.Windows.Forms.Button
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label408 As System.Windows.Forms.Label
     Friend WithEvents ComboBox10 As System.Windows.Forms.ComboBox

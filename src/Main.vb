@@ -27,6 +27,7 @@ Public Class Main
         LoadCaptionsAndLists()
         ClearTrack()
         AdjustTabDisplay(Me)
+        StartScanner()
         If Not (dall Or dreports) Then TabControl1.TabPages.Remove(TabPage2)
         If Not (dall Or dimpexp) Then
             TabControl1.TabPages.Remove(TabPage3)
@@ -354,10 +355,10 @@ Public Class Main
     ''' Saves the member on the screen and reloads its cached row.
     ''' </summary>
     Private Sub Button305_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button305.Click
-        If profileCount > 0 AndAlso UpdateTrack(Me) Then
-            Dim i As Integer = CInt(Label12.Text.TrimStart("(").Split(" ")(0)) - 1
+        If txtID.Text.Trim.Length > 0 AndAlso UpdateTrack(Me) Then
+            Dim i As Integer = If(profileCount > 0, CInt(Label12.Text.TrimStart("(").Split(" ")(0)) - 1, 0)
             Dim table As DataTable = SearchTrackById(txtID.Text.Trim)
-            If table IsNot Nothing Then
+            If table IsNot Nothing AndAlso profileCount > 0 Then
                 profilearray(i).Row = table.Rows(0)
                 profilearray(i).Image1 = TryCast(table.Rows(0)("PHOTO_1"), Byte())
                 profilearray(i).Image2 = TryCast(table.Rows(0)("PHOTO_2"), Byte())
@@ -669,6 +670,35 @@ Public Class Main
             smaexpdate = GetExpDate(TextBox312.Text.Trim).Trim
             Label304.Text = If(smaexpdate.Length > 0, "Licensed until " & smaexpdate & ".", "The licence is not confirmed.")
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Starts the ID scanner: the SDK objects, the licence string and the scan and face image files
+    ''' in the program's own folder. A failed start leaves scanning off.
+    ''' </summary>
+    Private Sub StartScanner()
+        CScan = New NetScanW.SLibEx()
+        CScanEx = New NetScanWex.SLibEx()
+        IdData = New NetScanW.IdData()
+        IdDataEx = New NetScanWex.IdData()
+        ImageEx = New NetScanW.CImage()
+        CBizScan = New NetBizCOM.CBiz()
+        mLicense = GetSDKLicense()
+        m_DirPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "BrasaVio", "Scan")
+        IO.Directory.CreateDirectory(m_DirPath)
+        m_ScanPath = IO.Path.Combine(m_DirPath, "scan.jpg")
+        m_FacePath = IO.Path.Combine(m_DirPath, "face.jpg")
+        Button338.Enabled = InitSDK()
+        Button339.Enabled = Button338.Enabled
+        If Not Button338.Enabled Then ErrorStatusLabel.Text = "The scanner did not start; scanning is off."
+    End Sub
+
+    Private Sub Button338_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button338.Click
+        DL_BZ_SCAN_ID(Me)
+    End Sub
+
+    Private Sub Button339_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button339.Click
+        DL_BZ_SCAN_ID(Me, 1)
     End Sub
 
 End Class

@@ -549,9 +549,9 @@ Module Device
                     Application.DoEvents()
 
                     obj.Button16_Click(Nothing, Nothing)
-                    ' And evaluates both sides, so AutoAdd is called whatever profileCount is. All
-                    ' fields are filled only when no profile was found and AutoAdd returned False.
-                    If profileCount = 0 And AutoAdd() = False Then
+                    ' AutoAdd runs only when no profile was found. All fields are filled only when
+                    ' AutoAdd then returned False.
+                    If profileCount = 0 AndAlso AutoAdd() = False Then
                         S_SetFields(obj)
                     End If
                 Else
@@ -572,7 +572,7 @@ Module Device
                         Application.DoEvents()
 
                         obj.Button16_Click(Nothing, Nothing)
-                        If profileCount = 0 And AutoAdd() = False Then
+                        If profileCount = 0 AndAlso AutoAdd() = False Then
                             S_SetFields(obj)
                         End If
                     Else
@@ -637,7 +637,7 @@ Module Device
                     Application.DoEvents()
 
                     obj.Button16_Click(Nothing, Nothing)
-                    If profileCount = 0 And AutoAdd() = False Then
+                    If profileCount = 0 AndAlso AutoAdd() = False Then
                         S_SetFields(obj)
                     End If
                 Else
