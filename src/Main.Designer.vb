@@ -91,7 +91,6 @@ Partial Class Main
         Me.Button306 = New System.Windows.Forms.Button()
         Me.Label300 = New System.Windows.Forms.Label()
         Me.Label302 = New System.Windows.Forms.Label()
-        Me.Label301 = New System.Windows.Forms.Label()
         Me.Label415 = New System.Windows.Forms.Label()
         Me.ComboBox49 = New System.Windows.Forms.ComboBox()
         Me.Label416 = New System.Windows.Forms.Label()
@@ -112,6 +111,7 @@ Partial Class Main
         Me.Button308 = New System.Windows.Forms.Button()
         Me.Label419 = New System.Windows.Forms.Label()
         Me.ComboBox21 = New System.Windows.Forms.ComboBox()
+        Me.Label301 = New System.Windows.Forms.Label()
         Me.Label420 = New System.Windows.Forms.Label()
         Me.ComboBox32 = New System.Windows.Forms.ComboBox()
         Me.Label421 = New System.Windows.Forms.Label()
@@ -699,7 +699,7 @@ Partial Class Main
         '
         'GroupBox17
         '
-        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302, Me.Label301})
+        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302})
         Me.GroupBox17.Location = New System.Drawing.Point(8, 236)
         Me.GroupBox17.Name = "GroupBox17"
         Me.GroupBox17.Size = New System.Drawing.Size(300, 250)
@@ -723,6 +723,7 @@ Partial Class Main
         '
         'GroupBox20
         '
+        Me.GroupBox20.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label301})
         Me.GroupBox20.Location = New System.Drawing.Point(320, 542)
         Me.GroupBox20.Name = "GroupBox20"
         Me.GroupBox20.Size = New System.Drawing.Size(300, 190)
@@ -856,13 +857,6 @@ Partial Class Main
         Me.Label302.Name = "Label302"
         Me.Label302.Size = New System.Drawing.Size(120, 20)
         Me.Label302.AutoSize = True
-        '
-        'Label301
-        '
-        Me.Label301.Location = New System.Drawing.Point(140, 162)
-        Me.Label301.Name = "Label301"
-        Me.Label301.Size = New System.Drawing.Size(120, 20)
-        Me.Label301.AutoSize = True
         '
         'Label415
         '
@@ -1008,6 +1002,13 @@ Partial Class Main
         Me.ComboBox21.Location = New System.Drawing.Point(105, 164)
         Me.ComboBox21.Name = "ComboBox21"
         Me.ComboBox21.Size = New System.Drawing.Size(120, 21)
+        '
+        'Label301
+        '
+        Me.Label301.Location = New System.Drawing.Point(8, 22)
+        Me.Label301.Name = "Label301"
+        Me.Label301.Size = New System.Drawing.Size(120, 20)
+        Me.Label301.AutoSize = True
         '
         'Label420
         '
@@ -2724,7 +2725,6 @@ Partial Class Main
     Friend WithEvents Button306 As System.Windows.Forms.Button
     Friend WithEvents Label300 As System.Windows.Forms.Label
     Friend WithEvents Label302 As System.Windows.Forms.Label
-    Friend WithEvents Label301 As System.Windows.Forms.Label
     Friend WithEvents Label415 As System.Windows.Forms.Label
     Friend WithEvents ComboBox49 As System.Windows.Forms.ComboBox
     Friend WithEvents Label416 As System.Windows.Forms.Label
@@ -2745,6 +2745,7 @@ Partial Class Main
     Friend WithEvents Button308 As System.Windows.Forms.Button
     Friend WithEvents Label419 As System.Windows.Forms.Label
     Friend WithEvents ComboBox21 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label301 As System.Windows.Forms.Label
     Friend WithEvents Label420 As System.Windows.Forms.Label
     Friend WithEvents ComboBox32 As System.Windows.Forms.ComboBox
     Friend WithEvents Label421 As System.Windows.Forms.Label

@@ -701,4 +701,13 @@ Public Class Main
         DL_BZ_SCAN_ID(Me, 1)
     End Sub
 
+    ''' <summary>
+    ''' The tracking type chosen in ComboBox35 shows its panel.
+    ''' </summary>
+    Private Sub ComboBox35_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox35.SelectedIndexChanged
+        GroupBox17.Visible = ComboBox35.Text = "Attendance/Activity"
+        GroupBox18.Visible = ComboBox35.Text = "Violation"
+        GroupBox19.Visible = ComboBox35.Text = "Event/Course"
+    End Sub
+
 End Class
