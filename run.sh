@@ -22,5 +22,5 @@ SMTP=$!
 mono stubs/Licensing/bin/Debug/net48/LicensingStandIn.exe --port 8085 &
 LICENSING=$!
 trap 'kill $SERVER $SMTP $LICENSING' EXIT
-sleep 2
+for i in $(seq 1 60); do (echo > /dev/tcp/127.0.0.1/1433) 2>/dev/null && break; sleep 0.5; done
 http_proxy=http://127.0.0.1:8085 mono src/bin/Debug/net48/BrasaVio.exe

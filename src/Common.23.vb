@@ -122,7 +122,9 @@ Partial Module Common
     Public Function AutoAdd() As Boolean
         Try
             S_SetFields(Main)
-            Return AddTrack(Main)
+            If Not AddTrack(Main) Then Return False
+            Main.ErrorStatusLabel.Text = "The scanned person is added as a new member."
+            Return True
         Catch
             Return False
         End Try

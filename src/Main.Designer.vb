@@ -2368,7 +2368,7 @@ Partial Class Main
         Me.Label482.Name = "Label482"
         Me.Label482.Size = New System.Drawing.Size(95, 20)
         Me.Label482.AutoSize = False
-        Me.Label482.Text = "Box 2 caption"
+        Me.Label482.Text = "List 1 caption"
         '
         'TextBox79
         '
@@ -2382,7 +2382,7 @@ Partial Class Main
         Me.Label483.Name = "Label483"
         Me.Label483.Size = New System.Drawing.Size(95, 20)
         Me.Label483.AutoSize = False
-        Me.Label483.Text = "List 1 caption"
+        Me.Label483.Text = "List 2 caption"
         '
         'TextBox78
         '
@@ -2396,7 +2396,7 @@ Partial Class Main
         Me.Label484.Name = "Label484"
         Me.Label484.Size = New System.Drawing.Size(95, 20)
         Me.Label484.AutoSize = False
-        Me.Label484.Text = "List 2 caption"
+        Me.Label484.Text = "Box 2 caption"
         '
         'TextBox86
         '
@@ -2576,6 +2576,7 @@ Partial Class Main
         Me.TextBox311.Location = New System.Drawing.Point(8, 301)
         Me.TextBox311.Name = "TextBox311"
         Me.TextBox311.Size = New System.Drawing.Size(120, 20)
+        Me.TextBox311.UseSystemPasswordChar = True
         '
         'Button335
         '
