@@ -1,32 +1,19 @@
 Public Class CheckinTests
 
-    Private Shared Function Member(frm As Main, last As String, Optional email As String = "") As String
-        frm.Button303.PerformClick()
-        frm.txtLname.Text = last
-        frm.txtFname.Text = "Ann"
-        frm.TextBox26.Text = email
-        frm.Button304.PerformClick()
-        Return frm.txtID.Text
-    End Function
-
-    Private Shared Function Count(where As String) As Long
-        Return CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[" & where))
-    End Function
-
     <Fact>
     Public Sub ActivityCheckInThenCheckOut()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Smith")
+        Dim id As String = StandIn.Member(frm, "Smith")
         frm.TextBox301.Text = "front door"
         frm.Button9.PerformClick()
         Assert.Equal("Checked in.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT='' AND VISIT_NOTE='front door' AND LOGIN='Admin'"))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT='' AND VISIT_NOTE='front door' AND LOGIN='Admin'"))
         Assert.True(frm.Button56.Visible)
         Assert.False(frm.Button9.Visible)
         frm.Button56.PerformClick()
         Assert.Equal("Checked out.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(0L, Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
+        Assert.Equal(0L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
         Assert.True(frm.Button9.Visible)
     End Sub
 
@@ -34,7 +21,7 @@ Public Class CheckinTests
     Public Sub ShowingAMemberClosesAVisitWhoseRuleHasRunOut()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Late")
+        Dim id As String = StandIn.Member(frm, "Late")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CHECK_OUT] (WNAME, B_OPTION, CQUAN, CUNIT) VALUES ('Admin', 1, '30', 'Minutes')")
         Dim visitIn As Date = Date.Now.AddHours(-2)
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID, VISIT_IN, VISIT_OUT) VALUES (" & id & ", '" & visitIn.ToString() & "', '')")
@@ -49,14 +36,14 @@ Public Class CheckinTests
     Public Sub CheckOutEveryoneClosesEveryOpenVisit()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Member(frm, "One")
+        StandIn.Member(frm, "One")
         frm.Button9.PerformClick()
-        Member(frm, "Two")
+        StandIn.Member(frm, "Two")
         frm.Button9.PerformClick()
-        Assert.Equal(2L, Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
+        Assert.Equal(2L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
         frm.Button306.PerformClick()
         Assert.Equal("Everyone has been checked out.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(0L, Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
+        Assert.Equal(0L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT=''"))
     End Sub
 
     <Fact>
@@ -65,7 +52,7 @@ Public Class CheckinTests
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CUSTOM_1] (CUSTOM_VAL, POINTS) VALUES ('Swim', 5)")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CUSTOM_2] (CUSTOM_VAL, POINTS) VALUES ('Gold', 2)")
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Points")
+        Dim id As String = StandIn.Member(frm, "Points")
         frm.ComboBox3.Text = "Swim"
         frm.ComboBox4.Text = "Gold"
         frm.Button9.PerformClick()
@@ -81,7 +68,7 @@ Public Class CheckinTests
     Public Sub EventCheckInAndOutFromTheMembersEventList()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Event")
+        Dim id As String = StandIn.Member(frm, "Event")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_EC] (MEMBER_ID, DESCR, TYPE_VAL, ID_NO, LOC, EVDATE, EVSTIME, EVETIME, RECURRING, RDAYS) VALUES (" & id & ", 'Math', 'Class', '1', 'Room 1', '01/01/2020', '9:00 AM', '10:00 AM', 'yes', '1*1*1*1*1*1*1')")
         frm.Button303.PerformClick()
         frm.txtID.Text = id
@@ -91,13 +78,13 @@ Public Class CheckinTests
         Assert.Equal("Next: " & Date.Now.ToString("MM/dd/yyyy"), frm.Label303.Text)
         frm.Button307.PerformClick()
         Assert.Equal("Checked in to Math.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_E] WHERE TYPE_VAL='Class' AND ASSIGN_VAL='Math' AND VISIT_OUT=''"))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_E] WHERE TYPE_VAL='Class' AND ASSIGN_VAL='Math' AND VISIT_OUT=''"))
         frm.Button307.PerformClick()
         Assert.Equal("Already checked in to Class - Math.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_E]"))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_E]"))
         frm.Button308.PerformClick()
         Assert.Equal("Checked out of the event.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(0L, Count("TBL_VISIT_HISTORY_E] WHERE VISIT_OUT=''"))
+        Assert.Equal(0L, StandIn.Count("TBL_VISIT_HISTORY_E] WHERE VISIT_OUT=''"))
     End Sub
 
     <Fact>
@@ -106,7 +93,7 @@ Public Class CheckinTests
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CHECK_IN_SM] (WNAME, NOTIFY_A, NOTIFY_E) VALUES ('Admin', 1, 0)")
-        Member(frm, "Mailer", "ann.mailer@example.org")
+        StandIn.Member(frm, "Mailer", "ann.mailer@example.org")
         frm.Button9.PerformClick()
         Assert.Contains(SmtpStandIn.Received(), Function(m) m.Contains("ann.mailer@example.org") AndAlso m.Contains("Ann Mailer has checked in"))
     End Sub
@@ -115,7 +102,7 @@ Public Class CheckinTests
     Public Sub DefaultEventRulesAndNextDay()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Rules")
+        Dim id As String = StandIn.Member(frm, "Rules")
         Dim flags(6) As String
         For k As Integer = 0 To 6
             flags(k) = "0"

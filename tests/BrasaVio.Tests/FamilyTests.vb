@@ -1,23 +1,11 @@
 Public Class FamilyTests
 
-    Private Shared Function Member(frm As Main, last As String) As String
-        frm.Button303.PerformClick()
-        frm.txtLname.Text = last
-        frm.txtFname.Text = "Ann"
-        frm.Button304.PerformClick()
-        Return frm.txtID.Text
-    End Function
-
-    Private Shared Function Count(where As String) As Long
-        Return CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[" & where))
-    End Function
-
     <Fact>
     Public Sub ViolationRecordedWithItsDetentionListedAndDeleted()
         StandIn.Fresh()
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VIOLATION_TYPE] (VIOLATION_TYPE) VALUES ('Late')")
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Rowdy")
+        Dim id As String = StandIn.Member(frm, "Rowdy")
         Assert.Contains("Late", frm.ComboBox49.Items.Cast(Of Object).Select(Function(o) o.ToString()))
         frm.ComboBox49.Text = "Late"
         frm.ComboBox50.Text = "Saturday"
@@ -26,18 +14,18 @@ Public Class FamilyTests
         Assert.Equal("Violation recorded.", frm.ErrorStatusLabel.Text)
         Assert.Equal("Count: 1", frm.Label167.Text)
         Assert.Equal(1, frm.ListBox301.Items.Count)
-        Assert.Equal(1L, Count("TBL_ASSIGN_EC] WHERE TYPE_VAL='Detention[E]' AND DESCR='Saturday' AND MEMBER_ID=" & id))
+        Assert.Equal(1L, StandIn.Count("TBL_ASSIGN_EC] WHERE TYPE_VAL='Detention[E]' AND DESCR='Saturday' AND MEMBER_ID=" & id))
         Assert.Contains("Saturday", frm.ListBox5.Items.Cast(Of Object).Select(Function(o) o.ToString()))
         frm.CheckBox51.Checked = True
         frm.DateTimePicker8.Value = frm.DateTimePicker8.Value.AddMinutes(5)
         frm.Button309.PerformClick()
         Assert.Equal("Count: 1", frm.Label167.Text)
         Assert.Equal(2, frm.ListBox301.Items.Count)
-        Assert.Equal(1L, Count("TBL_ASSIGN_EC]"))
+        Assert.Equal(1L, StandIn.Count("TBL_ASSIGN_EC]"))
         frm.ListBox301.SelectedIndex = 1
         frm.Button310.PerformClick()
         Assert.Equal("Violation deleted.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_V]"))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_V]"))
         Assert.Equal("Count: 0", frm.Label167.Text)
     End Sub
 
@@ -45,7 +33,7 @@ Public Class FamilyTests
     Public Sub FamilyMemberAddedListedAndCheckedIn()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim head As String = Member(frm, "Parent")
+        Dim head As String = StandIn.Member(frm, "Parent")
         frm.TabControl2.SelectedTab = frm.TabPage11
         frm.TextBox65.Text = "Parent"
         frm.TextBox67.Text = "Kid"
@@ -55,20 +43,20 @@ Public Class FamilyTests
         Assert.Equal("Family member added.", frm.ErrorStatusLabel.Text)
         Assert.Equal(head, CStr(frm.txtID.Tag))
         Assert.Equal(2, frm.ListBox302.Items.Count)
-        Assert.Equal(2L, Count("TBL_MEMBERS] WHERE RelID='" & head & "'"))
+        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE RelID='" & head & "'"))
         frm.ListBox302.SelectedIndex = 1
         frm.Button312.PerformClick()
         Assert.Equal("Family member checked in.", frm.ErrorStatusLabel.Text)
         Dim kid As String = CStr(frm.TextBox14.Tag)
         Assert.NotEqual(head, kid)
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT='' AND MEMBER_ID=" & kid))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE VISIT_OUT='' AND MEMBER_ID=" & kid))
     End Sub
 
     <Fact>
     Public Sub FamilyExpirySetDeactivatedAndDeleted()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim head As String = Member(frm, "House")
+        Dim head As String = StandIn.Member(frm, "House")
         frm.TabControl2.SelectedTab = frm.TabPage11
         frm.TextBox65.Text = "House"
         frm.TextBox67.Text = "Two"
@@ -76,13 +64,13 @@ Public Class FamilyTests
         frm.DateTimePicker7.Value = New Date(2030, 6, 1)
         frm.Button313.PerformClick()
         Assert.Equal("The family's expiry date is set.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(2L, Count("TBL_MEMBERS] WHERE EXP_DATE='6/1/2030'"))
+        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE EXP_DATE='6/1/2030'"))
         frm.Button314.PerformClick()
         Assert.Equal("The family is deactivated.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(2L, Count("TBL_MEMBERS] WHERE MEMBER_AUTH='Inactive'"))
+        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE MEMBER_AUTH='Inactive'"))
         frm.Button315.PerformClick()
         Assert.Equal("The family is deleted.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(0L, Count("TBL_MEMBERS]"))
+        Assert.Equal(0L, StandIn.Count("TBL_MEMBERS]"))
         Assert.False(Common.UpdateFamilyPass(frm, head))
     End Sub
 
@@ -90,7 +78,7 @@ Public Class FamilyTests
     Public Sub PassListShowsCurrentPassesAndTheirGuestVisits()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim id As String = Member(frm, "Passer")
+        Dim id As String = StandIn.Member(frm, "Passer")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_PG] (MEMBER_ID, PT_VAL, PO_VAL, E_DATE, PGA, PGU) VALUES (" & id & ", 'Gold', 'Front', '12/31/2099', 5, 2)")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_PG] (MEMBER_ID, PT_VAL, PO_VAL, E_DATE, PGA, PGU) VALUES (" & id & ", 'Old', 'Front', '01/01/2020', 5, 0)")
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_PG] (MEMBER_ID, PT_VAL, PO_VAL, E_DATE, PGA, PGU) VALUES (" & id & ", 'Used', 'Desk', '', 3, 3)")
@@ -105,7 +93,7 @@ Public Class FamilyTests
         frm.ComboBox70.Text = "2"
         frm.ComboBox56.SelectedItem = "Gold - Front"
         frm.Button9.PerformClick()
-        Assert.Equal(1L, Count("TBL_VISIT_HISTORY_A] WHERE PASS='Gold - Front' AND GUESTS=2"))
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE PASS='Gold - Front' AND GUESTS=2"))
     End Sub
 
 End Class

@@ -2,16 +2,6 @@ Imports System.IO
 
 Public Class ReportImportTests
 
-    Private Shared Function Member(frm As Main, last As String, cls As String) As String
-        frm.TabControl1.SelectedTab = frm.TabPage1
-        frm.Button303.PerformClick()
-        frm.txtLname.Text = last
-        frm.txtFname.Text = "Ann"
-        frm.ComboBox8.Text = cls
-        frm.Button304.PerformClick()
-        Return frm.txtID.Text
-    End Function
-
     Private Shared Function Field(list As ListBox, name As String) As Integer
         For i As Integer = 0 To list.Items.Count - 1
             If list.Items(i).ToString.Split("-"c)(1).Trim = name Then Return i + 1
@@ -38,9 +28,9 @@ Public Class ReportImportTests
     Public Sub ReportWithTwoFiltersListsTheMatchingVisits()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Dim adult As String = Member(frm, "Grown", "Adult")
+        Dim adult As String = StandIn.Member(frm, "Grown", cls:="Adult")
         frm.Button9.PerformClick()
-        Member(frm, "Young", "Youth")
+        StandIn.Member(frm, "Young", cls:="Youth")
         frm.Button9.PerformClick()
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID, VISIT_IN, VISIT_OUT) VALUES (" & adult & ", '" & Date.Now.AddDays(-1).ToString() & "', '')")
         RunReport(frm)
@@ -56,7 +46,7 @@ Public Class ReportImportTests
     Public Sub ReportSavedAsCsvAndPdf()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
-        Member(frm, "Pdfson", "Adult")
+        StandIn.Member(frm, "Pdfson", cls:="Adult")
         frm.Button9.PerformClick()
         RunReport(frm)
         Dim dir As String = Folder()

@@ -65,6 +65,22 @@ Public Module StandIn
         Return forms.Main
     End Function
 
+    ''' <summary>Adds a member through the member screen and returns its MEMBER_ID.</summary>
+    Public Function Member(frm As Main, last As String, Optional email As String = "", Optional cls As String = "") As String
+        frm.TabControl1.SelectedTab = frm.TabPage1
+        frm.Button303.PerformClick()
+        frm.txtLname.Text = last
+        frm.txtFname.Text = "Ann"
+        frm.TextBox26.Text = email
+        frm.ComboBox8.Text = cls
+        frm.Button304.PerformClick()
+        Return frm.txtID.Text
+    End Function
+
+    Public Function Count(where As String) As Long
+        Return CLng(Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[" & where))
+    End Function
+
     ''' <summary>Runs a statement on the stand-in directly and returns the first value of its result.</summary>
     Public Function Scalar(sql As String) As Object
         Using con As New SqlClient.SqlConnection(ConnectionString())
