@@ -41,6 +41,20 @@ Partial Module Common
     End Function
 
     ''' <summary>
+    ''' A command on con with one value: {0} in sql stands for its marker, "?" for Access and the
+    ''' name for SQL Server.
+    ''' </summary>
+    Private Function SubCommand(ByVal con As IDbConnection, ByVal svr As String, ByVal sql As String, ByVal name As String, ByVal value As Object) As IDbCommand
+        Dim cmd As IDbCommand = con.CreateCommand()
+        cmd.CommandText = String.Format(sql, If(svr.Length = 0, "?", name))
+        Dim p As IDbDataParameter = cmd.CreateParameter()
+        p.ParameterName = name
+        p.Value = value
+        cmd.Parameters.Add(p)
+        Return cmd
+    End Function
+
+    ''' <summary>
     ''' True when TBL_MEMBERS_SM holds a row for the member id.
     ''' </summary>
     Public Function QuerySubTrack(ByVal id As String) As Boolean
@@ -49,12 +63,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT COUNT(*) FROM " & SubTableName(svr, "TBL_MEMBERS_SM") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid")
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@mid"
-                p.Value = CLng(id)
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT COUNT(*) FROM " & SubTableName(svr, "TBL_MEMBERS_SM") & " WHERE MEMBER_ID={0}", "@mid", CLng(id))
                 QuerySubTrack = Convert.ToInt32(cmd.ExecuteScalar()) > 0
                 con.Close()
             End If
@@ -96,12 +105,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT TOP 1 VISIT_ID,VISIT_IN,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_A") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@mid"
-                p.Value = CLng(id)
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT TOP 1 VISIT_ID,VISIT_IN,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_A") & " WHERE MEMBER_ID={0} ORDER BY VISIT_ID DESC", "@mid", CLng(id))
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 If rdr.Read() Then
                     visitid = rdr("VISIT_ID").ToString
@@ -141,12 +145,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT * FROM " & SubTableName(svr, "TBL_ASSIGN_EC") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY ID"
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@mid"
-                p.Value = CLng(id)
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT * FROM " & SubTableName(svr, "TBL_ASSIGN_EC") & " WHERE MEMBER_ID={0} ORDER BY ID", "@mid", CLng(id))
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 While rdr.Read()
                     Dim ev As New EvCs()
@@ -179,12 +178,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT VISIT_ID,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_E") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@mid"
-                p.Value = CLng(id)
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT VISIT_ID,VISIT_OUT FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_E") & " WHERE MEMBER_ID={0} ORDER BY VISIT_ID DESC", "@mid", CLng(id))
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 If rdr.Read() AndAlso rdr("VISIT_OUT").ToString.Trim.Length = 0 Then OpenEventVisit = rdr("VISIT_ID").ToString
                 rdr.Close()
@@ -205,12 +199,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT " & column & " FROM " & SubTableName(svr, "TBL_CHECK_IN_SM") & " WHERE WNAME=" & If(svr.Length = 0, "?", "@wname")
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@wname"
-                p.Value = If(wname.Trim.Length > 0, wname, "Admin")
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT " & column & " FROM " & SubTableName(svr, "TBL_CHECK_IN_SM") & " WHERE WNAME={0}", "@wname", If(wname.Trim.Length > 0, wname, "Admin"))
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 If rdr.Read() AndAlso Not IsDBNull(rdr(0)) Then IsNotifySet = Convert.ToBoolean(rdr(0))
                 rdr.Close()
@@ -232,12 +221,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT VISIT_IN,V_TYPE,V_ASSIGN,V_EXCUSED FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_V") & " WHERE MEMBER_ID=" & If(svr.Length = 0, "?", "@mid") & " ORDER BY VISIT_ID DESC"
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@mid"
-                p.Value = CLng(id)
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT VISIT_IN,V_TYPE,V_ASSIGN,V_EXCUSED FROM " & SubTableName(svr, "TBL_VISIT_HISTORY_V") & " WHERE MEMBER_ID={0} ORDER BY VISIT_ID DESC", "@mid", CLng(id))
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 Dim count As Integer = 0
                 While rdr.Read()
@@ -262,12 +246,7 @@ Partial Module Common
             Dim svr As String = ""
             Dim con As IDbConnection = OpenSubConnection(svr)
             If con IsNot Nothing Then
-                Dim cmd As IDbCommand = con.CreateCommand()
-                cmd.CommandText = "SELECT MEMBER_ID,FNAME,LNAME FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID=" & If(svr.Length = 0, "?", "@relid") & " ORDER BY MEMBER_ID"
-                Dim p As IDbDataParameter = cmd.CreateParameter()
-                p.ParameterName = "@relid"
-                p.Value = relid.Trim
-                cmd.Parameters.Add(p)
+                Dim cmd As IDbCommand = SubCommand(con, svr, "SELECT MEMBER_ID,FNAME,LNAME FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID={0} ORDER BY MEMBER_ID", "@relid", relid.Trim)
                 Dim rdr As IDataReader = cmd.ExecuteReader()
                 While rdr.Read()
                     lst.Items.Add(rdr("MEMBER_ID").ToString & " - " & rdr("FNAME").ToString.Trim & " " & rdr("LNAME").ToString.Trim)

@@ -15,7 +15,6 @@ Public Class Session
     Private db As SqliteConnection
     Private database As String = "master"
     Private Const PacketSize As Integer = 4096
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public Sub New(c As TcpClient)
         client = c
@@ -132,7 +131,7 @@ Public Class Session
         db = OpenData()
         t.EnvChange(1, database, "master")
         Dim env As New TokenWriter()
-        env.Byte1(7) : env.Byte1(5) : env.Bytes(Collation) : env.Byte1(0)
+        env.Byte1(7) : env.Byte1(5) : env.Bytes(TokenWriter.Collation) : env.Byte1(0)
         t.Byte1(&HE3) : t.Word(env.Length) : t.Bytes(env.ToArray())
         t.EnvChange(4, PacketSize.ToString(), PacketSize.ToString())
         Dim ack As New TokenWriter()

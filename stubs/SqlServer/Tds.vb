@@ -158,7 +158,7 @@ End Class
 ''' <summary>Builds a TDS token stream.</summary>
 Public Class TokenWriter
     Private ReadOnly ms As New MemoryStream()
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Public Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public ReadOnly Property Length As Integer
         Get
