@@ -70,12 +70,12 @@ Partial Module Common
                                 ' re-added.
                                 If onceflag = 0 Then
                                     onceflag = 1
-                                    For Each tb As TabPage In obj.TabControl2.TabPages
+                                    For Each tb As TabPage In obj.TabControl2.TabPages.Cast(Of TabPage).ToList()
                                         colRemovedTabs.Add(tb, tb.Name)
                                         obj.TabControl2.Controls.Remove(tb)
                                     Next
                                 Else
-                                    For Each tb As TabPage In obj.TabControl2.TabPages
+                                    For Each tb As TabPage In obj.TabControl2.TabPages.Cast(Of TabPage).ToList()
                                         obj.TabControl2.Controls.Remove(tb)
                                     Next
                                 End If
@@ -267,12 +267,12 @@ Partial Module Common
                                     ' both branches share onceflag and colRemovedTabs.
                                     If onceflag = 0 Then
                                         onceflag = 1
-                                        For Each tb As TabPage In obj.TabControl2.TabPages
+                                        For Each tb As TabPage In obj.TabControl2.TabPages.Cast(Of TabPage).ToList()
                                             colRemovedTabs.Add(tb, tb.Name)
                                             obj.TabControl2.Controls.Remove(tb)
                                         Next
                                     Else
-                                        For Each tb As TabPage In obj.TabControl2.TabPages
+                                        For Each tb As TabPage In obj.TabControl2.TabPages.Cast(Of TabPage).ToList()
                                             obj.TabControl2.Controls.Remove(tb)
                                         Next
                                     End If

@@ -220,10 +220,10 @@ Partial Module Common
                                 Dim cmd As New SqlCommand(getData, sqldb)
                                 cmd.Parameters.AddWithValue("@visitout", CStr(ted))
                                 cmd.Parameters.AddWithValue("@today", CStr(Date.Today))
-                                ' The affected-row count is never read, so this step has no effect
-                                ' on the value returned.
+                                ' Closing any visit makes the result True.
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
+                                If reader.RecordsAffected > 0 Then CleanupHistory = True
                             End If
                         End If
 
@@ -237,6 +237,7 @@ Partial Module Common
                                 cmd.Parameters.AddWithValue("@today", CStr(Date.Today))
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
+                                If reader.RecordsAffected > 0 Then CleanupHistory = True
                             End If
                         End If
                     Else

@@ -41,16 +41,20 @@ Partial Module Common
     End Function
 
     ''' <summary>
-    ''' A command on con with one value: {0} in sql stands for its marker, "?" for Access and the
-    ''' name for SQL Server.
+    ''' A command on con with its values given as name, value pairs: {0}, {1}, ... in sql stand for
+    ''' their markers, "?" for Access (in the order of the pairs) and the name for SQL Server.
     ''' </summary>
-    Private Function SubCommand(ByVal con As IDbConnection, ByVal svr As String, ByVal sql As String, ByVal name As String, ByVal value As Object) As IDbCommand
+    Private Function SubCommand(ByVal con As IDbConnection, ByVal svr As String, ByVal sql As String, ByVal ParamArray namesAndValues As Object()) As IDbCommand
         Dim cmd As IDbCommand = con.CreateCommand()
-        cmd.CommandText = String.Format(sql, If(svr.Length = 0, "?", name))
-        Dim p As IDbDataParameter = cmd.CreateParameter()
-        p.ParameterName = name
-        p.Value = value
-        cmd.Parameters.Add(p)
+        Dim markers As New List(Of Object)
+        For i As Integer = 0 To namesAndValues.Length - 2 Step 2
+            markers.Add(If(svr.Length = 0, "?", namesAndValues(i)))
+            Dim p As IDbDataParameter = cmd.CreateParameter()
+            p.ParameterName = CStr(namesAndValues(i))
+            p.Value = namesAndValues(i + 1)
+            cmd.Parameters.Add(p)
+        Next
+        cmd.CommandText = String.Format(sql, markers.ToArray())
         Return cmd
     End Function
 
@@ -89,6 +93,31 @@ Partial Module Common
             End If
         Catch
             AddSubTrack = False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Sets PGU (guest visits used) to used on the pass chosen in ComboBox56 ("PT_VAL - PO_VAL"),
+    ''' found as RetrievePRecord finds it: the member's own, else through TextBox63 (that member's
+    ''' pass, or a Family pass of that family). True when a pass row was changed.
+    ''' </summary>
+    Public Function UsePassGuests(ByVal frm As Main, ByVal used As Integer) As Boolean
+        UsePassGuests = False
+        Try
+            Dim svr As String = ""
+            Dim con As IDbConnection = OpenSubConnection(svr)
+            If con IsNot Nothing Then
+                Dim pass As String() = frm.ComboBox56.Text.Trim.Split("-"c)
+                Dim sql As String = "UPDATE " & SubTableName(svr, "TBL_ASSIGN_PG") & " SET PGU={0} WHERE MEMBER_ID={1} AND PT_VAL={2} AND PO_VAL={3}"
+                UsePassGuests = SubCommand(con, svr, sql, "@pgu", used, "@id", CLng(frm.txtID.Text.Trim), "@pt", pass(0).Trim, "@pn", pass(1).Trim).ExecuteNonQuery() > 0
+                If Not UsePassGuests AndAlso frm.TextBox63.Text.Trim.Length > 0 Then
+                    sql &= " OR (PO_VAL LIKE '%Family%' AND MEMBER_ID IN (SELECT MEMBER_ID FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID={4}))"
+                    UsePassGuests = SubCommand(con, svr, sql, "@pgu", used, "@id", frm.TextBox63.Text.Trim, "@pt", pass(0).Trim, "@pn", pass(1).Trim, "@relid", frm.TextBox63.Text).ExecuteNonQuery() > 0
+                End If
+                con.Close()
+            End If
+        Catch
+            UsePassGuests = False
         End Try
     End Function
 

@@ -279,7 +279,7 @@ Partial Module Common
                                 asql = asql + t.ToString.Split("-")(1).Trim + ","
                             Next
                             asql = asql.Substring(0, Len(asql) - 1)
-                            Dim sql_q As String = "SELECT " + asql + " FROM TBL_MEMBERS"
+                            Dim sql_q As String = "SELECT " + asql + ",MEMBER_ID FROM TBL_MEMBERS"
                             Dim reader As OleDb.OleDbDataReader
                             Dim command As OleDb.OleDbCommand
                             command = New OleDb.OleDbCommand(sql_q, connExp)
@@ -394,7 +394,7 @@ Partial Module Common
                                     asql = asql + t.ToString.Split("-")(1).Trim + ","
                                 Next
                                 asql = asql.Substring(0, Len(asql) - 1)
-                                Dim sql_q As String = "SELECT " + asql + " FROM [" + asvr + "].[dbo].[TBL_MEMBERS]"
+                                Dim sql_q As String = "SELECT " + asql + ",MEMBER_ID FROM [" + asvr + "].[dbo].[TBL_MEMBERS]"
                                 Dim reader As SqlClient.SqlDataReader
                                 Dim command As SqlClient.SqlCommand
                                 command = New SqlClient.SqlCommand(sql_q, connExp)

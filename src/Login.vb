@@ -1,7 +1,7 @@
 Public Class Login
 
     Private Sub Login_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        System.Windows.Forms.Application.Exit()
+        If e.CloseReason <> CloseReason.ApplicationExitCall Then System.Windows.Forms.Application.Exit()
     End Sub
 
     

@@ -277,6 +277,7 @@ Partial Class Main
         Me.Label473 = New System.Windows.Forms.Label()
         Me.ListBox305 = New System.Windows.Forms.ListBox()
         Me.Button320 = New System.Windows.Forms.Button()
+        Me.Button340 = New System.Windows.Forms.Button()
         Me.Label474 = New System.Windows.Forms.Label()
         Me.ListBox306 = New System.Windows.Forms.ListBox()
         Me.Label475 = New System.Windows.Forms.Label()
@@ -401,7 +402,7 @@ Partial Class Main
         '
         'TabPage4
         '
-        Me.TabPage4.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label473, Me.ListBox305, Me.Button320, Me.Label474, Me.ListBox306, Me.Label475, Me.TextBox304, Me.Button321, Me.Button322})
+        Me.TabPage4.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label473, Me.ListBox305, Me.Button320, Me.Button340, Me.Label474, Me.ListBox306, Me.Label475, Me.TextBox304, Me.Button321, Me.Button322})
         Me.TabPage4.Name = "TabPage4"
         Me.TabPage4.Text = "Export"
         Me.TabPage4.AutoScroll = True
@@ -699,7 +700,7 @@ Partial Class Main
         '
         'GroupBox17
         '
-        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label9, Me.ComboBox12, Me.Label7, Me.ComboBox1, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302})
+        Me.GroupBox17.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label23, Me.ComboBox3, Me.Label24, Me.ComboBox4, Me.Button9, Me.Button56, Me.Label414, Me.TextBox301, Me.Button306, Me.Label300, Me.Label302})
         Me.GroupBox17.Location = New System.Drawing.Point(8, 236)
         Me.GroupBox17.Name = "GroupBox17"
         Me.GroupBox17.Size = New System.Drawing.Size(300, 250)
@@ -846,17 +847,17 @@ Partial Class Main
         '
         'Label300
         '
-        Me.Label300.Location = New System.Drawing.Point(150, 132)
+        Me.Label300.Location = New System.Drawing.Point(8, 200)
         Me.Label300.Name = "Label300"
-        Me.Label300.Size = New System.Drawing.Size(120, 20)
-        Me.Label300.AutoSize = True
+        Me.Label300.Size = New System.Drawing.Size(285, 34)
+        Me.Label300.AutoSize = False
         '
         'Label302
         '
-        Me.Label302.Location = New System.Drawing.Point(8, 162)
+        Me.Label302.Location = New System.Drawing.Point(8, 160)
         Me.Label302.Name = "Label302"
-        Me.Label302.Size = New System.Drawing.Size(120, 20)
-        Me.Label302.AutoSize = True
+        Me.Label302.Size = New System.Drawing.Size(285, 34)
+        Me.Label302.AutoSize = False
         '
         'Label415
         '
@@ -1096,7 +1097,7 @@ Partial Class Main
         '
         'TabPage6
         '
-        Me.TabPage6.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label23, Me.ComboBox3, Me.Label24, Me.ComboBox4, Me.Label36, Me.ComboBox5, Me.Label35, Me.ComboBox6, Me.Label37, Me.TextBox5, Me.Label34, Me.TextBox6, Me.Label202, Me.ComboBox48, Me.Label203, Me.ComboBox47, Me.Label424, Me.TextBox43, Me.Label425, Me.MaskedTextBox5, Me.Label426, Me.MaskedTextBox6, Me.Label427, Me.RichTextBox1})
+        Me.TabPage6.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label36, Me.ComboBox5, Me.Label35, Me.ComboBox6, Me.Label37, Me.TextBox5, Me.Label34, Me.TextBox6, Me.Label202, Me.ComboBox48, Me.Label203, Me.ComboBox47, Me.Label424, Me.TextBox43, Me.Label425, Me.MaskedTextBox5, Me.Label426, Me.MaskedTextBox6, Me.Label427, Me.RichTextBox1})
         Me.TabPage6.Name = "TabPage6"
         Me.TabPage6.Text = "Member"
         Me.TabPage6.AutoScroll = True
@@ -1158,7 +1159,7 @@ Partial Class Main
         '
         'Label23
         '
-        Me.Label23.Location = New System.Drawing.Point(8, 8)
+        Me.Label23.Location = New System.Drawing.Point(8, 22)
         Me.Label23.Name = "Label23"
         Me.Label23.Size = New System.Drawing.Size(95, 20)
         Me.Label23.AutoSize = False
@@ -1166,13 +1167,13 @@ Partial Class Main
         '
         'ComboBox3
         '
-        Me.ComboBox3.Location = New System.Drawing.Point(105, 8)
+        Me.ComboBox3.Location = New System.Drawing.Point(105, 22)
         Me.ComboBox3.Name = "ComboBox3"
         Me.ComboBox3.Size = New System.Drawing.Size(120, 21)
         '
         'Label24
         '
-        Me.Label24.Location = New System.Drawing.Point(237, 8)
+        Me.Label24.Location = New System.Drawing.Point(8, 49)
         Me.Label24.Name = "Label24"
         Me.Label24.Size = New System.Drawing.Size(95, 20)
         Me.Label24.AutoSize = False
@@ -1180,7 +1181,7 @@ Partial Class Main
         '
         'ComboBox4
         '
-        Me.ComboBox4.Location = New System.Drawing.Point(334, 8)
+        Me.ComboBox4.Location = New System.Drawing.Point(105, 49)
         Me.ComboBox4.Name = "ComboBox4"
         Me.ComboBox4.Size = New System.Drawing.Size(120, 21)
         '
@@ -2198,6 +2199,14 @@ Partial Class Main
         Me.Button320.Text = "Add >"
         Me.Button320.UseVisualStyleBackColor = True
         '
+        'Button340
+        '
+        Me.Button340.Location = New System.Drawing.Point(367, 38)
+        Me.Button340.Name = "Button340"
+        Me.Button340.Size = New System.Drawing.Size(90, 24)
+        Me.Button340.Text = "Clear"
+        Me.Button340.UseVisualStyleBackColor = True
+        '
         'Label474
         '
         Me.Label474.Location = New System.Drawing.Point(469, 8)
@@ -2912,6 +2921,7 @@ Partial Class Main
     Friend WithEvents Label473 As System.Windows.Forms.Label
     Friend WithEvents ListBox305 As System.Windows.Forms.ListBox
     Friend WithEvents Button320 As System.Windows.Forms.Button
+    Friend WithEvents Button340 As System.Windows.Forms.Button
     Friend WithEvents Label474 As System.Windows.Forms.Label
     Friend WithEvents ListBox306 As System.Windows.Forms.ListBox
     Friend WithEvents Label475 As System.Windows.Forms.Label

@@ -42,6 +42,7 @@ Public Class Main
     Private Sub LoadCaptionsAndLists()
         RetrieveLabelsAndValues(Me)
         RetrieveCustomLabelsAndValues(Me)
+        ComboBox21.Items.Clear()
         RetrieveCustomNamesAndValuesA(Me)
         RetrieveCustomNamesAndValuesV(Me)
         RetrieveCustomNamesAndValues(Me)
@@ -56,6 +57,13 @@ Public Class Main
     ''' </summary>
     Private Sub Main_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         StartLoad()
+    End Sub
+
+    ''' <summary>
+    ''' Closing the main window ends the program, with Login, the hidden application main form.
+    ''' </summary>
+    Private Sub Main_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Application.Exit()
     End Sub
 
     ''' <summary>
@@ -85,6 +93,10 @@ Public Class Main
         ListBox301.Items.Clear()
         ListBox302.Items.Clear()
         ComboBox56.Items.Clear()
+        ComboBox56.Text = ""
+        ComboBox70.Text = ""
+        TextBox301.Text = ""
+        DateTimePicker8.Value = Date.Now
         Label167.Text = "Count: 0"
         evcsCount = 0
         Button9.Visible = True
@@ -92,17 +104,18 @@ Public Class Main
     End Sub
 
     ''' <summary>
-    ''' The member search: by the name, birth date, address and family fields, or, when those are
-    ''' empty, by the card number (or a member number typed there or in the member number box).
+    ''' The member search: by the name (in the form AddTrack stores it), birth date, address and
+    ''' family fields, or, when those are empty, by the card number, or by the member number box.
     ''' </summary>
     Public Sub Button16_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button16.Click
         Dim dob As String = If(txtDob.Text.Trim = "/  /", "", txtDob.Text.Trim)
         Dim table As DataTable
         If (txtLname.Text & txtFname.Text & dob & TextBox8.Text & TextBox63.Text).Trim.Length > 0 Then
-            table = SearchTrack(txtLname.Text.Trim, txtFname.Text.Trim, dob, TextBox8.Text.Trim, TextBox63.Text.Trim)
+            table = SearchTrack(txtLname.Text.Trim.Replace("'", " "), txtFname.Text.Trim.Replace("'", " "), dob, TextBox8.Text.Trim, TextBox63.Text.Trim)
+        ElseIf TextBox40.Text.Trim.Length > 0 Then
+            table = SearchTrackByAuxId(TextBox40.Text.Trim)
         Else
-            Dim key As String = If(TextBox40.Text.Trim.Length > 0, TextBox40.Text.Trim, txtID.Text.Trim)
-            table = If(IsNumericID(key), SearchTrackById(key), SearchTrackByAuxId(key))
+            table = If(IsNumericID(txtID.Text.Trim), SearchTrackById(txtID.Text.Trim), SearchTrackByAuxId(txtID.Text.Trim))
         End If
         LoadProfiles(table)
         If profileCount = 0 Then
@@ -147,20 +160,25 @@ Public Class Main
         txtID.Tag = row("RELID").ToString.Trim
         Label12.Text = "(" & (i + 1) & " of " & profileCount & ")"
         ShowPhotos(profilearray(i).Image1, profilearray(i).Image2)
+        ComboBox56.Text = ""
+        ComboBox70.Text = ""
+        TextBox301.Text = ""
         RefreshCheckin()
     End Sub
 
     ''' <summary>
     ''' Shows the member's check-in state: the latest activity visit (an open one shows Check out,
-    ''' closed by its workstation rule once due), the due time, the points and the events.
+    ''' closed by its workstation rule once due, with the rule's time shown), the points, the events
+    ''' and the violations; the violation time starts at now.
     ''' </summary>
     Private Sub RefreshCheckin()
         PopulateCheckinInfoA(txtID.Text.Trim, Me)
         Button56.Visible = CStr(Label300.Tag).Length > 0
         Button9.Visible = Not Button56.Visible
-        DetermineCheckinoutStatusA(Me)
         Dim due As String = If(Button56.Visible, GetCheckinoutStatus(CStr(Label300.Tag)), "")
-        Label302.Text = If(due.Length > 0, "Due out: " & due, "")
+        DetermineCheckinoutStatusA(Me)
+        Label302.Text = If(due.Length > 0, "Checked out by the workstation's rule at " & due & ".", "")
+        DateTimePicker8.Value = Date.Now
         Label301.Text = "Points: " & GetMPoint(txtID.Text.Trim)
         PopulateEventList(txtID.Text.Trim, Me)
         Label303.Text = ""
@@ -212,15 +230,15 @@ Public Class Main
     End Sub
 
     Private Sub Button313_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button313.Click
-        ErrorStatusLabel.Text = If(UpdateFamilyPass(Me, CStr(txtID.Tag)), "The family's expiry date is set.", "No family member was changed.")
+        ErrorStatusLabel.Text = If(CStr(txtID.Tag).Length > 0 AndAlso UpdateFamilyPass(Me, CStr(txtID.Tag)), "The family's expiry date is set.", "No family member was changed.")
     End Sub
 
     Private Sub Button314_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button314.Click
-        ErrorStatusLabel.Text = If(DeactivateFam(CStr(txtID.Tag)), "The family is deactivated.", "No family member was changed.")
+        ErrorStatusLabel.Text = If(CStr(txtID.Tag).Length > 0 AndAlso DeactivateFam(CStr(txtID.Tag)), "The family is deactivated.", "No family member was changed.")
     End Sub
 
     Private Sub Button315_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button315.Click
-        If DeleteFamily(CStr(txtID.Tag)) Then
+        If CStr(txtID.Tag).Length > 0 AndAlso DeleteFamily(CStr(txtID.Tag)) Then
             ClearTrack()
             ErrorStatusLabel.Text = "The family is deleted."
         Else
@@ -236,14 +254,21 @@ Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Activity check-in: the visit note goes with it, the chosen custom values' points are added
+    ''' Activity check-in: the visit note goes with it, guests on a pass are counted against the
+    ''' pass's guest visits (refused when fewer are left), the chosen custom values' points are added
     ''' to the member's, and the notice is sent when this workstation asks for it.
     ''' </summary>
     Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
         If txtID.Text.Trim.Length = 0 Then Exit Sub
+        Dim guests As Integer = CInt(Val(ComboBox70.Text))
+        If ComboBox56.Text.Trim.Length > 0 AndAlso guests > 0 AndAlso Not (RetrievePRecord(Me) AndAlso guests <= ap) Then
+            ErrorStatusLabel.Text = "No guest visits remaining for this pass."
+            Exit Sub
+        End If
         oNotes = TextBox301.Text
         If CheckinA(Me) Then
             Dim id As String = txtID.Text.Trim
+            If ComboBox56.Text.Trim.Length > 0 AndAlso guests > 0 Then UsePassGuests(Me, pu + guests)
             If Not QuerySubTrack(id) Then AddSubTrack(TextBox40.Text.Trim.Replace("'", "''") & "'," & id & ",'','','','','")
             UpdateMPoint(id, CStr(Val(GetMPoint(id)) + Val(GetPoint("TBL_CUSTOM_1", ComboBox3.Text)) + Val(GetPoint("TBL_CUSTOM_2", ComboBox4.Text))))
             ErrorStatusLabel.Text = "Checked in."
@@ -252,6 +277,8 @@ Public Class Main
             ErrorStatusLabel.Text = "Check-in failed."
         End If
         TextBox301.Text = ""
+        ComboBox56.Text = ""
+        ComboBox70.Text = ""
         RefreshCheckin()
     End Sub
 
@@ -293,6 +320,7 @@ Public Class Main
         Dim noDefault As Boolean = CheckDefaultCheckin(Me) = "ABCDEF"
         oNotes = TextBox301.Text
         If CheckinE(Me) Then
+            TextBox301.Text = ""
             ErrorStatusLabel.Text = "Checked in to " & eventName & "." & If(noDefault, " No visit yet to the " & Label149.Text & " event.", "")
             If IsNotifySet("NOTIFY_E") AndAlso TextBox26.Text.Trim.Length > 0 Then SendAEEmail(TextBox26.Text.Trim, txtFname.Text, txtLname.Text, eventName, Me)
         Else
@@ -340,10 +368,13 @@ Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Adds the member on the screen; the new member is then shown as the only result.
+    ''' Adds the member on the screen with its TBL_MEMBERS_SM part, as Save stores it; the new
+    ''' member is then shown as the only result.
     ''' </summary>
     Private Sub Button304_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button304.Click
         If AddTrack(Me) Then
+            AddSubTrack(TextBox40.Text.Trim.Replace("'", "''") & "'," & txtID.Text.Trim & ",'" & TextBox43.Text.Trim.Replace("'", "''") & "','" & MaskedTextBox5.Text.Trim.Replace("'", "''") & "','" &
+                MaskedTextBox6.Text.Trim.Replace("'", "''") & "','" & ComboBox48.Text.Trim.Replace("'", "''") & "','" & ComboBox47.Text.Trim.Replace("'", "''"))
             LoadProfiles(SearchTrackById(txtID.Text.Trim))
             ErrorStatusLabel.Text = "Member added."
         Else
@@ -508,6 +539,10 @@ Public Class Main
         Next
     End Sub
 
+    Private Sub Button340_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button340.Click
+        ListBox306.Items.Clear()
+    End Sub
+
     Private Sub Button321_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button321.Click
         Using dialog As New FolderBrowserDialog()
             If dialog.ShowDialog(Me) = DialogResult.OK Then TextBox304.Text = dialog.SelectedPath
@@ -610,6 +645,7 @@ Public Class Main
         Dim i As Integer = ComboBox302.SelectedIndex
         Dim value As String = TextBox307.Text.Trim
         If i < 0 OrElse value.Length = 0 Then Exit Sub
+        ListBox307.ClearSelected()
         If CheckDuplicate(ListBox307, value) Then
             ErrorStatusLabel.Text = "The value is already in the list."
             Exit Sub
@@ -622,8 +658,7 @@ Public Class Main
     End Sub
 
     Private Sub Button331_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button331.Click
-        CleanupHistory()
-        ErrorStatusLabel.Text = "Visits left open from earlier days are closed."
+        ErrorStatusLabel.Text = If(CleanupHistory(), "Visits left open from earlier days are closed.", "No visit was closed.")
     End Sub
 
     Private Sub Button332_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button332.Click

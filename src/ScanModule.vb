@@ -402,7 +402,7 @@ Module Device
             obj.MaskedTextBox3.Text = tdy
 
             If (s_img2 IsNot Nothing) Then
-                obj.PictureBox2.Image = s_img2
+                obj.PictureBox2.Image = New Bitmap(s_img2)
                 obj.Label92.Visible = False
             Else
                 obj.PictureBox2.Image = Nothing
@@ -410,7 +410,7 @@ Module Device
             End If
 
             If (s_img1 IsNot Nothing) Then
-                obj.imgClient2.Image = s_img1
+                obj.imgClient2.Image = New Bitmap(s_img1)
                 obj.imgClient.Visible = False
                 obj.imgClient2.Visible = True
             Else

@@ -31,6 +31,7 @@ Public Class AdminTests
     <Fact>
     Public Sub CaptionAndListValueShowOnTheMemberScreen()
         Dim frm As Main = Admin()
+        StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_EVENT_TYPE] (EVENT_TYPE) VALUES ('Class')")
         frm.TextBox73.Text = "Sport"
         frm.TextBox89.Text = "Locker"
         frm.Button329.PerformClick()
@@ -40,11 +41,13 @@ Public Class AdminTests
         frm.Button329.PerformClick()
         Assert.Equal("Games", frm.Label23.Text)
         Assert.Equal(1L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_LABEL_TEXT]")))
+        Assert.Equal({"Class[E]"}, frm.ComboBox21.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
         frm.ComboBox302.SelectedItem = "Custom 1"
         frm.TextBox307.Text = "Swim"
         frm.Button330.PerformClick()
         Assert.Equal("The value is added.", frm.ErrorStatusLabel.Text)
         Assert.Contains("Swim", frm.ComboBox3.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+        frm.ListBox307.SelectedIndex = 0
         frm.TextBox307.Text = "Swim"
         frm.Button330.PerformClick()
         Assert.Equal("The value is already in the list.", frm.ErrorStatusLabel.Text)
@@ -62,6 +65,9 @@ Public Class AdminTests
             StandIn.Scalar("INSERT INTO " & db & "[TBL_VISIT_HISTORY_" & t & "] (MEMBER_ID, VISIT_IN, VISIT_OUT) VALUES (2, '" & Date.Now.ToString() & "', '')")
         Next
         frm.Button331.PerformClick()
+        Assert.Equal("Visits left open from earlier days are closed.", frm.ErrorStatusLabel.Text)
+        frm.Button331.PerformClick()
+        Assert.Equal("No visit was closed.", frm.ErrorStatusLabel.Text)
         Dim closedAt As String = Date.Today.AddDays(-1).AddHours(17.5).ToString()
         For Each t As String In {"A", "E"}
             Assert.Equal(closedAt, StandIn.Scalar("SELECT VISIT_OUT FROM " & db & "[TBL_VISIT_HISTORY_" & t & "] WHERE MEMBER_ID=1"))

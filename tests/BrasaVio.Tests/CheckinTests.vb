@@ -29,6 +29,7 @@ Public Class CheckinTests
         frm.txtID.Text = id
         frm.Button16.PerformClick()
         Assert.Equal(visitIn.AddMinutes(30).ToString(), StandIn.Scalar("SELECT VISIT_OUT FROM [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A]"))
+        Assert.Equal("Checked out by the workstation's rule at " & visitIn.AddMinutes(30).ToString() & ".", frm.Label302.Text)
         Assert.True(frm.Button9.Visible)
     End Sub
 
@@ -53,10 +54,12 @@ Public Class CheckinTests
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CUSTOM_2] (CUSTOM_VAL, POINTS) VALUES ('Gold', 2)")
         Dim frm As Main = StandIn.SignIn()
         Dim id As String = StandIn.Member(frm, "Points")
-        frm.ComboBox3.Text = "Swim"
-        frm.ComboBox4.Text = "Gold"
+        Dim panel As ComboBox() = frm.GroupBox17.Controls.OfType(Of ComboBox)().ToArray()
+        panel(0).Text = "Swim"
+        panel(1).Text = "Gold"
         frm.Button9.PerformClick()
         Assert.Equal("Points: 7", frm.Label301.Text)
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE CUSTOM_1='Swim' AND CUSTOM_2='Gold'"))
         frm.Button56.PerformClick()
         frm.ComboBox3.Text = "Swim"
         frm.ComboBox4.Text = ""

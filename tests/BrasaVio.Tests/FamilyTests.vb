@@ -17,7 +17,7 @@ Public Class FamilyTests
         Assert.Equal(1L, StandIn.Count("TBL_ASSIGN_EC] WHERE TYPE_VAL='Detention[E]' AND DESCR='Saturday' AND MEMBER_ID=" & id))
         Assert.Contains("Saturday", frm.ListBox5.Items.Cast(Of Object).Select(Function(o) o.ToString()))
         frm.CheckBox51.Checked = True
-        frm.DateTimePicker8.Value = frm.DateTimePicker8.Value.AddMinutes(5)
+        Threading.Thread.Sleep(1100)
         frm.Button309.PerformClick()
         Assert.Equal("Count: 1", frm.Label167.Text)
         Assert.Equal(2, frm.ListBox301.Items.Count)
@@ -75,6 +75,23 @@ Public Class FamilyTests
     End Sub
 
     <Fact>
+    Public Sub FamilyActionsWithoutAFamilyChangeNobody()
+        StandIn.Fresh()
+        Dim frm As Main = StandIn.SignIn()
+        StandIn.Member(frm, "Alone")
+        StandIn.Member(frm, "Single")
+        Assert.Equal("", CStr(frm.txtID.Tag))
+        frm.TabControl2.SelectedTab = frm.TabPage11
+        frm.Button313.PerformClick()
+        Assert.Equal("No family member was changed.", frm.ErrorStatusLabel.Text)
+        frm.Button314.PerformClick()
+        Assert.Equal("No family member was changed.", frm.ErrorStatusLabel.Text)
+        frm.Button315.PerformClick()
+        Assert.Equal("No family member was deleted.", frm.ErrorStatusLabel.Text)
+        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE MEMBER_AUTH<>'Inactive' OR MEMBER_AUTH IS NULL"))
+    End Sub
+
+    <Fact>
     Public Sub PassListShowsCurrentPassesAndTheirGuestVisits()
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
@@ -94,6 +111,24 @@ Public Class FamilyTests
         frm.ComboBox56.SelectedItem = "Gold - Front"
         frm.Button9.PerformClick()
         Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A] WHERE PASS='Gold - Front' AND GUESTS=2"))
+        Assert.Equal(4L, CLng(StandIn.Scalar("SELECT PGU FROM [BrasaVio].[dbo].[TBL_ASSIGN_PG] WHERE PT_VAL='Gold'")))
+        Assert.Equal("", frm.ComboBox56.Text)
+        Assert.Equal("", frm.ComboBox70.Text)
+        frm.Button56.PerformClick()
+        frm.ComboBox56.SelectedItem = "Gold - Front"
+        frm.ComboBox70.Text = "2"
+        frm.Button9.PerformClick()
+        Assert.Equal("No guest visits remaining for this pass.", frm.ErrorStatusLabel.Text)
+        Assert.Equal(1L, StandIn.Count("TBL_VISIT_HISTORY_A]"))
+        StandIn.Member(frm, "Passer")
+        frm.Button303.PerformClick()
+        frm.txtLname.Text = "Passer"
+        frm.Button16.PerformClick()
+        frm.ComboBox56.Text = "Gold - Front"
+        frm.ComboBox70.Text = "1"
+        frm.TextBox301.Text = "note"
+        frm.Button302.PerformClick()
+        Assert.Equal({"", "", ""}, {frm.ComboBox56.Text, frm.ComboBox70.Text, frm.TextBox301.Text})
     End Sub
 
 End Class

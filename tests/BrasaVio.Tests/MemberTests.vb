@@ -121,6 +121,44 @@ Public Class MemberTests
     End Sub
 
     <Fact>
+    Public Sub AddKeepsTheSubRecordAndFindTakesNumericCardsAndApostrophes()
+        StandIn.Fresh()
+        Dim frm As Main = StandIn.SignIn()
+        frm.Button303.PerformClick()
+        frm.txtLname.Text = "O'Brien"
+        frm.txtFname.Text = "Pat"
+        frm.TextBox40.Text = "100200"
+        frm.TextBox43.Text = "P-7"
+        frm.ComboBox48.Text = "Blue"
+        frm.Button304.PerformClick()
+        Dim id As String = frm.txtID.Text
+        Assert.Equal("P-7", frm.TextBox43.Text)
+        Assert.Equal(1L, StandIn.Count("TBL_MEMBERS_SM] WHERE PASS_NO='P-7' AND LIST_3='Blue' AND MEMBER_ID=" & id))
+        frm.Button303.PerformClick()
+        frm.TextBox40.Text = "100200"
+        frm.Button16.PerformClick()
+        Assert.Equal(id, frm.txtID.Text)
+        Assert.Equal("P-7", frm.TextBox43.Text)
+        frm.Button303.PerformClick()
+        frm.txtLname.Text = "O'Brien"
+        frm.txtFname.Text = "Pat"
+        frm.Button16.PerformClick()
+        Assert.Equal(id, frm.txtID.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TrackDisplayRowLeavesTheOtherPagesInOrder()
+        StandIn.Fresh()
+        StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_TRACK_DISPLAY] (WNAME, CONTACT, VEHICLE, MISC, OTHER) VALUES ('Admin', 0, 1, 0, 1)")
+        StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_TRACK_DISPLAY_SM] (WNAME, FAMILY, EVENTTRACK, SCHEDULE, ACTIVITY, VIOLATION, PASSES) VALUES ('Admin', 0, 0, 0, 0, 1, 0)")
+        Common.onceflag = 0
+        Common.colRemovedTabs.Clear()
+        Dim frm As Main = StandIn.SignIn()
+        Assert.Equal({"Member", "CONTACT", "MISC", "FAMILY", "SCHEDULE", "PASSES"}, frm.TabControl2.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray())
+        Assert.Equal({"Attendance/Activity", "Event/Course"}, frm.ComboBox35.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ReloadingViolationTypesKeepsOneOfEach()
         StandIn.Fresh()
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VIOLATION_TYPE] (VIOLATION_TYPE) VALUES ('Late')")

@@ -145,7 +145,10 @@ Public Class ReportImportTests
         Import(frm, dir)
         Dim id As String = CStr(StandIn.Scalar("SELECT MEMBER_ID FROM [BrasaVio].[dbo].[TBL_MEMBERS]"))
         frm.TabControl1.SelectedTab = frm.TabPage4
-        For Each name As String In {"MEMBER_ID", "LNAME", "PHOTO_1"}
+        frm.ListBox305.SelectedIndex = Field(frm.ListBox305, "MEMBER_ID") - 1
+        frm.Button320.PerformClick()
+        frm.Button340.PerformClick()
+        For Each name As String In {"LNAME", "PHOTO_1"}
             frm.ListBox305.ClearSelected()
             frm.ListBox305.SelectedIndex = Field(frm.ListBox305, name) - 1
             frm.Button320.PerformClick()
@@ -154,7 +157,7 @@ Public Class ReportImportTests
         frm.TextBox304.Text = out
         frm.Button322.PerformClick()
         Assert.Equal("1 member(s) exported.", frm.ErrorStatusLabel.Text)
-        Assert.Equal({"""MEMBER_ID"",""LNAME"",""PHOTO_1""", """" & id & """,""Pic"",""" & id & ".jpg"""}, File.ReadAllLines(Path.Combine(out, "members.csv")))
+        Assert.Equal({"""LNAME"",""PHOTO_1""", """Pic"",""" & id & ".jpg"""}, File.ReadAllLines(Path.Combine(out, "members.csv")))
         Assert.True(File.Exists(Path.Combine(out, id & ".jpg")))
     End Sub
 

@@ -49,6 +49,11 @@ Public Class ScanTests
         Assert.Equal(100, frm.imgClient2.Image.Width)
         Assert.Equal(300, frm.PictureBox2.Image.Width)
         Assert.Equal(CStr(StandIn.Scalar("SELECT MEMBER_ID FROM [BrasaVio].[dbo].[TBL_MEMBERS]")), frm.txtID.Text)
+        Card("type=id", "NameFirst=Other", "NameLast=Card")
+        frm.Button339.PerformClick()
+        frm.Button305.PerformClick()
+        Assert.Equal("Member saved.", frm.ErrorStatusLabel.Text)
+        Assert.Equal(100, frm.imgClient2.Image.Width)
     End Sub
 
     <Fact>
