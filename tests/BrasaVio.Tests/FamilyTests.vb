@@ -10,6 +10,7 @@ Public Class FamilyTests
         frm.ComboBox49.Text = "Late"
         frm.ComboBox50.Text = "Saturday"
         frm.TextBox62.Text = "Gym"
+        Threading.Thread.Sleep(1100)
         frm.Button309.PerformClick()
         Assert.Equal("Violation recorded.", frm.ErrorStatusLabel.Text)
         Assert.Equal("Count: 1", frm.Label167.Text)
@@ -17,7 +18,6 @@ Public Class FamilyTests
         Assert.Equal(1L, StandIn.Count("TBL_ASSIGN_EC] WHERE TYPE_VAL='Detention[E]' AND DESCR='Saturday' AND MEMBER_ID=" & id))
         Assert.Contains("Saturday", frm.ListBox5.Items.Cast(Of Object).Select(Function(o) o.ToString()))
         frm.CheckBox51.Checked = True
-        Threading.Thread.Sleep(1100)
         frm.Button309.PerformClick()
         Assert.Equal("Count: 1", frm.Label167.Text)
         Assert.Equal(2, frm.ListBox301.Items.Count)
