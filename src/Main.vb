@@ -260,15 +260,15 @@ Public Class Main
     ''' </summary>
     Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
         If txtID.Text.Trim.Length = 0 Then Exit Sub
-        Dim guests As Integer = CInt(Val(ComboBox70.Text))
-        If ComboBox56.Text.Trim.Length > 0 AndAlso guests > 0 AndAlso Not (RetrievePRecord(Me) AndAlso guests <= ap) Then
+        Dim guests As Integer = If(ComboBox56.Text.Trim.Length > 0, CInt(Val(ComboBox70.Text)), 0)
+        If guests > 0 AndAlso Not (RetrievePRecord(Me) AndAlso guests <= ap) Then
             ErrorStatusLabel.Text = "No guest visits remaining for this pass."
             Exit Sub
         End If
         oNotes = TextBox301.Text
         If CheckinA(Me) Then
             Dim id As String = txtID.Text.Trim
-            If ComboBox56.Text.Trim.Length > 0 AndAlso guests > 0 Then UsePassGuests(Me, pu + guests)
+            If guests > 0 Then UsePassGuests(Me, pu + guests)
             If Not QuerySubTrack(id) Then AddSubTrack(TextBox40.Text.Trim.Replace("'", "''") & "'," & id & ",'','','','','")
             UpdateMPoint(id, CStr(Val(GetMPoint(id)) + Val(GetPoint("TBL_CUSTOM_1", ComboBox3.Text)) + Val(GetPoint("TBL_CUSTOM_2", ComboBox4.Text))))
             ErrorStatusLabel.Text = "Checked in."
