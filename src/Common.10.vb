@@ -24,6 +24,7 @@ Partial Module Common
                     End If
                     If dkey.Trim.Length > 0 Then
                         Dim dcon As OleDbConnection = New OleDbConnection
+                        Using dcon
                         ' The path is wrapped in double quotes so a path containing spaces or a
                         ' semicolon stays one value.
                         dcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & ChrW(34) & dkey & ChrW(34) & ";" & "Persist Security Info=False;"
@@ -132,6 +133,7 @@ Partial Module Common
                             drd.Close()
                             dcon.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dkey.Trim = "S" Then
                     dkey = Transform(My.Settings.dpkey, "123")
@@ -171,6 +173,7 @@ Partial Module Common
                         End If
                         If con_str.Trim.Length > 0 Then
                             Dim dcon As SqlConnection = New SqlConnection(con_str)
+                            Using dcon
                             dcon.Open()
                             If dcon.State = ConnectionState.Open Then
                                 Dim loc As String = "Admin"
@@ -244,6 +247,7 @@ Partial Module Common
                                 drd.Close()
                                 dcon.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If
@@ -579,6 +583,7 @@ Partial Module Common
                     End If
                     If dkey.Trim.Length > 0 Then
                         Dim dcon As OleDbConnection = New OleDbConnection
+                        Using dcon
                         dcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & ChrW(34) & dkey & ChrW(34) & ";" & "Persist Security Info=False;"
                         dcon.Open()
                         If dcon.State = ConnectionState.Open Then
@@ -596,6 +601,7 @@ Partial Module Common
                             drd.Close()
                             dcon.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dkey.Trim = "S" Then
                     dkey = Transform(My.Settings.dpkey, "123")
@@ -633,6 +639,7 @@ Partial Module Common
 
                         If con_str.Trim.Length > 0 Then
                             Dim dcon As SqlConnection = New SqlConnection(con_str)
+                            Using dcon
                             dcon.Open()
                             If dcon.State = ConnectionState.Open Then
                                 Dim sqlq As String = "SELECT POINTS FROM [" & dsvr & "].[dbo].[TBL_MEMBERS_SM] WHERE MEMBER_ID=@mid"
@@ -648,6 +655,7 @@ Partial Module Common
                                 drd.Close()
                                 dcon.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

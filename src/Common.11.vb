@@ -11,15 +11,15 @@ Imports Microsoft.Win32
 Partial Module Common
     ''' <summary>
     ''' Writes pt into POINTS for the member whose numeric id matches. Blank or non-numeric ids
-    ''' return before any connection is made. Any exception ends the call with nothing reported, so
-    ''' the caller cannot tell whether a row changed.
+    ''' return before any connection is made. Returns True only when a row changed, so any exception
+    ''' or missing row gives False.
     ''' </summary>
-    Public Sub UpdateMPoint(id As String, pt As String)
+    Public Function UpdateMPoint(id As String, pt As String) As Boolean
         Try
-            If id.Trim.Length = 0 Then Exit Sub
+            If id.Trim.Length = 0 Then Exit Function
             Dim memberId As Long
             ' The id is bound as a Long, so "  42 " updates member 42 and "42a" updates nothing.
-            If Not Long.TryParse(id.Trim, memberId) Then Exit Sub
+            If Not Long.TryParse(id.Trim, memberId) Then Exit Function
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
                 ' dtkey selects the backend only after Transform with "123". Only "A" (Access) and
                 ' "S" (SQL Server), after trimming, do anything. Other values leave the database
@@ -36,6 +36,7 @@ Partial Module Common
                     End If
                     If dtkey.Trim.Length > 0 Then
                         Dim ocn As New OleDbConnection
+                        Using ocn
 
                         Dim ocm As OleDbCommand
                         Dim odr As OleDbDataReader
@@ -56,8 +57,10 @@ Partial Module Common
                             ocm.Parameters.AddWithValue("@pt", If(pt, ""))
                             ocm.Parameters.AddWithValue("@id", memberId)
                             rst = ocm.ExecuteNonQuery
+                            UpdateMPoint = rst > 0
                             ocn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dtkey.Trim = "S" Then
                     'SQL Server
@@ -98,6 +101,7 @@ Partial Module Common
                         End If
                         If sqlcn.Trim.Length > 0 Then
                             scn = New SqlConnection(sqlcn)
+                            Using scn
                             scn.Open()
                             If scn.State = ConnectionState.Open Then
                                 ' The table is addressed through the dbo schema of the catalog
@@ -110,8 +114,10 @@ Partial Module Common
                                 scm.Parameters.AddWithValue("@pt", If(pt, ""))
                                 scm.Parameters.AddWithValue("@id", memberId)
                                 rst = scm.ExecuteNonQuery
+                                UpdateMPoint = rst > 0
                                 scn.Close()
                             End If
+                            End Using
                         End If
                     Else
                     End If
@@ -119,7 +125,7 @@ Partial Module Common
             End If
         Catch ex As Exception
         End Try
-    End Sub
+    End Function
     ''' <summary>
     ''' Fills lst with every value of column fld in table tbl. tbl and fld are placed into the SQL
     ''' text as written, so they must be a real table name and a single column name. Row values are

@@ -43,6 +43,7 @@ Partial Module Common
                     If dpath.Trim.Length > 0 Then
                         Dim connString1 As OleDbConnection
                         connString1 = New OleDbConnection
+                        Using connString1
                         ' The file path is wrapped in double quotes so that a path containing a
                         ' semicolon stays one value in the connection string.
                         connString1.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dpath & Chr(34) & ";Persist Security Info=False;"
@@ -195,6 +196,7 @@ Partial Module Common
                             dReader.Close()
                             connString1.Close()
                         End If
+                        End Using
                     End If
                 ElseIf KeyType.Trim = "S" Then
                     ' In this branch dpkey supplies the Data Source. dsvr supplies the Initial
@@ -244,6 +246,7 @@ Partial Module Common
                         If SQLConString.Trim.Length > 0 Then
                             Dim connString2 As SqlConnection
                             connString2 = New SqlConnection(SQLConString)
+                            Using connString2
                             connString2.Open()
                             Dim dStatus As String = ""
                             If connString2.State = ConnectionState.Open Then
@@ -373,6 +376,7 @@ Partial Module Common
                                 dReader.Close()
                                 connString2.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

@@ -260,10 +260,10 @@ Partial Module Common
             If i < 0 Then
                 ers = "No event/course is available to check in."
             Else
-                ' Both dates go through the same format so that the comparison below is by
-                ' calendar day, with the time of day removed.
-                Dim tdate As String = Convert.ToDateTime(evcsarray(i).DateVal).ToString("MM/dd/yyyy")
-                Dim todaydate As String = Date.Now.ToString("MM/dd/yyyy")
+                ' Both dates drop the time of day, so that the comparison below is by calendar
+                ' day.
+                Dim tdate As Date = Convert.ToDateTime(evcsarray(i).DateVal).Date
+                Dim todaydate As Date = Date.Today
                 ' A start date after today blocks check-in for both one-off and weekly events. For
                 ' a weekly event, a start date in the past is allowed.
                 If CDate(tdate) > CDate(todaydate) Then
@@ -369,6 +369,7 @@ Partial Module Common
                         End If
                         If xx.Trim.Length > 0 Then
                             Dim conn As New OleDbConnection
+                            Using conn
                             ' The path is wrapped in double quotes so that a file path containing
                             ' spaces or ";" stays one connection-string value.
                             conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & xx & Chr(34) & ";Persist Security Info=False;"
@@ -395,6 +396,7 @@ Partial Module Common
                                 sdr1.Close()
                                 conn.Close()
                             End If
+                            End Using
                         End If
                     ElseIf xx.Trim = "S" Then
                         xx = Transform(My.Settings.dpkey, "123")
@@ -435,6 +437,7 @@ Partial Module Common
                             End If
                             If cons.Trim.Length > 0 Then
                                 Dim conn As New SqlConnection(cons)
+                                Using conn
                                 conn.Open()
                                 If conn.State = ConnectionState.Open Then
                                     ' The database name is spliced in because identifiers cannot
@@ -454,6 +457,7 @@ Partial Module Common
                                     sdr1.Close()
                                     conn.Close()
                                 End If
+                                End Using
                             End If
                         End If
                     End If
@@ -483,6 +487,7 @@ Partial Module Common
                     End If
                     If xx.Trim.Length > 0 Then
                         Dim conn As New OleDbConnection
+                        Using conn
                         conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & xx & Chr(34) & ";Persist Security Info=False;"
                         conn.Open()
                         If conn.State = ConnectionState.Open Then
@@ -514,6 +519,7 @@ Partial Module Common
                             sdr1.Close()
                             conn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf xx.Trim = "S" Then
                     ' Unlike the Access branch, dpkey is transformed without first checking it for
@@ -553,6 +559,7 @@ Partial Module Common
                         End If
                         If cons.Trim.Length > 0 Then
                             Dim conn As New SqlConnection(cons)
+                            Using conn
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
                                 Dim sql1 As String = "SELECT * FROM [" & cv & "].[dbo].[TBL_VISIT_HISTORY_E] WHERE MEMBER_ID=@mid ORDER BY VISIT_ID DESC"
@@ -574,6 +581,7 @@ Partial Module Common
                                 sdr1.Close()
                                 conn.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

@@ -34,6 +34,7 @@ Partial Module Common
                     End If
                     If dbPath.Trim.Length > 0 Then
                         dbcon2 = New OleDb.OleDbConnection
+                        Using dbcon2
                         ' Access database opened through the ACE OLE DB provider. The path is
                         ' quoted so spaces in it are allowed.
                         dbcon2.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
@@ -182,16 +183,17 @@ Partial Module Common
                                                 ' culture, so a value the culture cannot read
                                                 ' throws.
                                                 Dim ot As String = dbreader2.Item("CHKTIME2").ToString.Trim
-                                                ' Formatting to MM/dd/yyyy and parsing back drops
-                                                ' the time, so only calendar days are compared. True
-                                                ' means the visit began on an earlier day and has
-                                                ' crossed midnight.
-                                                If CDate(Date.Now.ToString("MM/dd/yyyy")) > CDate(Convert.ToDateTime(sin).ToString("MM/dd/yyyy")) Then
+                                                ' Only calendar days are compared. True means the
+                                                ' visit began on an earlier day and has crossed
+                                                ' midnight.
+                                                If Date.Today > Convert.ToDateTime(sin).Date Then
                                                     ' The checkout is stamped on the check-in day at
                                                     ' CHKTIME2, whatever the current time. A check-in on
                                                     ' 03/04 at 10:00 with CHKTIME2 5:00 PM, viewed on
-                                                    ' 03/05, gives VISIT_OUT 03/04 5:00 PM.
-                                                    Dim dt1 As String = Convert.ToDateTime(sin).ToString("MM/dd/yyyy") & " " & ot
+                                                    ' 03/05, gives VISIT_OUT 03/04 5:00 PM. A visit that
+                                                    ' began after CHKTIME2 is stamped at its check-in.
+                                                    Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
+                                                    If Convert.ToDateTime(dt1) < Convert.ToDateTime(sin) Then dt1 = sin
                                                     Dim dbconx As New OleDb.OleDbConnection
                                                     dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                     dbconx.Open()
@@ -223,7 +225,7 @@ Partial Module Common
                                                         ' closed. A same-day check-in at or after CHKTIME2
                                                         ' falls through with no update and no button change.
                                                         If Convert.ToDateTime(s) < Convert.ToDateTime(ot) Then
-                                                            Dim dt1 As String = Convert.ToDateTime(sin).ToString("MM/dd/yyyy") & " " & ot
+                                                            Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
                                                             Dim dbconx As New OleDb.OleDbConnection
                                                             dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                             dbconx.Open()
@@ -267,6 +269,7 @@ Partial Module Common
                             End If
                             dbcon2.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dbtype = "S" Then
                     ' For SQL Server, dpkey holds the server used as Data Source. dsvr holds the
@@ -310,6 +313,7 @@ Partial Module Common
                         End If
                         If strconn.Trim.Length > 0 Then
                             Dim dbconn As New SqlClient.SqlConnection(strconn)
+                            Using dbconn
                             dbconn.Open()
                             If dbconn.State = ConnectionState.Open Then
                                 Dim sin As String = ""
@@ -425,9 +429,11 @@ Partial Module Common
                                                     Dim ot As String = dbreader.Item("CHKTIME2").ToString.Trim
                                                     ' Same crossing-midnight test as the Access branch.
                                                     ' An earlier check-in day always closes the visit at
-                                                    ' CHKTIME2 on that day.
-                                                    If CDate(Date.Now.ToString("MM/dd/yyyy")) > CDate(Convert.ToDateTime(sin).ToString("MM/dd/yyyy")) Then
-                                                        Dim dt1 As String = Convert.ToDateTime(sin).ToString("MM/dd/yyyy") & " " & ot
+                                                    ' CHKTIME2 on that day, or at its check-in when it
+                                                    ' began after CHKTIME2.
+                                                    If Date.Today > Convert.ToDateTime(sin).Date Then
+                                                        Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
+                                                        If Convert.ToDateTime(dt1) < Convert.ToDateTime(sin) Then dt1 = sin
                                                         Dim dbconx As New SqlClient.SqlConnection
                                                         dbconx.ConnectionString = strconn
                                                         dbconx.Open()
@@ -451,7 +457,7 @@ Partial Module Common
                                                             ' branch. Otherwise nothing is written and the
                                                             ' buttons stay as they were.
                                                             If Convert.ToDateTime(s) < Convert.ToDateTime(ot) Then
-                                                                Dim dt1 As String = Convert.ToDateTime(sin).ToString("MM/dd/yyyy") & " " & ot
+                                                                Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
                                                                 Dim dbconx As New SqlClient.SqlConnection
                                                                 dbconx.ConnectionString = strconn
                                                                 dbconx.Open()
@@ -494,6 +500,7 @@ Partial Module Common
                                 End If
                                 dbconn.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

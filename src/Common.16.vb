@@ -26,6 +26,7 @@ Partial Module Common
                 If dlevel.Trim().Length > 0 Then
                     If visitin.Trim().Length > 0 Then
                         Dim con As OleDbConnection = New OleDbConnection()
+                        Using con
                         ' dlevel now holds the value Transform gives for dpkey, used as Data
                         ' Source. The quotes keep paths that contain spaces or semicolons intact.
                         con.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dlevel & """;Persist Security Info=False;"
@@ -115,8 +116,8 @@ Partial Module Common
                                         ' check-in day, the visitor is due whatever the check-in
                                         ' time was. Example: a check-in at 18:00 yesterday with
                                         ' CHKTIME2 "17:00" returns yesterday at 17:00.
-                                        If CDate(ndate.ToString("MM/dd/yyyy")) > CDate(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy")) Then
-                                            Dim nwdate As DateTime = Convert.ToDateTime(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy") & " " & chkout)
+                                        If ndate.Date > Convert.ToDateTime(visitin).Date Then
+                                            Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                             Dim cmpdate As DateTime = nwdate
                                             checkout_ = cmpdate.ToString()
                                         Else
@@ -128,7 +129,7 @@ Partial Module Common
                                                 ' not flagged that day; they become due from the
                                                 ' next calendar day through the branch above.
                                                 If Convert.ToDateTime(Convert.ToDateTime(visitin).ToShortTimeString()) < Convert.ToDateTime(chkout) Then
-                                                    Dim nwdate As DateTime = Convert.ToDateTime(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy") & " " & chkout)
+                                                    Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                     Dim cmpdate As DateTime = nwdate
                                                     checkout_ = cmpdate.ToString()
                                                 End If
@@ -140,6 +141,7 @@ Partial Module Common
                             ojbReader.Close()
                         End If
                         con.Close()
+                        End Using
                     End If
                 End If
             ElseIf dlevel.Trim() = "S" Then
@@ -186,6 +188,7 @@ Partial Module Common
                     If dbsvr.Trim.Length > 0 Then
                         If visitin.Trim.Length > 0 Then
                             SqlConnection = New SqlClient.SqlConnection(dbsvr)
+                            Using SqlConnection
                             SqlConnection.Open()
                             If SqlConnection.State = ConnectionState.Open Then
                                 Dim wuser As String = "Admin"
@@ -251,14 +254,14 @@ Partial Module Common
                                             Dim ndate As DateTime = DateTime.Now
                                             ' As in the Access branch, a check-in on an earlier
                                             ' calendar day is always due at that day's CHKTIME2.
-                                            If CDate(ndate.ToString("MM/dd/yyyy")) > CDate(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy")) Then
-                                                Dim nwdate As DateTime = Convert.ToDateTime(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy") & " " & chkout)
+                                            If ndate.Date > Convert.ToDateTime(visitin).Date Then
+                                                Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                 Dim cmpdate As DateTime = nwdate
                                                 checkout_ = cmpdate.ToString()
                                             Else
                                                 If Convert.ToDateTime(DateTime.Now.ToShortTimeString()) > Convert.ToDateTime(chkout) Then
                                                     If Convert.ToDateTime(Convert.ToDateTime(visitin).ToShortTimeString()) < Convert.ToDateTime(chkout) Then
-                                                        Dim nwdate As DateTime = Convert.ToDateTime(Convert.ToDateTime(visitin).ToString("MM/dd/yyyy") & " " & chkout)
+                                                        Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                         Dim cmpdate As DateTime = nwdate
                                                         checkout_ = cmpdate.ToString()
                                                     End If
@@ -270,6 +273,7 @@ Partial Module Common
                                 ojbReader.Close()
                             End If
                             SqlConnection.Close()
+                            End Using
                         End If
                     End If
                 End If

@@ -27,6 +27,7 @@ Partial Module Common
                     ' untouched.
                     If fg0.Trim().Length > 0 Then
                         Dim cnAccess As New OleDbConnection
+                        Using cnAccess
                         ' The decoded path is wrapped in double quotes, so spaces or semicolons in
                         ' the file name do not split the connection string.
                         cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & fg0 & Chr(34) & ";Persist Security Info=False;"
@@ -207,6 +208,7 @@ Partial Module Common
                             'populate violation reasons for report combobox
                             PopulateReportCombo("TBL_VIOLATION_TYPE", "VIOLATION_TYPE", obj.ComboBox79)
                         End If
+                        End Using
                     End If
                 ElseIf fg0.Trim() = "S" Then
                     ' Here dpkey is decoded without the blank check used on the Access path. A
@@ -259,6 +261,7 @@ Partial Module Common
                         End If
                         If cnStr.Trim.Length > 0 Then
                             Dim cnSQLS As New SqlConnection(cnStr)
+                            Using cnSQLS
                             cnSQLS.Open()
                             If cnSQLS.State = ConnectionState.Open Then
                                 cnsql = "SELECT CUSTOM_1,CUSTOM_2,LIST_1,LIST_2 FROM [" & catalogstr & "].[dbo].[TBL_LABEL_TEXT]"
@@ -416,6 +419,7 @@ Partial Module Common
                                 'populate violation reasons for report combobox
                                 PopulateReportCombo("TBL_VIOLATION_TYPE", "VIOLATION_TYPE", obj.ComboBox79)
                             End If
+                            End Using
                         End If
                     End If
                 End If

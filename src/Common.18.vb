@@ -139,8 +139,10 @@ Partial Module Common
                         ACcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & Ans & Chr(34) & ";Persist Security Info=False;"
                         ACcon.Open()
                         If ACcon.State = ConnectionState.Open Then
-                            Dim Query As String = "Update " & tbl & " Set " & fld & "=" & txt & " WHERE ID=" & id
+                            Dim Query As String = "Update " & tbl & " Set " & fld & "=? WHERE ID=?"
                             Dim sqlcmd As OleDbCommand = New OleDbCommand(Query, ACcon)
+                            sqlcmd.Parameters.AddWithValue("@txt", txt)
+                            sqlcmd.Parameters.AddWithValue("@id", id)
                             Dim reader As Integer = sqlcmd.ExecuteNonQuery
 
                             ACcon.Close()
@@ -188,8 +190,10 @@ Partial Module Common
                             Scon = New SqlConnection(constr)
                             Scon.Open()
                             If Scon.State = ConnectionState.Open Then
-                                Dim Query As String = "Update [" & DBs & "].[dbo].[" & tbl & "] Set " & fld & "=" & txt & " WHERE ID=" & id
+                                Dim Query As String = "Update [" & DBs & "].[dbo].[" & tbl & "] Set " & fld & "=@txt WHERE ID=@id"
                                 Dim sqlcmd As SqlCommand = New SqlCommand(Query, Scon)
+                                sqlcmd.Parameters.AddWithValue("@txt", txt)
+                                sqlcmd.Parameters.AddWithValue("@id", id)
                                 Dim reader As Integer = sqlcmd.ExecuteNonQuery
 
                                 Scon.Close()
@@ -221,8 +225,9 @@ Partial Module Common
                         ACcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & Ans & Chr(34) & ";Persist Security Info=False;"
                         ACcon.Open()
                         If ACcon.State = ConnectionState.Open Then
-                            Dim Query As String = "Insert Into " & tbl & "(" & fld & ") Values(" & txt & ")"
+                            Dim Query As String = "Insert Into " & tbl & "(" & fld & ") Values(?)"
                             Dim sqlcmd As OleDbCommand = New OleDbCommand(Query, ACcon)
+                            sqlcmd.Parameters.AddWithValue("@txt", txt)
                             Dim reader As Integer = sqlcmd.ExecuteNonQuery
 
                             ACcon.Close()
@@ -270,8 +275,9 @@ Partial Module Common
                             Scon = New SqlConnection(constr)
                             Scon.Open()
                             If Scon.State = ConnectionState.Open Then
-                                Dim Query As String = "Insert Into [" & DBs & "].[dbo].[" & tbl & "] (" & fld & ") Values(" & txt & ")"
+                                Dim Query As String = "Insert Into [" & DBs & "].[dbo].[" & tbl & "] (" & fld & ") Values(@txt)"
                                 Dim sqlcmd As SqlCommand = New SqlCommand(Query, Scon)
+                                sqlcmd.Parameters.AddWithValue("@txt", txt)
                                 Dim reader As Integer = sqlcmd.ExecuteNonQuery
 
                                 Scon.Close()

@@ -187,7 +187,7 @@ Partial Module Common
                                     ' read wins. Without an ORDER BY, SQL Server does not fix
                                     ' which row that is.
                                     While reader.Read()
-                                        If reader("CHKTIME2") <> "" Then
+                                        If reader("CHKTIME2").ToString <> "" Then
                                             ' Convert.ToDateTime parses with the current culture,
                                             ' so CHKTIME2 must be stored in a format that culture
                                             ' reads.
@@ -223,6 +223,7 @@ Partial Module Common
                                 ' Closing any visit makes the result True.
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
+                                sqldb.Close()
                                 If reader.RecordsAffected > 0 Then CleanupHistory = True
                             End If
                         End If
@@ -237,6 +238,7 @@ Partial Module Common
                                 cmd.Parameters.AddWithValue("@today", CStr(Date.Today))
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
+                                sqldb.Close()
                                 If reader.RecordsAffected > 0 Then CleanupHistory = True
                             End If
                         End If

@@ -32,7 +32,7 @@ Partial Module Common
 
             ' The 1-1 entry is required before any entry is parsed. The loop below also rejects
             ' left-hand 1 paired with any other right-hand number.
-            If str.IndexOf("1-1") = -1 Then
+            If Not ("," & str.Replace(" ", "") & ",").Contains(",1-1,") Then
                 ssg = "It is required to map the Aux ID field to the first field(ID) of the CSV columns listbox."
                 Exit Try
             End If

@@ -31,6 +31,7 @@ Partial Module Common
                         'UPDATE MDB
                         If dt.Trim.Length > 0 Then
                             Dim cn As OleDbConnection = New OleDbConnection()
+                            Using cn
                             ' The file path is wrapped in Chr(34) quotes, so a path with spaces or
                             ' semicolons is read as one Data Source value.
                             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
@@ -42,6 +43,7 @@ Partial Module Common
                                 res = True
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     Catch
                         res = False
@@ -50,15 +52,17 @@ Partial Module Common
                         'UPDATE MDB
                         If dt.Trim.Length > 0 Then
                             Dim cn As OleDbConnection = New OleDbConnection()
+                            Using cn
                             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_CHECK_IN_SM ADD COLUMN NOTIFY_A YESNO, NOTIFY_E YESNO, NOTIFY_V YESNO"
                                 Dim cmd As New OleDbCommand(sql, cn)
                                 Dim ct As Integer = cmd.ExecuteNonQuery()
-                                res = False
+                                res = True
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     Catch
                         res = False
@@ -69,15 +73,17 @@ Partial Module Common
                         'UPDATE MDB
                         If dt.Trim.Length > 0 Then
                             Dim cn As OleDbConnection = New OleDbConnection()
+                            Using cn
                             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_VISIT_HISTORY_A ADD COLUMN GUESTS int, PASS TEXT(25)"
                                 Dim cmd As New OleDbCommand(sql, cn)
                                 Dim ct As Integer = cmd.ExecuteNonQuery()
-                                res = False
+                                res = True
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     Catch
                         res = False
@@ -86,15 +92,17 @@ Partial Module Common
                         'UPDATE MDB
                         If dt.Trim.Length > 0 Then
                             Dim cn As OleDbConnection = New OleDbConnection()
+                            Using cn
                             cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_VISIT_HISTORY_A ADD COLUMN LOGIN TEXT(25)"
                                 Dim cmd As New OleDbCommand(sql, cn)
                                 Dim ct As Integer = cmd.ExecuteNonQuery()
-                                res = False
+                                res = True
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     Catch
                         res = False
@@ -144,6 +152,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     ' The catalog from dsvr goes straight into the bracketed
@@ -155,6 +164,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -162,6 +172,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_CHECK_IN_SM] ADD NOTIFY_A bit, NOTIFY_E bit, NOTIFY_V bit"
@@ -170,6 +181,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -177,6 +189,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_A] ADD GUESTS int, PASS nvarchar(255)"
@@ -185,6 +198,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -192,6 +206,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_A] ADD LOGIN nvarchar(255)"
@@ -200,6 +215,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             ' res is overwritten by every step, so the value returned from this
@@ -209,6 +225,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_E] ADD LOGIN nvarchar(255)"
@@ -217,6 +234,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -224,6 +242,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_V] ADD LOGIN nvarchar(255)"
@@ -232,6 +251,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -239,6 +259,7 @@ Partial Module Common
                         Try
                             If connectionsString.Trim.Length > 0 Then
                                 cn = New SqlConnection(connectionsString)
+                                Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_ASSIGN_PG] ADD LOGIN nvarchar(255)"
@@ -247,6 +268,7 @@ Partial Module Common
                                     res = True
                                     cn.Close()
                                 End If
+                                End Using
                             End If
                         Catch
                             res = False
@@ -282,10 +304,9 @@ Partial Module Common
                         cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
                         cn.Open()
                         If cn.State = ConnectionState.Open Then
-                            ' Formatting and converting back to Date drops the time of day. For
-                            ' example, 3:45 PM on 03/15 becomes 03/15 at 00:00, and the next line
-                            ' makes it 03/14.
-                            Dim expD As Date = Date.Now.ToString("MM/dd/yyyy")
+                            ' Date.Today has no time of day. For example, 3:45 PM on 03/15 gives
+                            ' 03/15 at 00:00, and the next line makes it 03/14.
+                            Dim expD As Date = Date.Today
                             ' Yesterday's date keeps CorrectStatus from turning these rows Active
                             ' again, since it only reactivates rows whose EXP_DATE is today or
                             ' later.
@@ -345,7 +366,7 @@ Partial Module Common
                             cn = New SqlConnection(connectionsString)
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
-                                Dim expD As Date = Date.Now.ToString("MM/dd/yyyy")
+                                Dim expD As Date = Date.Today
                                 expD = expD.AddDays(-1)
                                 ' SqlClient binds by name, so here the parameter names, not their
                                 ' order, must match @EXP_DATE and @RelID.
@@ -391,16 +412,17 @@ Partial Module Common
                     If dt.Trim.Length > 0 Then
                         ' The time is dropped, so a member whose EXP_DATE is today is still Active
                         ' for the whole day.
-                        Dim curD As Date = Date.Now.ToString("MM/dd/yyyy")
+                        Dim curD As Date = Date.Today
                         Dim cn As OleDbConnection = New OleDbConnection()
                         cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dt & Chr(34) & ";Persist Security Info=False;"
                         cn.Open()
                         If cn.State = ConnectionState.Open Then
-                            ' curD is joined into an Access #date# literal, and CDate turns the
-                            ' stored EXP_DATE text into a date so the two are compared as dates
-                            ' and not as strings.
-                            Dim sql As String = "Update TBL_MEMBERS Set MEMBER_AUTH='Inactive' Where MEMBER_AUTH ='Active' and CDate(EXP_DATE) < #" & curD & "#"
+                            ' curD is passed as a date parameter, and CDate turns the stored
+                            ' EXP_DATE text into a date so the two are compared as dates and not
+                            ' as strings.
+                            Dim sql As String = "Update TBL_MEMBERS Set MEMBER_AUTH='Inactive' Where MEMBER_AUTH ='Active' and CDate(EXP_DATE) < ?"
                             Dim cmd As New OleDbCommand(sql, cn)
+                            cmd.Parameters.AddWithValue("@curD", curD)
                             Dim ct As Integer = cmd.ExecuteNonQuery()
                             If ct > 0 Then
                                 res = True
@@ -414,8 +436,9 @@ Partial Module Common
                             ' This pass reactivates any Inactive member with a current expiry. To
                             ' keep someone Inactive, EXP_DATE has to be before today, as
                             ' DeactivateFam sets it.
-                            Dim sqls As String = "Update TBL_MEMBERS Set MEMBER_AUTH='Active' Where MEMBER_AUTH ='Inactive' and CDate(EXP_DATE) >= #" & curD & "#"
+                            Dim sqls As String = "Update TBL_MEMBERS Set MEMBER_AUTH='Active' Where MEMBER_AUTH ='Inactive' and CDate(EXP_DATE) >= ?"
                             Dim cmds As New OleDbCommand(sqls, cn)
+                            cmds.Parameters.AddWithValue("@curD", curD)
                             Dim ct As Integer = cmds.ExecuteNonQuery()
                             If ct > 0 Then
                                 res = True

@@ -191,7 +191,7 @@ Partial Module Common
                                         ' Both sides are cut to the date alone, so a pass is still
                                         ' listed for the whole of its expiry day and is skipped
                                         ' only from the next day on.
-                                        If CDate(DateTime.Now.ToString("MM/dd/yyyy")) > CDate(ped.ToString("MM/dd/yyyy")) Then
+                                        If Date.Today > ped.Date Then
                                             Continue While
                                         End If
                                     End If
@@ -261,7 +261,7 @@ Partial Module Common
                                         If readers.Item("E_DATE").ToString.Trim.Length > 0 Then
                                             Dim ped As DateTime = Convert.ToDateTime(readers.Item("E_DATE").ToString.Trim)
                                             ' Same day-level expiry rule as in the Access branch.
-                                            If CDate(DateTime.Now.ToString("MM/dd/yyyy")) > CDate(ped.ToString("MM/dd/yyyy")) Then
+                                            If Date.Today > ped.Date Then
                                                 Continue While
                                             End If
                                         End If
@@ -281,7 +281,7 @@ Partial Module Common
     End Sub
     ''' <summary>
     ''' Reads how many guest visits remain on the pass chosen in ComboBox56 for the member in txtID.
-    ''' Returns True when ap is nonzero. Returns False when no id is given, no matching row exists
+    ''' Returns True when ap is above 0. Returns False when no id is given, no matching row exists
     ''' or any step fails. Error text goes to ErrorStatusLabel.
     ''' </summary>
     Public Function RetrievePRecord(obj As Main) As Boolean
@@ -354,7 +354,9 @@ Partial Module Common
                                         RetrievePRecord = True
 
                                         ' Only the first matching row is looked at.
-                                        Return ap <> 0
+                                        reader2.Close()
+                                        conne.Close()
+                                        Return ap > 0
                                     End While
                                 End If
                             Catch
@@ -385,18 +387,20 @@ Partial Module Common
                                 Dim Str2 As String = "SELECT * FROM TBL_ASSIGN_PG WHERE MEMBER_ID=? And PT_VAL=? And PO_VAL=?"
 
                                 If obj.TextBox63.Text.Trim.Length > 0 Then
-                                    Str2 = Str2 & " UNION Select * FROM TBL_ASSIGN_PG WHERE PO_VAL like '%Family%' AND MEMBER_ID IN (Select MEMBER_ID FROM TBL_MEMBERS WHERE RelID=?)"
+                                    Str2 = Str2 & " UNION Select * FROM TBL_ASSIGN_PG WHERE PO_VAL like '%Family%' AND MEMBER_ID IN (Select MEMBER_ID FROM TBL_MEMBERS WHERE RelID=?) AND PT_VAL=? AND PO_VAL=?"
                                 End If
 
                                 Dim cmd2 As New OleDbCommand(Str2, conne)
                                 ' Parameters bind by position: TextBox63 as MEMBER_ID, then the
-                                ' pass type, then the pass name, then TextBox63 again as RelID for
-                                ' the UNION part.
+                                ' pass type, then the pass name, then TextBox63 again as RelID and
+                                ' the pass type and name again for the UNION part.
                                 cmd2.Parameters.Add("?", OleDbType.Integer).Value = obj.TextBox63.Text.Trim
                                 cmd2.Parameters.AddWithValue("?", pt)
                                 cmd2.Parameters.AddWithValue("?", pn)
                                 If obj.TextBox63.Text.Trim.Length > 0 Then
                                     cmd2.Parameters.AddWithValue("?", obj.TextBox63.Text)
+                                    cmd2.Parameters.AddWithValue("?", pt)
+                                    cmd2.Parameters.AddWithValue("?", pn)
                                 End If
                                 Dim reader2 As OleDbDataReader = cmd2.ExecuteReader
                                 Try
@@ -422,7 +426,9 @@ Partial Module Common
 
                                             RetrievePRecord = True
 
-                                            Return ap <> 0
+                                            reader2.Close()
+                                            conne.Close()
+                                            Return ap > 0
 
                                         End While
                                     End If
@@ -434,7 +440,7 @@ Partial Module Common
                                 reader2.Close()
                                 conne.Close()
 
-                                Return ap <> 0
+                                Return ap > 0
                             End If
                         End If
                     End If
@@ -515,7 +521,9 @@ Partial Module Common
 
                                             RetrievePRecord = True
 
-                                            Return ap <> 0
+                                            reader2.Close()
+                                            conns.Close()
+                                            Return ap > 0
                                         End While
                                     End If
                                 Catch
@@ -546,7 +554,7 @@ Partial Module Common
                                     If obj.TextBox63.Text.Trim.Length > 0 Then
                                         ' Unqualified table names here resolve in the Initial
                                         ' Catalog of the connection.
-                                        Str2 = Str2 & " UNION Select * FROM TBL_ASSIGN_PG WHERE PO_VAL like '%Family%' AND MEMBER_ID IN (Select MEMBER_ID FROM TBL_MEMBERS WHERE RelID=@relid)"
+                                        Str2 = Str2 & " UNION Select * FROM TBL_ASSIGN_PG WHERE PO_VAL like '%Family%' AND MEMBER_ID IN (Select MEMBER_ID FROM TBL_MEMBERS WHERE RelID=@relid) AND PT_VAL=@pt AND PO_VAL=@pn"
                                     End If
 
                                     Dim cmd2 As New SqlCommand(Str2, conns)
@@ -580,7 +588,9 @@ Partial Module Common
 
                                                 RetrievePRecord = True
 
-                                                Return ap <> 0
+                                                reader2.Close()
+                                                conns.Close()
+                                                Return ap > 0
 
                                             End While
                                         End If
@@ -592,7 +602,7 @@ Partial Module Common
                                     reader2.Close()
                                     conns.Close()
 
-                                    Return ap <> 0
+                                    Return ap > 0
 
                                 End If
                             End If
@@ -605,7 +615,7 @@ Partial Module Common
             RetrievePRecord = False
         End Try
         ' When no row matched, ap is still 0 and the result is False.
-        Return ap <> 0
+        Return ap > 0
     End Function
 
     ''' <summary>

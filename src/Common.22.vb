@@ -27,6 +27,7 @@ Partial Module Common
                     If rv.Trim.Length > 0 Then
                         Dim DBCon As OleDbConnection
                         DBCon = New OleDbConnection
+                        Using DBCon
                         ' The path is wrapped in quotes so that a path with spaces stays one Data
                         ' Source value.
                         DBCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & rv & Chr(34) & ";Persist Security Info=False;"
@@ -63,6 +64,7 @@ Partial Module Common
                             End If
                             DBCon.Close()
                         End If
+                        End Using
                     Else
 
                     End If
@@ -110,6 +112,7 @@ Partial Module Common
 
                         If Constr.Trim.Length > 0 Then
                             sqlcon = New SqlConnection(Constr)
+                            Using sqlcon
                             sqlcon.Open()
                             If sqlcon.State = ConnectionState.Open Then
 
@@ -137,6 +140,7 @@ Partial Module Common
                                 End If
                                 sqlcon.Close()
                             End If
+                            End Using
                         End If
                     Else
 

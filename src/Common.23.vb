@@ -111,8 +111,8 @@ Partial Module Common
                 Dim sql As String = "UPDATE " & SubTableName(svr, "TBL_ASSIGN_PG") & " SET PGU={0} WHERE MEMBER_ID={1} AND PT_VAL={2} AND PO_VAL={3}"
                 UsePassGuests = SubCommand(con, svr, sql, "@pgu", used, "@id", CLng(frm.txtID.Text.Trim), "@pt", pass(0).Trim, "@pn", pass(1).Trim).ExecuteNonQuery() > 0
                 If Not UsePassGuests AndAlso frm.TextBox63.Text.Trim.Length > 0 Then
-                    sql &= " OR (PO_VAL LIKE '%Family%' AND MEMBER_ID IN (SELECT MEMBER_ID FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID={4}))"
-                    UsePassGuests = SubCommand(con, svr, sql, "@pgu", used, "@id", frm.TextBox63.Text.Trim, "@pt", pass(0).Trim, "@pn", pass(1).Trim, "@relid", frm.TextBox63.Text).ExecuteNonQuery() > 0
+                    sql &= " OR (PO_VAL LIKE '%Family%' AND MEMBER_ID IN (SELECT MEMBER_ID FROM " & SubTableName(svr, "TBL_MEMBERS") & " WHERE RelID={4}) AND PT_VAL={5} AND PO_VAL={6})"
+                    UsePassGuests = SubCommand(con, svr, sql, "@pgu", used, "@id", frm.TextBox63.Text.Trim, "@pt", pass(0).Trim, "@pn", pass(1).Trim, "@relid", frm.TextBox63.Text, "@pt2", pass(0).Trim, "@pn2", pass(1).Trim).ExecuteNonQuery() > 0
                 End If
                 con.Close()
             End If

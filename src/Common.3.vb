@@ -38,7 +38,7 @@ Partial Module Common
                             sSQL = ""
                             Dim sdob As String = ","
                             If frm.txtDob.Text.Trim <> "/  /" Then
-                                sdob = ",DOB=#" & Convert.ToDateTime(frm.txtDob.Text.Trim) & "#,"
+                                sdob = ",DOB=#" & Convert.ToDateTime(frm.txtDob.Text.Trim).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#,"
                             ElseIf frm.txtDob.Text.Trim = "/  /" Then
                                 sdob = ",DOB=NULL,"
                             End If
@@ -75,6 +75,7 @@ Partial Module Common
 
                                 If data.Length > 1000000 Then
                                     MsgBox("This image is too large. Images must be less than 1 Mb.")
+                                    conn.Close()
                                     Exit Function
                                 Else
                                     '=========================================================================
@@ -97,7 +98,7 @@ Partial Module Common
                             If frm.PictureBox2.Image IsNot Nothing Then
                                 Dim ms2 As New MemoryStream
                                 frm.PictureBox2.Image.Save(CType(ms2, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
-                                Dim data As Byte() = ms2.GetBuffer
+                                Dim data As Byte() = ms2.ToArray
                                 cmd.Parameters.Add("@photo2", OleDbType.Binary).Value = data
 
                                 If profileCount > 1 Then
@@ -210,7 +211,7 @@ Partial Module Common
                                 sSQL = ""
                                 Dim sdob As String = ","
                                 If frm.txtDob.Text.Trim <> "/  /" Then
-                                    sdob = ",DOB='" & Convert.ToDateTime(frm.txtDob.Text.Trim) & "',"
+                                    sdob = ",DOB='" & Convert.ToDateTime(frm.txtDob.Text.Trim).ToString("s") & "',"
                                 ElseIf frm.txtDob.Text.Trim = "/  /" Then
                                     sdob = ",DOB=NULL,"
                                 End If
@@ -251,6 +252,7 @@ Partial Module Common
 
                                     If data.Length > 1000000 Then
                                         MsgBox("This image is too large. Images must be less than 1 Mb.")
+                                        conn.Close()
                                         Exit Function
                                     Else
                                         '=========================================================================
@@ -273,7 +275,7 @@ Partial Module Common
                                 If frm.PictureBox2.Image IsNot Nothing Then
                                     Dim ms2 As New MemoryStream
                                     frm.PictureBox2.Image.Save(CType(ms2, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
-                                    Dim data As Byte() = ms2.GetBuffer
+                                    Dim data As Byte() = ms2.ToArray
                                     cmd.Parameters.Add("@photo2", SqlDbType.Binary).Value = data
 
                                     If profileCount > 1 Then

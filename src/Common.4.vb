@@ -247,6 +247,7 @@ Partial Module Common
                     If prv.Trim.Length > 0 Then
                         Dim acc_conn As OleDbConnection = New OleDbConnection()
                         acc_conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & prv & """;Persist Security Info=False;"
+                        Using acc_conn
                         acc_conn.Open()
                         If acc_conn.State = ConnectionState.Open Then
                             ' If all five search values are empty, the statement ends in "WHERE ".
@@ -367,6 +368,7 @@ Partial Module Common
                         Else
                             SearchTrack = Nothing
                         End If
+                        End Using
                     Else
                         'set data path
                     End If
@@ -409,6 +411,7 @@ Partial Module Common
                         End If
                         If conpath.Trim.Length > 0 Then
                             sql_conn = New SqlClient.SqlConnection(conpath)
+                            Using sql_conn
                             sql_conn.Open()
                             If sql_conn.State = ConnectionState.Open Then
                                 Dim sqlquery As String = "SELECT * FROM [" & dat & "].[dbo].[TBL_MEMBERS] LEFT JOIN [" & dat & "].[dbo].[TBL_MEMBERS_SM] ON TBL_MEMBERS.MEMBER_ID=TBL_MEMBERS_SM.MEMBER_ID WHERE "
@@ -449,14 +452,12 @@ Partial Module Common
                                 If dob.Trim.Length > 0 Then
                                     If sqlquery.Contains("LNAME=") Or sqlquery.Contains("FNAME=") Or sqlquery.Contains("LIKE") Then
                                         sqlquery &= " AND TBL_MEMBERS.DOB=@dob"
-                                        ' In this branch the parsed date is turned back into text
-                                        ' with CStr. SQL Server therefore receives a string in the
-                                        ' current culture's format and converts it itself to
-                                        ' compare with DOB.
-                                        pars.Add(New SqlClient.SqlParameter("@dob", CStr(Convert.ToDateTime(dob))))
+                                        ' The parsed date goes to SQL Server as a date, so the
+                                        ' server's language setting does not change its reading.
+                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob)))
                                     Else
                                         sqlquery &= "TBL_MEMBERS.DOB=@dob"
-                                        pars.Add(New SqlClient.SqlParameter("@dob", CStr(Convert.ToDateTime(dob))))
+                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob)))
                                     End If
                                 End If
                                 If add.Trim.Length > 0 Then
@@ -516,6 +517,7 @@ Partial Module Common
                             Else
                                 SearchTrack = Nothing
                             End If
+                            End Using
                         Else
                             SearchTrack = Nothing
                         End If

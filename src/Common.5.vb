@@ -21,6 +21,7 @@ Partial Module Common
                     End If
                     If dtkey.Trim.Length > 0 Then
                         Dim connImp As New OleDb.OleDbConnection
+                        Using connImp
                         connImp.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" + dtkey + """;Persist Security Info=False;"
                         connImp.Open()
                         If connImp.State = ConnectionState.Open Then
@@ -115,6 +116,7 @@ Partial Module Common
                             Next
                             connImp.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dtkey.Trim = "S" Then
                     dtkey = Common.Transform(My.Settings.dpkey, "123")
@@ -152,6 +154,7 @@ Partial Module Common
                         If connstring.Trim.Length > 0 Then
                             Dim connImp As SqlClient.SqlConnection
                             connImp = New SqlClient.SqlConnection(connstring)
+                            Using connImp
                             connImp.Open()
                             If connImp.State = ConnectionState.Open Then
                                 Dim imgpath As String = obj3.Text.Trim
@@ -244,6 +247,7 @@ Partial Module Common
                                 connImp.Close()
 
                             End If
+                            End Using
                         End If
                     End If
                 End If
@@ -251,7 +255,9 @@ Partial Module Common
             End If
             Return srta.ToString + "*" + srti.ToString + "*" + srtu.ToString
         Catch ex As Exception
-
+            ' The row that failed and the rows after it are not imported, so they count as failed.
+            WriteLogToFile(Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt"), srta + srti + srtu + 1)
+            srti = Common.sqlinsarraycount - srta - srtu
             Return srta.ToString + "*" + srti.ToString + "*" + srtu.ToString
         End Try
 

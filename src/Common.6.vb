@@ -27,6 +27,7 @@ Partial Module Common
                     If My.Settings.dpkey.Trim.Length > 0 Then dtb = Transform(My.Settings.dpkey, "123") Else dtb = ""
                     If dtb.Trim.Length > 0 Then
                         Dim dcn As New OleDbConnection
+                        Using dcn
                         dcn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" + dtb + """;Persist Security Info=False;"
                         dcn.Open()
                         If dcn.State = ConnectionState.Open Then
@@ -48,16 +49,15 @@ Partial Module Common
                             End If
                             Dim seg2 As Boolean = False
                             ' An empty REL_ID means this is the main member's first family member.
-                            ' The main member's own ID becomes the shared RelID. Storing it on Tag
-                            ' means later additions find it in Tag and skip the self-link update.
+                            ' The main member's own ID becomes the shared RelID. It is stored on
+                            ' Tag once the self-link update succeeds, so later additions find it
+                            ' there and skip that update.
                             If REL_ID.Trim.Length = 0 Then
                                 REL_ID = frm.txtID.Text.Trim
-                                frm.txtID.Tag = REL_ID
                                 seg2 = True
                             End If
-                            ' Formatting to a date-only string and parsing it back sets the
-                            ' enrollment time to midnight of today.
-                            Dim enrollDate As Date = Convert.ToDateTime(Date.Now.ToString("MM/dd/yyyy"))
+                            ' Date.Today sets the enrollment time to midnight of today.
+                            Dim enrollDate As Date = Date.Today
                             ' An unparseable expiry text throws here, before any row is written,
                             ' and the function returns False.
                             Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim)
@@ -98,7 +98,7 @@ Partial Module Common
                             If frm.PictureBox4.Visible Then
                                 Dim fs As New System.IO.MemoryStream
                                 frm.PictureBox4.Image.Save(fs, System.Drawing.Imaging.ImageFormat.Jpeg)
-                                Dim img() As Byte = fs.GetBuffer
+                                Dim img() As Byte = fs.ToArray
                                 dcom.Parameters.Add("@photo", OleDbType.Binary).Value = img
                             End If
                             Dim n As Integer = dcom.ExecuteNonQuery
@@ -137,7 +137,10 @@ Partial Module Common
                                         dcom.Parameters.AddWithValue("@relid", REL_ID)
                                         dcom.Parameters.AddWithValue("@id", frm.txtID.Text.Trim)
                                         n = dcom.ExecuteNonQuery
-                                        If n > 0 Then fl = True
+                                        If n > 0 Then
+                                            fl = True
+                                            frm.txtID.Tag = REL_ID
+                                        End If
                                     Else
                                         fl = True
                                     End If
@@ -145,6 +148,7 @@ Partial Module Common
                             End If
                             dcn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dtb.Trim = "S" Then
                     ' In this branch dpkey supplies the server for Data Source and dsvr supplies
@@ -174,6 +178,7 @@ Partial Module Common
                         End If
                         If cnstr.Trim.Length > 0 Then
                             Dim dcn As New SqlConnection(cnstr)
+                            Using dcn
                             dcn.Open()
                             If dcn.State = ConnectionState.Open Then
 
@@ -189,10 +194,9 @@ Partial Module Common
                                 Dim seg2 As Boolean = False
                                 If REL_ID.Trim.Length = 0 Then
                                     REL_ID = frm.txtID.Text.Trim
-                                    frm.txtID.Tag = REL_ID
                                     seg2 = True
                                 End If
-                                Dim enrollDate As Date = Convert.ToDateTime(Date.Now.ToString("MM/dd/yyyy"))
+                                Dim enrollDate As Date = Date.Today
                                 Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim)
                                 If frm.PictureBox4.Visible Then
                                     Str = "Insert Into [" + dsc + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
@@ -230,7 +234,7 @@ Partial Module Common
                                 If frm.PictureBox4.Visible Then
                                     Dim fs As New System.IO.MemoryStream
                                     frm.PictureBox4.Image.Save(fs, System.Drawing.Imaging.ImageFormat.Jpeg)
-                                    Dim img() As Byte = fs.GetBuffer
+                                    Dim img() As Byte = fs.ToArray
                                     dcom.Parameters.Add("@photo", SqlDbType.Binary).Value = img
                                 End If
                                 Dim n As Integer = dcom.ExecuteNonQuery
@@ -257,7 +261,10 @@ Partial Module Common
                                             dcom.Parameters.AddWithValue("@relid", REL_ID)
                                             dcom.Parameters.AddWithValue("@id", frm.txtID.Text.Trim)
                                             n = dcom.ExecuteNonQuery
-                                            If n > 0 Then fl = True
+                                            If n > 0 Then
+                                                fl = True
+                                                frm.txtID.Tag = REL_ID
+                                            End If
                                         Else
                                             fl = True
                                         End If
@@ -265,6 +272,7 @@ Partial Module Common
                                 End If
                                 dcn.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

@@ -33,6 +33,7 @@ Partial Module Common
                     End If
                     If val.Trim.Length > 0 Then
                         Dim cn As New OleDb.OleDbConnection
+                        Using cn
                         ' The path is wrapped in double quotes so spaces or semicolons inside it
                         ' stay part of the Data Source value.
                         cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & val & Chr(34) & ";" &
@@ -117,14 +118,14 @@ Partial Module Common
                                 Dim stream As New MemoryStream()
                                 ' Each photo is stored as JPEG, whatever format it was loaded in.
                                 frm.imgClient2.Image.Save(stream, Drawing.Imaging.ImageFormat.Jpeg)
-                                Dim data As Byte() = stream.GetBuffer()
+                                Dim data As Byte() = stream.ToArray()
                                 cmd.Parameters.Add("@photo", OleDbType.Binary).Value = data
                             End If
 
                             If frm.PictureBox2.Image IsNot Nothing Then
                                 Dim stream As New MemoryStream()
                                 frm.PictureBox2.Image.Save(stream, Drawing.Imaging.ImageFormat.Jpeg)
-                                Dim data As Byte() = stream.GetBuffer()
+                                Dim data As Byte() = stream.ToArray()
                                 cmd.Parameters.Add("@photo2", OleDbType.Binary).Value = data
                             End If
                             Dim result = cmd.ExecuteNonQuery()
@@ -142,6 +143,7 @@ Partial Module Common
                             End If
                             cn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf val.Trim = "S" Then
                     ' In this branch dpkey supplies the Data Source and dsvr the Initial Catalog.
@@ -186,6 +188,7 @@ Partial Module Common
 
                         If connString.Trim.Length > 0 Then
                             Dim connection As New SqlConnection(connString)
+                            Using connection
                             connection.Open()
                             If connection.State = ConnectionState.Open Then
                                 Dim query As String = ""
@@ -255,14 +258,14 @@ Partial Module Common
                                 If frm.imgClient2.Visible Then
                                     Dim stream As New MemoryStream()
                                     frm.imgClient2.Image.Save(stream, Drawing.Imaging.ImageFormat.Jpeg)
-                                    Dim data As Byte() = stream.GetBuffer()
+                                    Dim data As Byte() = stream.ToArray()
                                     cmd.Parameters.Add("@photo", SqlDbType.Binary).Value = data
                                 End If
 
                                 If frm.PictureBox2.Image IsNot Nothing Then
                                     Dim stream As New MemoryStream()
                                     frm.PictureBox2.Image.Save(stream, Drawing.Imaging.ImageFormat.Jpeg)
-                                    Dim data As Byte() = stream.GetBuffer()
+                                    Dim data As Byte() = stream.ToArray()
                                     cmd.Parameters.Add("@photo2", SqlDbType.Binary).Value = data
                                 End If
                                 ' The identity comes back as a numeric value and is converted to
@@ -277,6 +280,7 @@ Partial Module Common
                                 End If
                                 connection.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

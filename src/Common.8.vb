@@ -26,6 +26,7 @@ Partial Module Common
                     If (c.Trim.Length > 0) Then
 
                         Dim cn As New OleDbConnection()
+                        Using cn
                         ' The path is wrapped in double quotes so that spaces or semicolons in it
                         ' stay part of one Data Source value.
                         cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
@@ -68,6 +69,7 @@ Partial Module Common
                             End If
                             cn.Close()
                         End If
+                        End Using
                     End If
 
                 ElseIf (c.Trim = "S") Then
@@ -115,6 +117,7 @@ Partial Module Common
 
                         If (cs.Trim.Length > 0) Then
                             Dim cn As New SqlConnection(cs)
+                            Using cn
                             cn.Open()
                             If (cn.State = ConnectionState.Open) Then
                                 ' The table is qualified with the catalog from dsvr. SqlClient
@@ -147,6 +150,7 @@ Partial Module Common
                                 End If
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     End If
 
@@ -180,6 +184,7 @@ Partial Module Common
                     If (c.Trim.Length > 0) Then
 
                         Dim cn As New OleDbConnection()
+                        Using cn
                         cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
                         cn.Open()
 
@@ -230,6 +235,7 @@ Partial Module Common
                                     ' A second connection to the same file is opened while cn is
                                     ' still open.
                                     Dim cn1 As New OleDbConnection()
+                                    Using cn1
                                     cn1.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
                                     cn1.Open()
                                     Dim mcmd1 As New OleDbCommand(q, cn1)
@@ -252,6 +258,7 @@ Partial Module Common
                                     End If
                                     cn1.Close()
 
+                                    End Using
                                 Else
                                     ' Reached when there is no assignment or the violation is
                                     ' excused. The violation insert alone makes the result True.
@@ -261,6 +268,7 @@ Partial Module Common
                             End If
                             cn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf (c.Trim = "S") Then
 
@@ -300,6 +308,7 @@ Partial Module Common
 
                         If (cs.Trim.Length > 0) Then
                             Dim cn As New SqlConnection(cs)
+                            Using cn
                             cn.Open()
                             If (cn.State = ConnectionState.Open) Then
                                 Dim v As String = "no"
@@ -337,6 +346,7 @@ Partial Module Common
                                         ' The detention insert runs on its own connection built
                                         ' from the same connection string.
                                         Dim cn1 As New SqlConnection(cs)
+                                        Using cn1
                                         cn1.Open()
                                         Dim mcmd1 As New SqlCommand(q, cn1)
                                         mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
@@ -350,6 +360,7 @@ Partial Module Common
                                         End If
                                         cn1.Close()
 
+                                        End Using
                                     Else
                                         AddMemberViolation = True
                                     End If
@@ -357,6 +368,7 @@ Partial Module Common
                                 End If
                                 cn.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

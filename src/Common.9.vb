@@ -24,6 +24,7 @@ Partial Module Common
                     End If
                     If dbsource.Trim().Length > 0 Then
                         Dim conn As OleDbConnection = New OleDbConnection
+                        Using conn
                         ' The path is wrapped in double quotes inside Data Source, so a path
                         ' containing spaces or semicolons stays one value.
                         conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbsource & """;Persist Security Info=False;"
@@ -113,6 +114,7 @@ Partial Module Common
                             DR.Close()
                             conn.Close()
                         End If
+                        End Using
                     End If
                 ElseIf dbsource.Trim() = "S" Then
                     ' In this branch dpkey supplies the SQL Server Data Source rather than a file
@@ -160,6 +162,7 @@ Partial Module Common
                         End If
                         If strconn.Trim().Length > 0 Then
                             conn = New SqlConnection(strconn)
+                            Using conn
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
                                 Dim query As String
@@ -233,6 +236,7 @@ Partial Module Common
                                 DR.Close()
                                 conn.Close()
                             End If
+                            End Using
                         End If
                     End If
                 End If

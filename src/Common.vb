@@ -253,6 +253,7 @@ Partial Module Common
                 carray = r_regex.Split(strfilecontent(0))
                 num_cols = UBound(carray)
                 ReDim strfilearray(num_rows, num_cols)
+                Dim k As Integer = 0
                 For i As Integer = 0 To num_rows
                     If strfilecontent(i).Trim.Length > 0 Then
                         carray = r_regex.Split(strfilecontent(i).Replace("'", " "))
@@ -260,14 +261,16 @@ Partial Module Common
                         If Not tnc = num_cols Then
                             num_cols = 0
                             num_rows = 0
+                            streader.Close()
                             Exit Sub
                         Else
                             For j As Integer = 0 To tnc
                                 If Left(carray(j).Trim(), 1) = Chr(34) And Right(carray(j).Trim(), 1) = Chr(34) Then
                                     carray(j) = Trim(Mid(carray(j).Trim(), 2, Len(carray(j).Trim()) - 2))
                                 End If
-                                strfilearray(i, j) = carray(j).Trim()
+                                strfilearray(k, j) = carray(j).Trim()
                             Next
+                            k += 1
                         End If
                     Else
                         num_rows = num_rows - 1
@@ -374,7 +377,7 @@ Partial Module Common
                             End If
                             If memb_col.ToLower.Contains("enroll_date") Then
                                 If csv_col.Trim.Length = 0 Then
-                                    enrdate = DateTime.Now.ToString("MM/dd/yyyy")
+                                    enrdate = CStr(Date.Today)
                                 Else
                                     enrdate = csv_col
                                 End If
@@ -387,7 +390,7 @@ Partial Module Common
                             Else
                                 If memb_col.ToLower.Contains("exp_date") Then
                                     If csv_col.Trim.Length = 0 Then
-                                        expdate = "12/31/2099"
+                                        expdate = CStr(#12/31/2099#)
                                     Else
                                         expdate = csv_col
                                     End If
@@ -494,7 +497,7 @@ Partial Module Common
                         fstring = fstring.Substring(0, Len(fstring) - 1)
                         vstring = vstring.Substring(0, Len(vstring) - 1)
                         If Not fstring.ToLower.Contains("enroll_date") Then
-                            enrdate = DateTime.Now.ToString("MM/dd/yyyy")
+                            enrdate = CStr(Date.Today)
                             fstring &= ",ENROLL_DATE"
                             If Transform(My.Settings.dtkey, "123") = "A" Then
                                 vstring &= ",#" & Convert.ToDateTime(enrdate) & "#"
@@ -504,7 +507,7 @@ Partial Module Common
                         End If
 
                         If Not fstring.ToLower.Contains("exp_date") Then
-                            expdate = "12/31/2099"
+                            expdate = CStr(#12/31/2099#)
                             fstring &= ",EXP_DATE"
                             If Transform(My.Settings.dtkey, "123") = "A" Then
                                 vstring &= ",#" & Convert.ToDateTime(expdate) & "#"

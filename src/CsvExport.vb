@@ -13,7 +13,7 @@ Module CsvExport
             Dim stb As New StringBuilder
             Dim strline As String = String.Empty
             For C As Integer = 0 To lv.Columns.Count - 1
-                strline += String.Format("{0},", lv.Columns(C).Text)
+                strline += String.Format("{0},", CsvField(lv.Columns(C).Text))
             Next
 
             ' This drops the trailing comma. With no columns the string is empty, Substring
@@ -24,7 +24,7 @@ Module CsvExport
             For Each lvi As ListViewItem In lv.Items
                 ' SubItems(0) is the item's own text, so each row starts with the first column.
                 For Each lvsi As ListViewItem.ListViewSubItem In lvi.SubItems
-                    strline += String.Format("{0},", lvsi.Text)
+                    strline += String.Format("{0},", CsvField(lvsi.Text))
                 Next
 
                 stb.AppendLine(strline.Substring(0, strline.Length - 1))
@@ -39,6 +39,15 @@ Module CsvExport
         Catch
             Return False
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Quotes a value that holds a comma, a quote or a line break, doubling its quotes, so that it
+    ''' stays one CSV field.
+    ''' </summary>
+    Private Function CsvField(ByVal value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
 End Module

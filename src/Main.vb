@@ -270,8 +270,8 @@ Public Class Main
             Dim id As String = txtID.Text.Trim
             If guests > 0 Then UsePassGuests(Me, pu + guests)
             If Not QuerySubTrack(id) Then AddSubTrack(TextBox40.Text.Trim.Replace("'", "''") & "'," & id & ",'','','','','")
-            UpdateMPoint(id, CStr(Val(GetMPoint(id)) + Val(GetPoint("TBL_CUSTOM_1", ComboBox3.Text)) + Val(GetPoint("TBL_CUSTOM_2", ComboBox4.Text))))
-            ErrorStatusLabel.Text = "Checked in."
+            Dim saved As Boolean = UpdateMPoint(id, CStr(Val(GetMPoint(id)) + Val(GetPoint("TBL_CUSTOM_1", ComboBox3.Text)) + Val(GetPoint("TBL_CUSTOM_2", ComboBox4.Text))))
+            ErrorStatusLabel.Text = If(saved, "Checked in.", "Checked in, but the points could not be saved.")
             If IsNotifySet("NOTIFY_A") AndAlso TextBox26.Text.Trim.Length > 0 Then SendEmail(TextBox26.Text.Trim, txtFname.Text, txtLname.Text, Me)
         Else
             ErrorStatusLabel.Text = "Check-in failed."
@@ -624,7 +624,7 @@ Public Class Main
             {TextBox87, "TBL_LABEL_TEXT", "BOX_1"}, {TextBox79, "TBL_LABEL_TEXT", "LIST_1"}, {TextBox78, "TBL_LABEL_TEXT", "LIST_2"},
             {TextBox86, "TBL_LABEL_TEXT", "BOX_2"}, {TextBox89, "TBL_LABEL_TEXT_SM", "LIST_3"}, {TextBox88, "TBL_LABEL_TEXT_SM", "LIST_4"}}
         For i As Integer = 0 To captions.GetUpperBound(0)
-            Dim text As String = "'" & CType(captions(i, 0), TextBox).Text.Trim.Replace("'", "''") & "'"
+            Dim text As String = CType(captions(i, 0), TextBox).Text.Trim
             Dim firstRow As New TextBox()
             RetrieveLabel(CStr(captions(i, 1)), "ID", firstRow)
             If firstRow.Text.Length = 0 Then
@@ -650,7 +650,7 @@ Public Class Main
             ErrorStatusLabel.Text = "The value is already in the list."
             Exit Sub
         End If
-        InsertLogin(ListTables(i, 1), ListTables(i, 2), "'" & value.Replace("'", "''") & "'")
+        InsertLogin(ListTables(i, 1), ListTables(i, 2), value)
         RetrieveLOV(ListTables(i, 1), ListTables(i, 2), ListBox307)
         LoadCaptionsAndLists()
         TextBox307.Text = ""

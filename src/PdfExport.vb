@@ -13,6 +13,7 @@ Module PdfExport
 
       'Create document and PDF writer instances
       Dim fs As New FileStream(WorkingFile, FileMode.Create)
+      Using fs
 
       ' Landscape A4 with 10-point margins on every side.
       Dim pdfDoc As New Document(PageSize.A4.Rotate(), 10, 10, 10, 10)
@@ -119,7 +120,7 @@ Module PdfExport
               lvTotalWidth1 += ((lv.Columns.Item(c).Width * 5) / 6)
             Next
             'Sets the total width of the table
-            tbll1.TotalWidth = (lvTotalWidth1 * 5) / 6
+            tbll1.TotalWidth = lvTotalWidth1
             'Fix the absolute width of the table
             tbll1.LockedWidth = True
 
@@ -174,9 +175,9 @@ Module PdfExport
         tbll.AddCell(pt)
         Dim j As Integer
         ' SubItems starts at 1 because SubItems(0) is the item's own text, already added as the
-        ' first cell.
-        For j = 1 To lv.Items(i).SubItems.Count - 1
-          Dim pt1 As New PdfPCell(New Phrase(lv.Items(i).SubItems(j).Text, New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
+        ' first cell. A column with no sub-item gets an empty cell, so every row fills the columns.
+        For j = 1 To lv.Columns.Count - 1
+          Dim pt1 As New PdfPCell(New Phrase(If(j < lv.Items(i).SubItems.Count, lv.Items(i).SubItems(j).Text, ""), New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
           pt1.BackgroundColor = BaseColor.WHITE
           pt1.Border = 0
           'Add cell to pdf table
@@ -205,6 +206,7 @@ Module PdfExport
 
       ' True is set only after the document has been closed without error.
       ExportToPdf = True
+      End Using
     Catch ex As Exception
       ExportToPdf = False
     End Try

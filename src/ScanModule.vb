@@ -493,7 +493,8 @@ Module Device
                         DL_EXTRACT_ID(obj)
                     Else
                         obj.Label92.Visible = False
-                        obj.PictureBox2.Image = GetImage(m_ScanPath)
+                        s_img2 = GetImage(m_ScanPath)
+                        obj.PictureBox2.Image = New Bitmap(s_img2)
                         ' DoEvents lets the form paint the image before the timer restarts.
                         Application.DoEvents()
                         obj.Label8.Text = ""
@@ -629,20 +630,20 @@ Module Device
 
                     End If
 
-                End If
-                If obj.ErrorStatusLabel.Text <> "Scanner Error" Then
-                    m_DLBZFlag = 1
+                    If obj.ErrorStatusLabel.Text <> "Scanner Error" Then
+                        m_DLBZFlag = 1
 
-                    S_SetMinFields(obj)
-                    Application.DoEvents()
+                        S_SetMinFields(obj)
+                        Application.DoEvents()
 
-                    obj.Button16_Click(Nothing, Nothing)
-                    If profileCount = 0 AndAlso AutoAdd() = False Then
-                        S_SetFields(obj)
+                        obj.Button16_Click(Nothing, Nothing)
+                        If profileCount = 0 AndAlso AutoAdd() = False Then
+                            S_SetFields(obj)
+                        End If
+                    Else
+                        obj.DL_BZ_TIMER.Enabled = True
+                        m_DLBZFlag = 0
                     End If
-                Else
-                    obj.DL_BZ_TIMER.Enabled = True
-                    m_DLBZFlag = 0
                 End If
 
 

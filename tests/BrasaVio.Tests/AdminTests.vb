@@ -37,9 +37,9 @@ Public Class AdminTests
         frm.Button329.PerformClick()
         Assert.Equal("Sport", frm.Label23.Text)
         Assert.Equal("Locker", frm.Label202.Text)
-        frm.TextBox73.Text = "Games"
+        frm.TextBox73.Text = "Kids' Games"
         frm.Button329.PerformClick()
-        Assert.Equal("Games", frm.Label23.Text)
+        Assert.Equal("Kids' Games", frm.Label23.Text)
         Assert.Equal(1L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_LABEL_TEXT]")))
         Assert.Equal({"Class[E]"}, frm.ComboBox21.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
         frm.ComboBox302.SelectedItem = "Custom 1"
@@ -58,6 +58,7 @@ Public Class AdminTests
     Public Sub MaintenanceActionsChangeTheTables()
         Dim frm As Main = Admin()
         Dim db As String = "[BrasaVio].[dbo]."
+        StandIn.Scalar("INSERT INTO " & db & "[TBL_CHECK_OUT] (WNAME, B_OPTION, CHKTIME2) VALUES ('Admin', 0, NULL)")
         StandIn.Scalar("INSERT INTO " & db & "[TBL_CHECK_OUT] (WNAME, B_OPTION, CHKTIME2) VALUES ('Admin', 0, '5:30 PM')")
         Dim yesterday As String = Date.Now.AddDays(-1).ToString()
         For Each t As String In {"A", "E"}

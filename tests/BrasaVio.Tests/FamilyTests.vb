@@ -39,6 +39,11 @@ Public Class FamilyTests
         frm.TextBox67.Text = "Kid"
         frm.TextBox63.Text = "Son"
         frm.ComboBox37.Text = "Active"
+        Dim expiry As String = frm.MaskedTextBox2.Text
+        frm.MaskedTextBox2.Text = "99/99/2026"
+        frm.Button311.PerformClick()
+        Assert.Equal("The family member could not be added.", frm.ErrorStatusLabel.Text)
+        frm.MaskedTextBox2.Text = expiry
         frm.Button311.PerformClick()
         Assert.Equal("Family member added.", frm.ErrorStatusLabel.Text)
         Assert.Equal(head, CStr(frm.txtID.Tag))
@@ -89,6 +94,22 @@ Public Class FamilyTests
         frm.Button315.PerformClick()
         Assert.Equal("No family member was deleted.", frm.ErrorStatusLabel.Text)
         Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE MEMBER_AUTH<>'Inactive' OR MEMBER_AUTH IS NULL"))
+    End Sub
+
+    <Fact>
+    Public Sub FamilyPassChosenByAMemberOfTheFamilyShowsItsOwnGuestVisits()
+        StandIn.Fresh()
+        Dim frm As Main = StandIn.SignIn()
+        Dim head As String = StandIn.Member(frm, "Clan")
+        Dim kid As String = StandIn.Member(frm, "Clan")
+        StandIn.Scalar("UPDATE [BrasaVio].[dbo].[TBL_MEMBERS] SET RelID='" & head & "'")
+        StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_PG] (MEMBER_ID, PT_VAL, PO_VAL, E_DATE, PGA, PGU) VALUES (" & head & ", 'Gold', 'Family', '12/31/2099', 5, 1)")
+        StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_ASSIGN_PG] (MEMBER_ID, PT_VAL, PO_VAL, E_DATE, PGA, PGU) VALUES (" & head & ", 'Silver', 'Family', '12/31/2099', 5, 4)")
+        frm.Button303.PerformClick()
+        frm.txtID.Text = kid
+        frm.Button16.PerformClick()
+        frm.ComboBox56.SelectedItem = "Silver - Family"
+        Assert.Equal("Guest visits left: 1 (used 4).", frm.ErrorStatusLabel.Text)
     End Sub
 
     <Fact>
