@@ -114,10 +114,12 @@ Partial Module Common
                                         Dim ndate As DateTime = DateTime.Now
                                         ' Compares calendar days only. If today is later than the
                                         ' check-in day, the visitor is due whatever the check-in
-                                        ' time was. Example: a check-in at 18:00 yesterday with
-                                        ' CHKTIME2 "17:00" returns yesterday at 17:00.
+                                        ' time was. Example: a check-in at 10:00 yesterday with
+                                        ' CHKTIME2 "17:00" returns yesterday at 17:00, and one at
+                                        ' 18:00 returns its check-in, never an earlier time.
                                         If ndate.Date > Convert.ToDateTime(visitin).Date Then
                                             Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
+                                            If nwdate < Convert.ToDateTime(visitin) Then nwdate = Convert.ToDateTime(visitin)
                                             Dim cmpdate As DateTime = nwdate
                                             checkout_ = cmpdate.ToString()
                                         Else
@@ -253,9 +255,11 @@ Partial Module Common
                                             Dim chkout As String = ojbReader("CHKTIME2").ToString().Trim()
                                             Dim ndate As DateTime = DateTime.Now
                                             ' As in the Access branch, a check-in on an earlier
-                                            ' calendar day is always due at that day's CHKTIME2.
+                                            ' calendar day is due at that day's CHKTIME2, or at its
+                                            ' check-in when it began after CHKTIME2.
                                             If ndate.Date > Convert.ToDateTime(visitin).Date Then
                                                 Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
+                                                If nwdate < Convert.ToDateTime(visitin) Then nwdate = Convert.ToDateTime(visitin)
                                                 Dim cmpdate As DateTime = nwdate
                                                 checkout_ = cmpdate.ToString()
                                             Else

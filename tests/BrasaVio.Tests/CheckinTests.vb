@@ -46,6 +46,7 @@ Public Class CheckinTests
             frm.Button16.PerformClick()
             Dim closedAt As Date = If(visitIn.Hour < 17, visitIn.Date.AddHours(17.5), visitIn)
             Assert.Equal(closedAt.ToString(), StandIn.Scalar("SELECT VISIT_OUT FROM [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] WHERE MEMBER_ID=" & id))
+            Assert.Equal("Checked out by the workstation's rule at " & closedAt.ToString() & ".", frm.Label302.Text)
         Next
     End Sub
 
