@@ -38,18 +38,18 @@ Public Class CheckinTests
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
         StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_CHECK_OUT] (WNAME, B_OPTION, CHKTIME2) VALUES ('Admin', 2, '5:30 PM')")
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         For Each visitIn As Date In {Date.Today.AddDays(-1).AddHours(10), Date.Today.AddDays(-1).AddHours(23)}
             Dim id As String = StandIn.Member(frm, "Night")
-            If visitIn.Hour > 17 Then Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-            StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID, VISIT_IN, VISIT_OUT) VALUES (" & id & ", '" & visitIn.ToString() & "', '')")
-            frm.Button303.PerformClick()
-            frm.txtID.Text = id
-            frm.Button16.PerformClick()
-            Dim closedAt As Date = If(visitIn.Hour < 17, visitIn.Date.AddHours(17.5), visitIn)
-            Assert.Equal(closedAt.ToString(), StandIn.Scalar("SELECT VISIT_OUT FROM [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] WHERE MEMBER_ID=" & id))
-            Assert.Equal("Checked out by the workstation's rule at " & closedAt.ToString() & ".", frm.Label302.Text)
-            Threading.Thread.CurrentThread.CurrentCulture = culture
+            Dim showMember As Action = Sub()
+                StandIn.Scalar("INSERT INTO [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID, VISIT_IN, VISIT_OUT) VALUES (" & id & ", '" & visitIn.ToString() & "', '')")
+                frm.Button303.PerformClick()
+                frm.txtID.Text = id
+                frm.Button16.PerformClick()
+                Dim closedAt As Date = If(visitIn.Hour < 17, visitIn.Date.AddHours(17.5), visitIn)
+                Assert.Equal(closedAt.ToString(), StandIn.Scalar("SELECT VISIT_OUT FROM [BrasaVio].[dbo].[TBL_VISIT_HISTORY_A] WHERE MEMBER_ID=" & id))
+                Assert.Equal("Checked out by the workstation's rule at " & closedAt.ToString() & ".", frm.Label302.Text)
+            End Sub
+            If visitIn.Hour > 17 Then StandIn.DayFirst(showMember) Else showMember()
         Next
     End Sub
 
@@ -145,14 +145,10 @@ Public Class CheckinTests
         Assert.Equal("", Common.CheckDefaultCheckin(frm))
         frm.Label149.Text = "Default: Class - Pre-K"
         Assert.Equal("", Common.CheckDefaultCheckin(frm))
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        Try
-            Common.evcsarray(0) = New EvCs() With {.DateVal = New Date(2020, 1, 20).ToString(), .Rdays = "1*1*1*1*1*1*1*yes"}
-            Assert.Equal("", Common.IsValidDateorDay(0))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        StandIn.DayFirst(Sub()
+                             Common.evcsarray(0) = New EvCs() With {.DateVal = New Date(2020, 1, 20).ToString(), .Rdays = "1*1*1*1*1*1*1*yes"}
+                             Assert.Equal("", Common.IsValidDateorDay(0))
+                         End Sub)
     End Sub
 
 End Class

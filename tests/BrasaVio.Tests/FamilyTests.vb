@@ -43,14 +43,8 @@ Public Class FamilyTests
         frm.MaskedTextBox2.Text = "99/99/2026"
         frm.Button311.PerformClick()
         Assert.Equal("The family member could not be added.", frm.ErrorStatusLabel.Text)
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        Try
-            frm.MaskedTextBox2.Text = Date.Parse(expiry, culture).ToString("dd/MM/yyyy")
-            frm.Button311.PerformClick()
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        frm.MaskedTextBox2.Text = Date.Parse(expiry).ToString("dd/MM/yyyy")
+        StandIn.DayFirst(Sub() frm.Button311.PerformClick())
         Assert.Equal("Family member added.", frm.ErrorStatusLabel.Text)
         Assert.Equal(head, CStr(frm.txtID.Tag))
         Assert.Equal(2, frm.ListBox302.Items.Count)

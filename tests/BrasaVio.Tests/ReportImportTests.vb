@@ -115,14 +115,8 @@ Public Class ReportImportTests
         Assert.Equal("Added 1, failed 0, updated 1.", Import(frm, dir))
         Assert.Equal("Older", StandIn.Scalar("SELECT LNAME FROM [BrasaVio].[dbo].[TBL_MEMBERS] WHERE AUX_ID='A100'"))
         Assert.Equal(3L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_MEMBERS]")))
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
-        Try
-            WriteCsv(dir, "ID,FIRST,LAST,PHOTO", "d400,Fay,Abroad,")
-            Assert.Equal("Added 1, failed 0, updated 0.", Import(frm, dir))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        WriteCsv(dir, "ID,FIRST,LAST,PHOTO", "d400,Fay,Abroad,")
+        StandIn.DayFirst(Sub() Assert.Equal("Added 1, failed 0, updated 0.", Import(frm, dir)))
     End Sub
 
     <Fact>

@@ -77,6 +77,17 @@ Public Module StandIn
         Return frm.txtID.Text
     End Function
 
+    ''' <summary>Runs a step with the day-first en-GB culture on this thread, then puts the culture back.</summary>
+    Public Sub DayFirst(dayFirstStep As Action)
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            dayFirstStep()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     Public Function Count(where As String) As Long
         Return CLng(Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[" & where))
     End Function
