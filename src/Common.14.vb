@@ -262,7 +262,7 @@ Partial Module Common
             Else
                 ' Both dates drop the time of day, so that the comparison below is by calendar
                 ' day.
-                Dim tdate As Date = Convert.ToDateTime(evcsarray(i).DateVal).Date
+                Dim tdate As Date = Convert.ToDateTime(evcsarray(i).DateVal, Globalization.CultureInfo.InvariantCulture).Date
                 Dim todaydate As Date = Date.Today
                 ' A start date after today blocks check-in for both one-off and weekly events. For
                 ' a weekly event, a start date in the past is allowed.

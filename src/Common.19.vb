@@ -214,12 +214,11 @@ Partial Module Common
                                 ted = ted.AddDays(-1)
                                 ' Only visits that began before today and still have no VISIT_OUT
                                 ' (NULL or empty) are closed, so visits opened today stay open.
-                                ' @today is sent as text in the client's short date format and SQL
-                                ' Server converts it, so the two date formats must agree.
+                                ' @today is sent as a date, so no text format has to agree.
                                 Dim getData As String = "Update TBL_VISIT_HISTORY_A SET VISIT_OUT = @visitout,VISIT_STATUS='" & co & "' WHERE CAST(VISIT_IN AS DATE) < @today AND (VISIT_OUT IS NULL OR VISIT_OUT='')"
                                 Dim cmd As New SqlCommand(getData, sqldb)
                                 cmd.Parameters.AddWithValue("@visitout", CStr(ted))
-                                cmd.Parameters.AddWithValue("@today", CStr(Date.Today))
+                                cmd.Parameters.AddWithValue("@today", Date.Today)
                                 ' Closing any visit makes the result True.
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
@@ -235,7 +234,7 @@ Partial Module Common
                                 Dim getData As String = "Update TBL_VISIT_HISTORY_E SET VISIT_OUT = @visitout,VISIT_STATUS='" & co & "' WHERE CAST(VISIT_IN AS DATE) < @today AND (VISIT_OUT IS NULL OR VISIT_OUT='')"
                                 Dim cmd As New SqlCommand(getData, sqldb)
                                 cmd.Parameters.AddWithValue("@visitout", CStr(ted))
-                                cmd.Parameters.AddWithValue("@today", CStr(Date.Today))
+                                cmd.Parameters.AddWithValue("@today", Date.Today)
                                 Dim reader As SqlDataReader = cmd.ExecuteReader()
                                 reader.Close()
                                 sqldb.Close()

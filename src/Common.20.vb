@@ -316,7 +316,7 @@ Partial Module Common
                             ' OleDb binds "?" placeholders by position and ignores the names, so
                             ' these two AddWithValue calls must stay in the same order as the
                             ' placeholders in the SQL.
-                            cmd.Parameters.AddWithValue("@EXP_DATE", CStr(expD))
+                            cmd.Parameters.AddWithValue("@EXP_DATE", expD)
                             cmd.Parameters.AddWithValue("@RelID", If(id, ""))
                             Dim ct As Integer = cmd.ExecuteNonQuery()
                             If ct > 0 Then
@@ -372,7 +372,7 @@ Partial Module Common
                                 ' order, must match @EXP_DATE and @RelID.
                                 dbcmd = "Update [" & srv & "].[dbo].[TBL_Members] Set MEMBER_AUTH='Inactive', EXP_DATE=@EXP_DATE Where RelID=@RelID"
                                 Dim commands As New SqlCommand(dbcmd, cn)
-                                commands.Parameters.AddWithValue("@EXP_DATE", CStr(expD))
+                                commands.Parameters.AddWithValue("@EXP_DATE", expD)
                                 commands.Parameters.AddWithValue("@RelID", If(id, ""))
                                 Dim readers As Integer = commands.ExecuteNonQuery()
                                 If readers > 0 Then

@@ -300,12 +300,12 @@ Partial Module Common
                             If dob.Trim.Length > 0 Then
                                 If query.Contains("LNAME=") Or query.Contains("FNAME=") Or query.Contains("ALIKE") Then
                                     query &= " AND TBL_MEMBERS.DOB=?"
-                                    ' Convert.ToDateTime parses dob with the current culture. Text
+                                    ' dob is month-first text, read the same under any culture. Text
                                     ' it cannot read throws, and the whole search returns Nothing.
-                                    pars.Add(New OleDbParameter("@dob", Convert.ToDateTime(dob)))
+                                    pars.Add(New OleDbParameter("@dob", Convert.ToDateTime(dob, Globalization.CultureInfo.InvariantCulture)))
                                 Else
                                     query &= "TBL_MEMBERS.DOB=?"
-                                    pars.Add(New OleDbParameter("@dob", Convert.ToDateTime(dob)))
+                                    pars.Add(New OleDbParameter("@dob", Convert.ToDateTime(dob, Globalization.CultureInfo.InvariantCulture)))
                                 End If
                             End If
                             If add.Trim.Length > 0 Then
@@ -454,10 +454,10 @@ Partial Module Common
                                         sqlquery &= " AND TBL_MEMBERS.DOB=@dob"
                                         ' The parsed date goes to SQL Server as a date, so the
                                         ' server's language setting does not change its reading.
-                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob)))
+                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob, Globalization.CultureInfo.InvariantCulture)))
                                     Else
                                         sqlquery &= "TBL_MEMBERS.DOB=@dob"
-                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob)))
+                                        pars.Add(New SqlClient.SqlParameter("@dob", Convert.ToDateTime(dob, Globalization.CultureInfo.InvariantCulture)))
                                     End If
                                 End If
                                 If add.Trim.Length > 0 Then

@@ -41,7 +41,7 @@ Partial Module Common
                             ' out of both the column list and the values.
                             If frm.MaskedTextBox7.Text.Trim <> "/  /" Then
                                 zzz = "DOB,"
-                                dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim)
+                                dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                 ' zz joins @enroll to @exp. With no date the values read
                                 ' "@enroll,@exp". With a date they read "@enroll,@dob,@exp",
                                 ' matching the DOB column that zzz inserts before EXP_DATE.
@@ -60,7 +60,7 @@ Partial Module Common
                             Dim enrollDate As Date = Date.Today
                             ' An unparseable expiry text throws here, before any row is written,
                             ' and the function returns False.
-                            Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim)
+                            Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                             ' The photo column and the @photo parameter are both tied to
                             ' PictureBox4.Visible. The two checks must agree, or the SQL and the
                             ' parameter list will not match.
@@ -188,7 +188,7 @@ Partial Module Common
                                 Dim dob As Date
                                 If frm.MaskedTextBox7.Text.Trim <> "/  /" Then
                                     zzz = "DOB,"
-                                    dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim)
+                                    dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                     zz = ",@dob,"
                                 End If
                                 Dim seg2 As Boolean = False
@@ -197,7 +197,7 @@ Partial Module Common
                                     seg2 = True
                                 End If
                                 Dim enrollDate As Date = Date.Today
-                                Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim)
+                                Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                 If frm.PictureBox4.Visible Then
                                     Str = "Insert Into [" + dsc + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
                                       "@lname,@fname,@mi," +

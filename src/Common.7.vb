@@ -50,9 +50,9 @@ Partial Module Common
                             ' d is a lone comma and they read "@fname,@enroll".
                             If frm.txtDob.Text.Trim <> "/  /" Then
                                 d1 = "DOB,"
-                                ' Convert.ToDateTime uses the current culture. A partly filled
-                                ' mask throws and the save returns False.
-                                dob = Convert.ToDateTime(frm.txtDob.Text.Trim)
+                                ' The mask holds month-first text, read the same under any
+                                ' culture. A partly filled mask throws and the save returns False.
+                                dob = Convert.ToDateTime(frm.txtDob.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                 d = ",@dob,"
                             End If
                             ' Four query shapes cover the photo combinations. PHOTO_1 follows
@@ -197,7 +197,7 @@ Partial Module Common
                                 Dim dob As Object = Nothing
                                 If frm.txtDob.Text.Trim <> "/  /" Then
                                     d1 = "DOB,"
-                                    dob = Convert.ToDateTime(frm.txtDob.Text.Trim)
+                                    dob = Convert.ToDateTime(frm.txtDob.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                     d = ",@dob,"
                                 End If
 
@@ -308,7 +308,7 @@ Partial Module Common
         End If
         ' The enrollment and expiry dates have no empty check, so both masks must hold a valid
         ' date or nothing is saved.
-        AddMemberParameter(cmd, "@enroll", Convert.ToDateTime(frm.MaskedTextBox3.Text.Trim))
+        AddMemberParameter(cmd, "@enroll", Convert.ToDateTime(frm.MaskedTextBox3.Text.Trim, Globalization.CultureInfo.InvariantCulture))
         AddMemberParameter(cmd, "@auth", frm.ComboBox10.Text)
         AddMemberParameter(cmd, "@mi", frm.TextBox24.Text)
         AddMemberParameter(cmd, "@gender", frm.ComboBox7.Text)
@@ -326,7 +326,7 @@ Partial Module Common
         AddMemberParameter(cmd, "@email", frm.TextBox26.Text)
         AddMemberParameter(cmd, "@company", frm.TextBox7.Text)
         AddMemberParameter(cmd, "@notes", frm.RichTextBox1.Text.Replace("'", " "))
-        AddMemberParameter(cmd, "@exp", Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim))
+        AddMemberParameter(cmd, "@exp", Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim, Globalization.CultureInfo.InvariantCulture))
         AddMemberParameter(cmd, "@license", frm.TextBox3.Text)
         AddMemberParameter(cmd, "@ssn", frm.TextBox4.Text)
         AddMemberParameter(cmd, "@make", frm.TextBox19.Text)

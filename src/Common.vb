@@ -247,7 +247,7 @@ Partial Module Common
         Dim carray As String()
         Try
             If IO.File.Exists(strfilename) Then
-                Dim streader As IO.StreamReader = IO.File.OpenText(strfilename)
+                Using streader As IO.StreamReader = IO.File.OpenText(strfilename)
                 strfilecontent = streader.ReadToEnd().Split(Environment.NewLine)
                 num_rows = UBound(strfilecontent)
                 carray = r_regex.Split(strfilecontent(0))
@@ -277,6 +277,7 @@ Partial Module Common
                     End If
                 Next
                 streader.Close()
+                End Using
             End If
         Catch ex As Exception
             num_cols = 0
@@ -383,9 +384,9 @@ Partial Module Common
                                 End If
                                 fstring &= memb_col & ","
                                 If Transform(My.Settings.dtkey, "123") = "A" Then
-                                    vstring &= "#" & Convert.ToDateTime(enrdate) & "#,"
+                                    vstring &= "#" & Convert.ToDateTime(enrdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#,"
                                 Else
-                                    vstring &= "'" & Convert.ToDateTime(enrdate) & "',"
+                                    vstring &= "'" & Convert.ToDateTime(enrdate).ToString("s") & "',"
                                 End If
                             Else
                                 If memb_col.ToLower.Contains("exp_date") Then
@@ -396,9 +397,9 @@ Partial Module Common
                                     End If
                                     fstring &= memb_col & ","
                                     If Transform(My.Settings.dtkey, "123") = "A" Then
-                                        vstring &= "#" & Convert.ToDateTime(expdate) & "#,"
+                                        vstring &= "#" & Convert.ToDateTime(expdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#,"
                                     Else
-                                        vstring &= "'" & Convert.ToDateTime(expdate) & "',"
+                                        vstring &= "'" & Convert.ToDateTime(expdate).ToString("s") & "',"
                                     End If
                                 Else
                                     If memb_col.ToLower.Contains("home_phone") Then
@@ -470,9 +471,9 @@ Partial Module Common
                                                                         If memb_col.ToLower.Contains("_date") Or memb_col.ToLower.Contains("dob") Then
                                                                             If csv_col.Trim.Length > 0 Then
                                                                                 If Transform(My.Settings.dtkey, "123") = "A" Then
-                                                                                    vstring &= "#" & Convert.ToDateTime(csv_col) & "#,"
+                                                                                    vstring &= "#" & Convert.ToDateTime(csv_col).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#,"
                                                                                 Else
-                                                                                    vstring &= "'" & Convert.ToDateTime(csv_col) & "',"
+                                                                                    vstring &= "'" & Convert.ToDateTime(csv_col).ToString("s") & "',"
                                                                                 End If
                                                                             End If
                                                                         ElseIf memb_col.ToLower.Contains("aux_id") Then
@@ -500,9 +501,9 @@ Partial Module Common
                             enrdate = CStr(Date.Today)
                             fstring &= ",ENROLL_DATE"
                             If Transform(My.Settings.dtkey, "123") = "A" Then
-                                vstring &= ",#" & Convert.ToDateTime(enrdate) & "#"
+                                vstring &= ",#" & Convert.ToDateTime(enrdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
                             Else
-                                vstring &= ",'" & Convert.ToDateTime(enrdate) & "'"
+                                vstring &= ",'" & Convert.ToDateTime(enrdate).ToString("s") & "'"
                             End If
                         End If
 
@@ -510,9 +511,9 @@ Partial Module Common
                             expdate = CStr(#12/31/2099#)
                             fstring &= ",EXP_DATE"
                             If Transform(My.Settings.dtkey, "123") = "A" Then
-                                vstring &= ",#" & Convert.ToDateTime(expdate) & "#"
+                                vstring &= ",#" & Convert.ToDateTime(expdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#"
                             Else
-                                vstring &= ",'" & Convert.ToDateTime(expdate) & "'"
+                                vstring &= ",'" & Convert.ToDateTime(expdate).ToString("s") & "'"
                             End If
                         End If
                         If photo_1.Trim.Length > 0 Then
@@ -527,10 +528,10 @@ Partial Module Common
 
                         If Transform(My.Settings.dtkey, "123") = "A" Then
                             sqlinsarray(sqlinsarraycount) = "Insert Into TBL_MEMBERS (" & fstring & ") " & "Values(" & vstring & ")" & "|" & aux_id
-                            If photo_1.Trim.Length > 0 Then sqluparray(sqluparraycount) = "Update TBL_MEMBERS Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & enrdate & "', EXP_DATE = '" & expdate & "', MEMBER_AUTH = '" & mauth & "', PHOTO_1 =(" & photosqlstring & ")" & " Where AUX_ID ='" & aux_id & "'" Else sqluparray(sqluparraycount) = "Update TBL_MEMBERS Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & enrdate & "', EXP_DATE = '" & expdate & "', MEMBER_AUTH = '" & mauth & "'" & " Where AUX_ID ='" & aux_id & "'"
+                            If photo_1.Trim.Length > 0 Then sqluparray(sqluparraycount) = "Update TBL_MEMBERS Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = #" & Convert.ToDateTime(enrdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#, EXP_DATE = #" & Convert.ToDateTime(expdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#, MEMBER_AUTH = '" & mauth & "', PHOTO_1 =(" & photosqlstring & ")" & " Where AUX_ID ='" & aux_id & "'" Else sqluparray(sqluparraycount) = "Update TBL_MEMBERS Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = #" & Convert.ToDateTime(enrdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#, EXP_DATE = #" & Convert.ToDateTime(expdate).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "#, MEMBER_AUTH = '" & mauth & "'" & " Where AUX_ID ='" & aux_id & "'"
                         Else
                             sqlinsarray(sqlinsarraycount) = "Insert Into [" & Transform(My.Settings.dsvr, "123") & "].[dbo].[TBL_MEMBERS] (" & fstring & ") " & "Values(" & vstring & ")" & "|" & aux_id
-                            If photo_1.Trim.Length > 0 Then sqluparray(sqluparraycount) = "Update [" & Transform(My.Settings.dsvr, "123") & "].[dbo].[TBL_MEMBERS] Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & enrdate & "', EXP_DATE = '" & expdate & "', MEMBER_AUTH = '" & mauth & "', PHOTO_1 =(" & photosqlstring & ")" & " Where AUX_ID ='" & aux_id & "'" Else sqluparray(sqluparraycount) = "Update [" & Transform(My.Settings.dsvr, "123") & "].[dbo].[TBL_MEMBERS] Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & enrdate & "', EXP_DATE = '" & expdate & "', MEMBER_AUTH = '" & mauth & "'" & " Where AUX_ID ='" & aux_id & "'"
+                            If photo_1.Trim.Length > 0 Then sqluparray(sqluparraycount) = "Update [" & Transform(My.Settings.dsvr, "123") & "].[dbo].[TBL_MEMBERS] Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & Convert.ToDateTime(enrdate).ToString("s") & "', EXP_DATE = '" & Convert.ToDateTime(expdate).ToString("s") & "', MEMBER_AUTH = '" & mauth & "', PHOTO_1 =(" & photosqlstring & ")" & " Where AUX_ID ='" & aux_id & "'" Else sqluparray(sqluparraycount) = "Update [" & Transform(My.Settings.dsvr, "123") & "].[dbo].[TBL_MEMBERS] Set FNAME = '" & fname & "', LNAME = '" & lname & "', NOTES = '" & notes & "', EMAIL = '" & email & "', CLASS = '" & cclass & "', ZIP = '" & zip & "', STATE = '" & state & "', CITY = '" & city & "', ADDRESS1 = '" & address1 & "', ADDRESS2 = '" & address2 & "', HOME_PHONE = '" & hphone & "', ENROLL_DATE = '" & Convert.ToDateTime(enrdate).ToString("s") & "', EXP_DATE = '" & Convert.ToDateTime(expdate).ToString("s") & "', MEMBER_AUTH = '" & mauth & "'" & " Where AUX_ID ='" & aux_id & "'"
                         End If
 
                         If photo_1.Trim.Length > 0 Then

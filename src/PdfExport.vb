@@ -115,14 +115,14 @@ Module PdfExport
             Dim tcWidth1(lv.Columns.Count - 1) As Single
             For c As Integer = 0 To lv.Columns.Count - 1
               ' Later pages scale widths by 5/6 instead. For example, a 120-pixel column becomes
-              ' 100, and the width is locked.
+              ' 100. Only the ratios count, since the width is not locked.
               tcWidth1(c) = ((lv.Columns.Item(c).Width * 5) / 6)
               lvTotalWidth1 += ((lv.Columns.Item(c).Width * 5) / 6)
             Next
             'Sets the total width of the table
             tbll1.TotalWidth = lvTotalWidth1
-            'Fix the absolute width of the table
-            tbll1.LockedWidth = True
+            'Like the first page, the table takes its default share of the page width
+            tbll1.LockedWidth = False
 
             'Set column width
             tbll1.SetWidths(tcWidth1)

@@ -146,7 +146,7 @@ Public Class CheckinTests
         frm.Label149.Text = "Default: Class - Pre-K"
         Assert.Equal("", Common.CheckDefaultCheckin(frm))
         StandIn.DayFirst(Sub()
-                             Common.evcsarray(0) = New EvCs() With {.DateVal = New Date(2020, 1, 20).ToString(), .Rdays = "1*1*1*1*1*1*1*yes"}
+                             Common.evcsarray(0) = New EvCs() With {.DateVal = "01/20/2020", .Rdays = "1*1*1*1*1*1*1*yes"}
                              Assert.Equal("", Common.IsValidDateorDay(0))
                          End Sub)
     End Sub

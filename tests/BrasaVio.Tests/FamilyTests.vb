@@ -43,7 +43,7 @@ Public Class FamilyTests
         frm.MaskedTextBox2.Text = "99/99/2026"
         frm.Button311.PerformClick()
         Assert.Equal("The family member could not be added.", frm.ErrorStatusLabel.Text)
-        frm.MaskedTextBox2.Text = Date.Parse(expiry).ToString("dd/MM/yyyy")
+        frm.MaskedTextBox2.Text = expiry
         StandIn.DayFirst(Sub() frm.Button311.PerformClick())
         Assert.Equal("Family member added.", frm.ErrorStatusLabel.Text)
         Assert.Equal(head, CStr(frm.txtID.Tag))
@@ -70,9 +70,9 @@ Public Class FamilyTests
         frm.Button313.PerformClick()
         Assert.Equal("The family's expiry date is set.", frm.ErrorStatusLabel.Text)
         Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE EXP_DATE='6/1/2030'"))
-        frm.Button314.PerformClick()
+        StandIn.DayFirst(Sub() frm.Button314.PerformClick())
         Assert.Equal("The family is deactivated.", frm.ErrorStatusLabel.Text)
-        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE MEMBER_AUTH='Inactive'"))
+        Assert.Equal(2L, StandIn.Count("TBL_MEMBERS] WHERE MEMBER_AUTH='Inactive' AND EXP_DATE='" & Date.Today.AddDays(-1).ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture) & "'"))
         frm.Button315.PerformClick()
         Assert.Equal("The family is deleted.", frm.ErrorStatusLabel.Text)
         Assert.Equal(0L, StandIn.Count("TBL_MEMBERS]"))

@@ -30,7 +30,7 @@ Public Class MemberTests
         StandIn.Fresh()
         Dim frm As Main = StandIn.SignIn()
         Dim first As String = NewMember(frm, "Smith", "Ann", "CARD1")
-        NewMember(frm, "Smithers", "Bob", "")
+        StandIn.DayFirst(Sub() NewMember(frm, "Smithers", "Bob", ""))
         Assert.Equal(2L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_MEMBERS]")))
         Assert.Equal(11, CStr(StandIn.Scalar("SELECT AUX_ID FROM [BrasaVio].[dbo].[TBL_MEMBERS] WHERE FNAME='Bob'")).Length)
         frm.Button303.PerformClick()
@@ -62,7 +62,7 @@ Public Class MemberTests
         Assert.Equal("No member found.", frm.ErrorStatusLabel.Text)
         frm.txtLname.Text = "SMITH"
         frm.txtDob.Text = "01/02/1990"
-        frm.Button16.PerformClick()
+        StandIn.DayFirst(Sub() frm.Button16.PerformClick())
         Assert.Equal(1, Common.profileCount)
     End Sub
 
@@ -111,7 +111,9 @@ Public Class MemberTests
         frm.Button305.PerformClick()
         Assert.Equal("Member saved.", frm.ErrorStatusLabel.Text)
         frm.TextBox43.Text = "P-2"
-        frm.Button305.PerformClick()
+        StandIn.DayFirst(Sub() frm.Button305.PerformClick())
+        Assert.Equal("Member saved.", frm.ErrorStatusLabel.Text)
+        Assert.Equal(1L, StandIn.Count("TBL_MEMBERS] WHERE EXP_DATE='12/31/2099' AND DOB='01/02/1990' AND ENROLL_DATE <= GETDATE()"))
         Assert.Equal(1L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_MEMBERS_SM] WHERE MEMBER_ID=" & id)))
         frm.Button303.PerformClick()
         frm.TextBox40.Text = "B1"

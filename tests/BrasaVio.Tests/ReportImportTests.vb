@@ -117,6 +117,7 @@ Public Class ReportImportTests
         Assert.Equal(3L, CLng(StandIn.Scalar("SELECT COUNT(*) FROM [BrasaVio].[dbo].[TBL_MEMBERS]")))
         WriteCsv(dir, "ID,FIRST,LAST,PHOTO", "d400,Fay,Abroad,")
         StandIn.DayFirst(Sub() Assert.Equal("Added 1, failed 0, updated 0.", Import(frm, dir)))
+        Assert.Equal(1L, StandIn.Count("TBL_MEMBERS] WHERE AUX_ID='D400' AND EXP_DATE='12/31/2099' AND ENROLL_DATE <= GETDATE()"))
     End Sub
 
     <Fact>
