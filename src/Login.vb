@@ -13,7 +13,7 @@ Public Class Login
 
 
         ' '''''''''''''''BUILD USER NAME '''''''''''''''''''''''''''''''''''''''''''
-        Dim Table As DataTable = Common.QueryWorkstaion()
+        Dim Table As DataTable = Common.QueryWorkstation()
         If Not Table Is Nothing Then
             For Each Row As DataRow In Table.Rows
                 ComboBox12.Items.Add(Row.Item("WNAME").ToString.Trim)
@@ -61,7 +61,7 @@ Public Class Login
     End Sub
 
     Private Sub Button25_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button25.Click
-        Dim Table As DataTable = Common.QueryWorkstaion()
+        Dim Table As DataTable = Common.QueryWorkstation()
         If Not Table Is Nothing Then
             Dim k As Integer = 0
             For Each Row As DataRow In Table.Rows

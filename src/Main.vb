@@ -578,7 +578,7 @@ Public Class Main
     ''' </summary>
     Private Sub LoadAdministration()
         ComboBox301.Items.Clear()
-        Dim table As DataTable = QueryWorkstaion()
+        Dim table As DataTable = QueryWorkstation()
         If table IsNot Nothing Then
             For Each row As DataRow In table.Rows
                 ComboBox301.Items.Add(row("WNAME").ToString.Trim)
@@ -599,7 +599,7 @@ Public Class Main
     End Sub
 
     Private Sub ComboBox301_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox301.SelectedIndexChanged
-        For Each row As DataRow In QueryWorkstaion().Rows
+        For Each row As DataRow In QueryWorkstation().Rows
             If row("WNAME").ToString.Trim = ComboBox301.Text Then
                 TextBox37.Text = row("WNAME").ToString.Trim
                 TextBox39.Text = row("WPASS").ToString

@@ -29,7 +29,7 @@ Public Class DatabaseTests
     <Fact>
     Public Sub WorkstationFlagsComeBackAsBooleans()
         StandIn.Fresh()
-        Dim row As DataRow = Common.QueryWorkstaion().Rows(0)
+        Dim row As DataRow = Common.QueryWorkstation().Rows(0)
         Assert.Equal("Admin", row("WNAME"))
         Assert.IsType(Of Boolean)(row("DALL"))
         Assert.True(CBool(row("DIMPEXP")))

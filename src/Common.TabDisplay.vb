@@ -41,25 +41,25 @@ Partial Module Common
                         dpath = ""
                     End If
                     If dpath.Trim.Length > 0 Then
-                        Dim connString1 As OleDbConnection
-                        connString1 = New OleDbConnection
-                        Using connString1
+                        Dim accessConnection As OleDbConnection
+                        accessConnection = New OleDbConnection
+                        Using accessConnection
                         ' The file path is wrapped in double quotes so that a path containing a
                         ' semicolon stays one value in the connection string.
-                        connString1.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dpath & Chr(34) & ";Persist Security Info=False;"
-                        connString1.Open()
+                        accessConnection.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dpath & Chr(34) & ";Persist Security Info=False;"
+                        accessConnection.Open()
                         Dim dStatus As String = ""
-                        If connString1.State = ConnectionState.Open Then
-                            Dim dbname As String = "Admin"
+                        If accessConnection.State = ConnectionState.Open Then
+                            Dim stationName As String = "Admin"
                             ' An empty workstation name falls back to "Admin". The field must not
                             ' be Nothing, because Trim would throw and the whole update would be
                             ' skipped.
                             If wname.Trim.Length > 0 Then
-                                dbname = wname
+                                stationName = wname
                             End If
                             Dim wQry As String = "SELECT TBL_TRACK_DISPLAY.ID AS ID,TBL_TRACK_DISPLAY_SM.ID AS ID2,TBL_TRACK_DISPLAY.WNAME, TBL_TRACK_DISPLAY_SM.FAMILY, TBL_TRACK_DISPLAY_SM.EVENTTRACK, TBL_TRACK_DISPLAY_SM.SCHEDULE, TBL_TRACK_DISPLAY_SM.ACTIVITY, TBL_TRACK_DISPLAY_SM.VIOLATION, TBL_TRACK_DISPLAY_SM.PASSES, TBL_TRACK_DISPLAY_SM.ASSET, TBL_TRACK_DISPLAY_SM.RETAIL, TBL_TRACK_DISPLAY.CONTACT, TBL_TRACK_DISPLAY.VEHICLE, TBL_TRACK_DISPLAY.MISC, TBL_TRACK_DISPLAY.OTHER, TBL_TRACK_DISPLAY.PRINT, TBL_TRACK_DISPLAY.OVERRIDE, TBL_TRACK_DISPLAY.HELP, TBL_TRACK_DISPLAY.AUX_ID, TBL_TRACK_DISPLAY.PROFILE FROM TBL_TRACK_DISPLAY LEFT JOIN TBL_TRACK_DISPLAY_SM ON TBL_TRACK_DISPLAY.[WNAME] = TBL_TRACK_DISPLAY_SM.[WNAME] WHERE TBL_TRACK_DISPLAY.WNAME ALIKE ?"
-                            Dim command As OleDbCommand = New OleDbCommand(wQry, connString1)
-                            command.Parameters.AddWithValue("?", dbname & "%")
+                            Dim command As OleDbCommand = New OleDbCommand(wQry, accessConnection)
+                            command.Parameters.AddWithValue("?", stationName & "%")
                             Dim dReader As OleDbDataReader
                             dReader = command.ExecuteReader()
                             ' When no row matches, the current tabs and list stay exactly as they
@@ -90,7 +90,7 @@ Partial Module Common
                                     ' non-numeric suffix throws and ends the update. This local
                                     ' array hides the module field of the same name.
                                     Dim wname() As String = wname2.Split(New String() {"ZBYCK"}, StringSplitOptions.None)
-                                    If wname(0).Trim = dbname.Trim Then
+                                    If wname(0).Trim = stationName.Trim Then
                                         Dim wcount As Integer = 0
                                         If wname.Count = 2 Then
                                             wcount = Convert.ToInt32(wname(1))
@@ -194,7 +194,7 @@ Partial Module Common
                             End If
                             ' The reader is closed before its connection.
                             dReader.Close()
-                            connString1.Close()
+                            accessConnection.Close()
                         End If
                         End Using
                     End If
@@ -244,15 +244,15 @@ Partial Module Common
                         End If
 
                         If SQLConString.Trim.Length > 0 Then
-                            Dim connString2 As SqlConnection
-                            connString2 = New SqlConnection(SQLConString)
-                            Using connString2
-                            connString2.Open()
+                            Dim serverConnection As SqlConnection
+                            serverConnection = New SqlConnection(SQLConString)
+                            Using serverConnection
+                            serverConnection.Open()
                             Dim dStatus As String = ""
-                            If connString2.State = ConnectionState.Open Then
-                                Dim dbname As String = "Admin"
+                            If serverConnection.State = ConnectionState.Open Then
+                                Dim stationName As String = "Admin"
                                 If wname.Trim.Length > 0 Then
-                                    dbname = wname
+                                    stationName = wname
                                 End If
                                 ' The catalog name is placed inside brackets, and each "]" is
                                 ' doubled so the name stays one bracketed identifier.
@@ -260,8 +260,8 @@ Partial Module Common
                                 ' This query is the SQL Server form of the Access query. It uses
                                 ' LIKE with the same prefix parameter and reads the same columns.
                                 Dim wQry As String = "SELECT A.ID AS ID,B.ID AS ID2,A.WNAME, B.FAMILY, B.EVENTTRACK, B.SCHEDULE, B.ACTIVITY, B.VIOLATION, B.PASSES, B.ASSET, B.RETAIL, A.CONTACT, A.VEHICLE, A.MISC, A.OTHER, A.PRINT_B, A.OVERRIDE, A.HELP, A.AUX_ID, A.PROFILE FROM [" & dbIdent & "].[dbo].[TBL_TRACK_DISPLAY] A LEFT JOIN [" & dbIdent & "].[dbo].[TBL_TRACK_DISPLAY_SM] B ON A.[WNAME] = B.[WNAME] WHERE A.WNAME LIKE @wname"
-                                Dim command As SqlCommand = New SqlCommand(wQry, connString2)
-                                command.Parameters.AddWithValue("@wname", dbname & "%")
+                                Dim command As SqlCommand = New SqlCommand(wQry, serverConnection)
+                                command.Parameters.AddWithValue("@wname", stationName & "%")
                                 Dim dReader As SqlDataReader
                                 dReader = command.ExecuteReader()
                                 If (dReader.HasRows) Then
@@ -283,7 +283,7 @@ Partial Module Common
                                         Dim wname2 As String
                                         wname2 = Convert.ToString(dReader("WNAME"))
                                         Dim wname() As String = wname2.Split(New String() {"ZBYCK"}, StringSplitOptions.None)
-                                        If wname(0).Trim = dbname.Trim Then
+                                        If wname(0).Trim = stationName.Trim Then
                                             Dim wcount As Integer = 0
                                             If wname.Count = 2 Then
                                                 wcount = Convert.ToInt32(wname(1))
@@ -374,7 +374,7 @@ Partial Module Common
                                     Loop
                                 End If
                                 dReader.Close()
-                                connString2.Close()
+                                serverConnection.Close()
                             End If
                             End Using
                         End If

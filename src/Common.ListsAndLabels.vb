@@ -39,7 +39,6 @@ Partial Module Common
                         Using ocn
 
                         Dim ocm As OleDbCommand
-                        Dim odr As OleDbDataReader
                         Dim sql As String
                         Dim rst As Integer
 
@@ -68,7 +67,6 @@ Partial Module Common
                     If dtkey.Trim.Length > 0 Then
                         Dim scn As SqlConnection
                         Dim scm As SqlCommand
-                        Dim sdr As SqlDataReader
                         Dim sql As String
                         Dim rst As Integer
                         Dim dbsvr As String = ""

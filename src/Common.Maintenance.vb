@@ -27,7 +27,6 @@ Partial Module Common
                     End If
 
                     If dbtype.Trim().Length > 0 Then
-                        Dim ci As String = "OUT"
                         Dim accdb As New OleDbConnection
                         ' The file path is wrapped in double quotes so that paths containing
                         ' spaces or semicolons stay a single connection-string value.
@@ -36,9 +35,9 @@ Partial Module Common
                         If accdb.State = ConnectionState.Open Then
                             Dim getData As String = "Update [TBL_ASSIGN_PG] Set PGU='0'"
                             Dim cmd As New OleDbCommand(getData, accdb)
-                            Dim reader As Integer = cmd.ExecuteNonQuery()
+                            Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
                             ' Zero rows affected (an empty table) also yields False.
-                            If reader > 0 Then
+                            If rowsAffected > 0 Then
                                 ResetAllPasses = True
                             End If
                             accdb.Close()
@@ -87,7 +86,6 @@ Partial Module Common
                             sqlcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                         End If
 
-                        Dim co As String = "OUT"
                         If sqlcon.Trim().Length > 0 Then
                             sqldb = New SqlConnection(sqlcon)
                             sqldb.Open()
@@ -140,10 +138,10 @@ Partial Module Common
                         End If
                         Dim dbuser As String = ""
                         Dim dbpwd As String = ""
-                        Dim srtcon As String
+                        Dim strcon As String
                         If My.Settings.daun.Trim().Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     dbuser = Common.Transform(My.Settings.dun, "123")
@@ -151,7 +149,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     dbpwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -160,7 +158,7 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 dbpwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                            strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                         End If
 
                         ' If no TBL_CHECK_OUT row gives a non-empty CHKTIME2, ted stays at
@@ -168,8 +166,8 @@ Partial Module Common
                         ' False, and neither history table is updated.
                         Dim ted As DateTime
 
-                        If srtcon.Trim().Length > 0 Then
-                            Dim sqldb As New SqlConnection(srtcon)
+                        If strcon.Trim().Length > 0 Then
+                            Dim sqldb As New SqlConnection(strcon)
                             sqldb.Open()
                             If sqldb.State = ConnectionState.Open Then
                                 Dim myname As String = "Admin"
@@ -204,8 +202,8 @@ Partial Module Common
                         ' Each history table is updated on its own connection, and table A is
                         ' processed before table E.
                         Dim co As String = "OUT"
-                        If srtcon.Trim().Length > 0 Then
-                            Dim sqldb As New SqlConnection(srtcon)
+                        If strcon.Trim().Length > 0 Then
+                            Dim sqldb As New SqlConnection(strcon)
                             sqldb.Open()
                             If sqldb.State = ConnectionState.Open Then
                                 ' The stored check-out time is one day before the CHKTIME2 read
@@ -227,8 +225,8 @@ Partial Module Common
                             End If
                         End If
 
-                        If srtcon.Trim().Length > 0 Then
-                            Dim sqldb As New SqlConnection(srtcon)
+                        If strcon.Trim().Length > 0 Then
+                            Dim sqldb As New SqlConnection(strcon)
                             sqldb.Open()
                             If sqldb.State = ConnectionState.Open Then
                                 Dim getData As String = "Update TBL_VISIT_HISTORY_E SET VISIT_OUT = @visitout,VISIT_STATUS='" & co & "' WHERE CAST(VISIT_IN AS DATE) < @today AND (VISIT_OUT IS NULL OR VISIT_OUT='')"
@@ -278,10 +276,10 @@ Partial Module Common
                         End If
                         Dim dbuser As String = ""
                         Dim dbpwd As String = ""
-                        Dim srtcon As String
+                        Dim strcon As String
                         If My.Settings.daun.Trim().Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     dbuser = Common.Transform(My.Settings.dun, "123")
@@ -289,7 +287,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     dbpwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -298,10 +296,10 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 dbpwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                            strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                         End If
-                        If srtcon.Trim().Length > 0 Then
-                            Dim sqldb As New SqlConnection(srtcon)
+                        If strcon.Trim().Length > 0 Then
+                            Dim sqldb As New SqlConnection(strcon)
                             sqldb.Open()
                             ' The query fails when datasync.provision_marker_dss does not exist.
                             ' That error is swallowed here, so a database without that table
@@ -457,8 +455,8 @@ Partial Module Common
                             ' The id is bound as a parameter, so only rows with that exact RelID
                             ' are matched.
                             cmd.Parameters.AddWithValue("?", id)
-                            Dim reader As Integer = cmd.ExecuteNonQuery()
-                            If reader > 0 Then
+                            Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
+                            If rowsAffected > 0 Then
                                 DeleteFamily = True
                             End If
                             accdb.Close()
@@ -573,10 +571,10 @@ Partial Module Common
                         End If
                         Dim dbuser As String = ""
                         Dim dbpwd As String = ""
-                        Dim srtcon As String
+                        Dim strcon As String
                         If My.Settings.daun.Trim().Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     dbuser = Common.Transform(My.Settings.dun, "123")
@@ -584,7 +582,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     dbpwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                                strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -593,10 +591,10 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 dbpwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            srtcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
+                            strcon = "Data Source=" & dbtype & ";Initial Catalog=" & dbserver & ";User ID=" & dbuser & ";Password=" & dbpwd
                         End If
-                        If srtcon.Trim().Length > 0 Then
-                            Dim sqldb As New SqlConnection(srtcon)
+                        If strcon.Trim().Length > 0 Then
+                            Dim sqldb As New SqlConnection(strcon)
                             sqldb.Open()
                             If sqldb.State = ConnectionState.Open Then
                                 ' A "]" in the table name is doubled so that the bracketed

@@ -8,9 +8,9 @@ Imports System.IO.Ports
 
 Partial Module Common
 
-    Public Function QueryWorkstaion() As DataTable
+    Public Function QueryWorkstation() As DataTable
         Try
-            QueryWorkstaion = Nothing
+            QueryWorkstation = Nothing
 
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
                 Dim Ans As String = Transform(My.Settings.dtkey, "123")
@@ -34,17 +34,17 @@ Partial Module Common
                                 Dim mydt As DataTable = New DataTable
                                 Try
                                     mydt.Load(mydr)
-                                    QueryWorkstaion = mydt
+                                    QueryWorkstation = mydt
                                 Catch
-                                    QueryWorkstaion = Nothing
+                                    QueryWorkstation = Nothing
                                 End Try
                             Else
-                                QueryWorkstaion = Nothing
+                                QueryWorkstation = Nothing
                             End If
                             mydr.Close()
                             ACcon.Close()
                         Else
-                            QueryWorkstaion = Nothing
+                            QueryWorkstation = Nothing
                         End If
                     Else
 
@@ -98,18 +98,18 @@ Partial Module Common
                                     Dim mydt As DataTable = New DataTable
                                     Try
                                         mydt.Load(mydr)
-                                        QueryWorkstaion = mydt
+                                        QueryWorkstation = mydt
                                     Catch
-                                        QueryWorkstaion = Nothing
+                                        QueryWorkstation = Nothing
                                     End Try
                                 Else
-                                    QueryWorkstaion = Nothing
+                                    QueryWorkstation = Nothing
                                 End If
 
                                 mydr.Close()
                                 Scon.Close()
                             Else
-                                QueryWorkstaion = Nothing
+                                QueryWorkstation = Nothing
                             End If
                         End If
                     Else
@@ -118,7 +118,7 @@ Partial Module Common
                 End If
             End If
         Catch
-            QueryWorkstaion = Nothing
+            QueryWorkstation = Nothing
         End Try
     End Function
 
@@ -143,7 +143,7 @@ Partial Module Common
                             Dim sqlcmd As OleDbCommand = New OleDbCommand(Query, ACcon)
                             sqlcmd.Parameters.AddWithValue("@txt", txt)
                             sqlcmd.Parameters.AddWithValue("@id", id)
-                            Dim reader As Integer = sqlcmd.ExecuteNonQuery
+                            sqlcmd.ExecuteNonQuery()
 
                             ACcon.Close()
                         End If
@@ -194,7 +194,7 @@ Partial Module Common
                                 Dim sqlcmd As SqlCommand = New SqlCommand(Query, Scon)
                                 sqlcmd.Parameters.AddWithValue("@txt", txt)
                                 sqlcmd.Parameters.AddWithValue("@id", id)
-                                Dim reader As Integer = sqlcmd.ExecuteNonQuery
+                                sqlcmd.ExecuteNonQuery()
 
                                 Scon.Close()
                             End If
@@ -228,7 +228,7 @@ Partial Module Common
                             Dim Query As String = "Insert Into " & tbl & "(" & fld & ") Values(?)"
                             Dim sqlcmd As OleDbCommand = New OleDbCommand(Query, ACcon)
                             sqlcmd.Parameters.AddWithValue("@txt", txt)
-                            Dim reader As Integer = sqlcmd.ExecuteNonQuery
+                            sqlcmd.ExecuteNonQuery()
 
                             ACcon.Close()
                         End If
@@ -278,7 +278,7 @@ Partial Module Common
                                 Dim Query As String = "Insert Into [" & DBs & "].[dbo].[" & tbl & "] (" & fld & ") Values(@txt)"
                                 Dim sqlcmd As SqlCommand = New SqlCommand(Query, Scon)
                                 sqlcmd.Parameters.AddWithValue("@txt", txt)
-                                Dim reader As Integer = sqlcmd.ExecuteNonQuery
+                                sqlcmd.ExecuteNonQuery()
 
                                 Scon.Close()
                             End If
@@ -311,7 +311,7 @@ Partial Module Common
                         ACcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & Ans & Chr(34) & ";Persist Security Info=False;"
                         ACcon.Open()
                         If ACcon.State = ConnectionState.Open Then
-                            Dim Query As String = "Update " & tbl & " Set DADMIN=" & CInt(Convert.ToInt16(obj.CheckBox9.Checked)) & ",DIMPEXP=" & CInt(Convert.ToInt16(obj.CheckBox17.Checked)) & ",DREPORTS=" & CInt(Convert.ToInt16(obj.CheckBox10.Checked)) & ",DALL=" & CInt(Convert.ToInt16(obj.CheckBox8.Checked)) & ",WPASS=? WHERE WNAME=?"
+                            Dim Query As String = "Update " & tbl & " Set DADMIN=" & Convert.ToInt16(obj.CheckBox9.Checked) & ",DIMPEXP=" & Convert.ToInt16(obj.CheckBox17.Checked) & ",DREPORTS=" & Convert.ToInt16(obj.CheckBox10.Checked) & ",DALL=" & Convert.ToInt16(obj.CheckBox8.Checked) & ",WPASS=? WHERE WNAME=?"
                             Dim sqlcmd As OleDbCommand = New OleDbCommand(Query, ACcon)
                             sqlcmd.Parameters.AddWithValue("@WPASS", obj.TextBox39.Text)
                             sqlcmd.Parameters.AddWithValue("@WNAME", obj.TextBox37.Text)
@@ -366,7 +366,7 @@ Partial Module Common
                             Scon = New SqlConnection(constr)
                             Scon.Open()
                             If Scon.State = ConnectionState.Open Then
-                                Dim Query As String = "Update [" & DBs & "].[dbo].[" & tbl & "] Set DADMIN=" & CInt(Convert.ToInt16(obj.CheckBox9.Checked)) & ",DIMPEXP=" & CInt(Convert.ToInt16(obj.CheckBox17.Checked)) & ",DREPORTS=" & CInt(Convert.ToInt16(obj.CheckBox10.Checked)) & ",DALL=" & CInt(Convert.ToInt16(obj.CheckBox8.Checked)) & ",WPASS=@WPASS WHERE WNAME=@WNAME"
+                                Dim Query As String = "Update [" & DBs & "].[dbo].[" & tbl & "] Set DADMIN=" & Convert.ToInt16(obj.CheckBox9.Checked) & ",DIMPEXP=" & Convert.ToInt16(obj.CheckBox17.Checked) & ",DREPORTS=" & Convert.ToInt16(obj.CheckBox10.Checked) & ",DALL=" & Convert.ToInt16(obj.CheckBox8.Checked) & ",WPASS=@WPASS WHERE WNAME=@WNAME"
                                 Dim sqlcmd As SqlCommand = New SqlCommand(Query, Scon)
                                 sqlcmd.Parameters.AddWithValue("@WPASS", obj.TextBox39.Text)
                                 sqlcmd.Parameters.AddWithValue("@WNAME", obj.TextBox37.Text)

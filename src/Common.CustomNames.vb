@@ -588,9 +588,9 @@ Partial Module Common
                         If conn.State = ConnectionState.Open Then
                             ' A blank wname falls back to the "Admin" row. If wname is Nothing,
                             ' Trim throws and the Catch leaves the label hidden with "Default:".
-                            Dim WOT As String = "Admin"
+                            Dim stationName As String = "Admin"
                             If wname.Trim().Length > 0 Then
-                                WOT = wname
+                                stationName = wname
                             End If
                             Dim query As String
                             ' Access OleDb binds "?" placeholders by position, not by name, so the
@@ -600,7 +600,7 @@ Partial Module Common
                             query = "SELECT * FROM TBL_DEFAULTS_SM WHERE WNAME=?"
                             Dim command As OleDbCommand
                             command = New OleDbCommand(query, conn)
-                            command.Parameters.AddWithValue("@WNAME", WOT)
+                            command.Parameters.AddWithValue("@WNAME", stationName)
                             Dim DR As OleDbDataReader = command.ExecuteReader
                             If DR.HasRows Then
                                 While DR.Read
@@ -660,9 +660,9 @@ Partial Module Common
                             conn = New SqlConnection(strconn)
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
-                                Dim WOT As String = "Admin"
+                                Dim stationName As String = "Admin"
                                 If wname.Trim().Length > 0 Then
-                                    WOT = wname
+                                    stationName = wname
                                 End If
                                 Dim query As String
                                 ' SqlClient binds parameters by name, so "@WNAME" in this text
@@ -672,7 +672,7 @@ Partial Module Common
                                 command = New SqlCommand(query, conn)
                                 ' AddWithValue infers the type from the String, so WNAME is sent
                                 ' as a Unicode string parameter.
-                                command.Parameters.AddWithValue("@WNAME", WOT)
+                                command.Parameters.AddWithValue("@WNAME", stationName)
                                 Dim DR As SqlDataReader = command.ExecuteReader
                                 If DR.HasRows Then
                                     While DR.Read

@@ -32,22 +32,22 @@ Partial Module Common
 
                     If datasource.Trim.Length > 0 Then
 
-                        Dim sqlcon As New OleDbConnection
+                        Dim accessCon As New OleDbConnection
 
                         ' The path is wrapped in double quotes so that spaces or semicolons in it
                         ' stay part of the Data Source value.
-                        sqlcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
+                        accessCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
 
 
-                        sqlcon.Open()
+                        accessCon.Open()
 
-                        If sqlcon.State = ConnectionState.Open Then
+                        If accessCon.State = ConnectionState.Open Then
 
                             Dim query As String
 
                             query = "SELECT BOX_1,BOX_2,LIST_1,LIST_2 FROM TBL_LABEL_TEXT"
 
-                            Dim sqlcmd As New OleDbCommand(query, sqlcon)
+                            Dim sqlcmd As New OleDbCommand(query, accessCon)
                             ' Each reader is closed before the next ExecuteReader on the same
                             ' command, because the connection serves one open reader at a time.
                             Dim sqlReader As OleDbDataReader = sqlcmd.ExecuteReader
@@ -159,7 +159,7 @@ Partial Module Common
                             sqlReader.Close()
 
 
-                            sqlcon.Close()
+                            accessCon.Close()
                         End If
                     End If
 
@@ -174,30 +174,30 @@ Partial Module Common
 
                         Dim ConnectionString As String
 
-                        Dim cs1 As String = ""
+                        Dim dbName As String = ""
 
                         ' dsvr holds the catalog name. It goes into Initial Catalog and also
                         ' prefixes every table name in the queries below.
-                        If My.Settings.dsvr.Trim.Length > 0 Then cs1 = Common.Transform(My.Settings.dsvr, "123") Else cs1 = ""
+                        If My.Settings.dsvr.Trim.Length > 0 Then dbName = Common.Transform(My.Settings.dsvr, "123") Else dbName = ""
 
-                        Dim cs2 As String = ""
-                        Dim cs3 As String = ""
+                        Dim dbUser As String = ""
+                        Dim dbPassword As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             ' Only the exact transformed value "yes" selects Windows
                             ' authentication. Anything else, including an empty daun, builds a
                             ' user ID and password string. An empty dun or dpwd leaves that part
                             ' blank, e.g. "User ID=;Password=".
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";Integrated Security=SSPI"
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
-                                If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                                If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                                If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                                If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                             End If
                         Else
-                            If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                            If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                            If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                            If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                         End If
 
 
@@ -215,7 +215,7 @@ Partial Module Common
                                 ' identifier, e.g. a catalog named a]b becomes [a]]b]. The tables
                                 ' are read from the dbo schema of that catalog, while the Access
                                 ' queries use bare table names.
-                                query = "SELECT BOX_1,BOX_2,LIST_1,LIST_2 FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT]"
+                                query = "SELECT BOX_1,BOX_2,LIST_1,LIST_2 FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT]"
 
                                 Dim sqlcmd As New SqlClient.SqlCommand(query, Con)
                                 Dim sqlReader As SqlClient.SqlDataReader = sqlcmd.ExecuteReader
@@ -234,7 +234,7 @@ Partial Module Common
                                 End If
                                 sqlReader.Close()
 
-                                query = "SELECT LIST_3,LIST_4 FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT_SM]"
+                                query = "SELECT LIST_3,LIST_4 FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT_SM]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -249,7 +249,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox8.Items.Clear()
-                                query = "Select CLASS_VAL FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_CLASSIFICATION]"
+                                query = "Select CLASS_VAL FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_CLASSIFICATION]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -264,7 +264,7 @@ Partial Module Common
                                 obj.ComboBox5.Items.Clear()
                                 ' Each list is again cleared first, and it gets its leading blank
                                 ' item only when the table returns rows.
-                                query = "Select LIST_VAL FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LIST_1]"
+                                query = "Select LIST_VAL FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LIST_1]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -277,7 +277,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox6.Items.Clear()
-                                query = "Select LIST_VAL FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LIST_2]"
+                                query = "Select LIST_VAL FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LIST_2]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -290,7 +290,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox47.Items.Clear()
-                                query = "Select LIST_VAL FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LIST_4]"
+                                query = "Select LIST_VAL FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LIST_4]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -303,7 +303,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox48.Items.Clear()
-                                query = "Select LIST_VAL FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LIST_3]"
+                                query = "Select LIST_VAL FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LIST_3]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -342,22 +342,22 @@ Partial Module Common
 
                     If datasource.Trim.Length > 0 Then
 
-                        Dim sqlcon As New OleDbConnection
+                        Dim accessCon As New OleDbConnection
 
                         ' The quoted Data Source keeps a file path with spaces or semicolons
                         ' intact.
-                        sqlcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
+                        accessCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
 
 
-                        sqlcon.Open()
+                        accessCon.Open()
 
-                        If sqlcon.State = ConnectionState.Open Then
+                        If accessCon.State = ConnectionState.Open Then
 
                             Dim query As String
 
                             query = "SELECT CUSTOM_1,CUSTOM_2 FROM TBL_LABEL_TEXT"
 
-                            Dim sqlcmd As New OleDbCommand(query, sqlcon)
+                            Dim sqlcmd As New OleDbCommand(query, accessCon)
                             Dim sqlReader As OleDbDataReader = sqlcmd.ExecuteReader
 
                             If sqlReader.HasRows Then
@@ -399,7 +399,7 @@ Partial Module Common
                             End If
                             sqlReader.Close()
 
-                            sqlcon.Close()
+                            accessCon.Close()
                         End If
                     End If
 
@@ -412,27 +412,27 @@ Partial Module Common
 
                         Dim ConnectionString As String
 
-                        Dim cs1 As String = ""
+                        Dim dbName As String = ""
 
-                        If My.Settings.dsvr.Trim.Length > 0 Then cs1 = Common.Transform(My.Settings.dsvr, "123") Else cs1 = ""
+                        If My.Settings.dsvr.Trim.Length > 0 Then dbName = Common.Transform(My.Settings.dsvr, "123") Else dbName = ""
 
-                        Dim cs2 As String = ""
-                        Dim cs3 As String = ""
+                        Dim dbUser As String = ""
+                        Dim dbPassword As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             ' Windows authentication is used only for the exact value "yes".
                             ' Otherwise dun and dpwd supply the credentials, and either may be
                             ' empty.
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";Integrated Security=SSPI"
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
-                                If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                                If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                                If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                                If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                             End If
                         Else
-                            If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                            If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                            If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                            If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                         End If
 
 
@@ -448,7 +448,7 @@ Partial Module Common
 
                                 ' The catalog name is bracket-escaped and the table is read from
                                 ' its dbo schema, as in RetrieveLabelsAndValues.
-                                query = "SELECT CUSTOM_1,CUSTOM_2 FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT]"
+                                query = "SELECT CUSTOM_1,CUSTOM_2 FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_LABEL_TEXT]"
 
                                 Dim sqlcmd As New SqlClient.SqlCommand(query, Con)
                                 Dim sqlReader As SqlClient.SqlDataReader = sqlcmd.ExecuteReader
@@ -462,7 +462,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox3.Items.Clear()
-                                query = "Select CUSTOM_VAL From [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_CUSTOM_1]"
+                                query = "Select CUSTOM_VAL From [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_CUSTOM_1]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -475,7 +475,7 @@ Partial Module Common
                                 sqlReader.Close()
 
                                 obj.ComboBox4.Items.Clear()
-                                query = "Select CUSTOM_VAL From [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_CUSTOM_2]"
+                                query = "Select CUSTOM_VAL From [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_CUSTOM_2]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
@@ -514,18 +514,18 @@ Partial Module Common
 
                     If datasource.Trim.Length > 0 Then
 
-                        Dim sqlcon As New OleDbConnection
+                        Dim accessCon As New OleDbConnection
                         ' The Access file path comes from dpkey and is quoted so that spaces or
                         ' semicolons stay inside the Data Source value.
-                        sqlcon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
+                        accessCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=""" + datasource & """;" & "Persist Security Info=False;"
 
-                        sqlcon.Open()
-                        If sqlcon.State = ConnectionState.Open Then
+                        accessCon.Open()
+                        If accessCon.State = ConnectionState.Open Then
 
                             Dim query As String
 
                             query = "Select EVENT_TYPE From TBL_EVENT_TYPE"
-                            Dim sqlcmd As New OleDbCommand(query, sqlcon)
+                            Dim sqlcmd As New OleDbCommand(query, accessCon)
 
                             Dim sqlReader As OleDbDataReader = sqlcmd.ExecuteReader
 
@@ -555,7 +555,7 @@ Partial Module Common
 
                             sqlReader.Close()
 
-                            sqlcon.Close()
+                            accessCon.Close()
                         End If
                     End If
 
@@ -568,27 +568,27 @@ Partial Module Common
 
                         Dim ConnectionString As String
 
-                        Dim cs1 As String = ""
+                        Dim dbName As String = ""
 
-                        If My.Settings.dsvr.Trim.Length > 0 Then cs1 = Common.Transform(My.Settings.dsvr, "123") Else cs1 = ""
+                        If My.Settings.dsvr.Trim.Length > 0 Then dbName = Common.Transform(My.Settings.dsvr, "123") Else dbName = ""
 
-                        Dim cs2 As String = ""
-                        Dim cs3 As String = ""
+                        Dim dbUser As String = ""
+                        Dim dbPassword As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             ' Only the exact transformed value "yes" selects Windows
                             ' authentication. Any other value builds User ID and Password from dun
                             ' and dpwd.
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";Integrated Security=SSPI"
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
-                                If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                                If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                                If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                                If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                                ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                             End If
                         Else
-                            If My.Settings.dun.Trim.Length > 0 Then cs2 = Common.Transform(My.Settings.dun, "123")
-                            If My.Settings.dpwd.Trim.Length > 0 Then cs3 = Common.Transform(My.Settings.dpwd, "123")
-                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & cs1 & ";User ID=" & cs2 & ";Password=" & cs3
+                            If My.Settings.dun.Trim.Length > 0 Then dbUser = Common.Transform(My.Settings.dun, "123")
+                            If My.Settings.dpwd.Trim.Length > 0 Then dbPassword = Common.Transform(My.Settings.dpwd, "123")
+                            ConnectionString = "Data Source=" & datasource & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                         End If
 
                         If ConnectionString.Trim.Length > 0 Then
@@ -602,7 +602,7 @@ Partial Module Common
                                 ' Table names are qualified with the bracket-escaped catalog and
                                 ' the dbo schema. The item suffixes match the Access branch, so
                                 ' callers see the same "[E]" and "[C]" format from either backend.
-                                query = "SELECT EVENT_TYPE FROM [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_EVENT_TYPE]"
+                                query = "SELECT EVENT_TYPE FROM [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_EVENT_TYPE]"
                                 Dim sqlcmd As New SqlClient.SqlCommand(query, Con)
 
                                 Dim sqlReader As SqlClient.SqlDataReader = sqlcmd.ExecuteReader
@@ -615,7 +615,7 @@ Partial Module Common
                                 sqlReader.Close()
 
 
-                                query = "Select DEPT_VAL From [" & cs1.Replace("]", "]]") & "].[dbo].[TBL_DEPARTMENT]"
+                                query = "Select DEPT_VAL From [" & dbName.Replace("]", "]]") & "].[dbo].[TBL_DEPARTMENT]"
                                 sqlcmd.CommandText = query
                                 sqlReader = sqlcmd.ExecuteReader
 
