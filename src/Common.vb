@@ -202,15 +202,15 @@ Partial Module Common
         End Try
     End Function
 
-    Public Function TestDBSB(ByVal s1 As String, ByVal b As Boolean, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String) As Boolean
+    Public Function TestDBSB(ByVal server As String, ByVal windowsLogin As Boolean, ByVal database As String, ByVal user As String, ByVal password As String) As Boolean
         Try
-            Dim [cstr] As String
-            If b = True Then
-                [cstr] = ("Data Source=" & s1 & ";Initial Catalog=" & s2 & ";Integrated Security=SSPI")
+            Dim connStr As String
+            If windowsLogin = True Then
+                connStr = ("Data Source=" & server & ";Initial Catalog=" & database & ";Integrated Security=SSPI")
             Else
-                [cstr] = ("Data Source=" & s1 & ";Initial Catalog=" & s2 & ";User ID=" & s3 & ";Password=" & s4)
+                connStr = ("Data Source=" & server & ";Initial Catalog=" & database & ";User ID=" & user & ";Password=" & password)
             End If
-            Dim cn As New SqlClient.SqlConnection([cstr])
+            Dim cn As New SqlClient.SqlConnection(connStr)
             cn.Open()
             If cn.State = ConnectionState.Open Then
                 cn.Close()

@@ -17,12 +17,12 @@ Module PdfExport
 
       ' Landscape A4 with 10-point margins on every side.
       Dim pdfDoc As New Document(PageSize.A4.Rotate(), 10, 10, 10, 10)
-      Dim writer As PdfWriter = PdfWriter.GetInstance(pdfDoc, fs)
+      PdfWriter.GetInstance(pdfDoc, fs)
       'Open the document
       pdfDoc.Open()
 
       'Define a table and its position
-      Dim tbll As New PdfPTable(lv.Columns.Count)
+      Dim table As New PdfPTable(lv.Columns.Count)
 
       'Calculate total width of listview
       Dim lvTotalWidth As Single = 0
@@ -33,48 +33,48 @@ Module PdfExport
         lvTotalWidth += ((lv.Columns.Item(i).Width * 4.5) / 6)
       Next
       'Sets the total width of the table
-      tbll.TotalWidth = (lvTotalWidth * 4.5) / 6
+      table.TotalWidth = (lvTotalWidth * 4.5) / 6
       'Fix the absolute width of the table
-      tbll.LockedWidth = True
+      table.LockedWidth = True
 
       'Make pdftable width fit listview columns widthstatic
-      tbll.LockedWidth = False
+      table.LockedWidth = False
 
       'Set column width
-      tbll.SetWidths(tcWidth)
+      table.SetWidths(tcWidth)
 
       'Set horizotal alignment
-      tbll.HorizontalAlignment = 0
+      table.HorizontalAlignment = Element.ALIGN_LEFT
 
       'Create cell with heading
-      Dim cellHeader As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
+      Dim cellHeader As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, Font.BOLD, BaseColor.BLACK)))
       ' Spans all columns, has no border and is centred.
       With cellHeader
         .Colspan = lv.Columns.Count
-        .Border = 0
-        .HorizontalAlignment = 1
+        .Border = PdfPCell.NO_BORDER
+        .HorizontalAlignment = Element.ALIGN_CENTER
       End With
       'Add cell with heading
-      tbll.AddCell(cellHeader)
+      table.AddCell(cellHeader)
 
       'Create cell with empty space
-      Dim cellspc As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
+      Dim cellspc As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, Font.BOLD, BaseColor.BLACK)))
       With cellspc
         .Colspan = lv.Columns.Count
-        .Border = 0
-        .HorizontalAlignment = 1
+        .Border = PdfPCell.NO_BORDER
+        .HorizontalAlignment = Element.ALIGN_CENTER
       End With
       'Add cell with empty space
-      tbll.AddCell(cellspc)
+      table.AddCell(cellspc)
 
       'First add the columns of listview to the pdf table
       For i As Integer = 0 To lv.Columns.Count - 1
         'Create pdf cell object and pass column string to it
-        Dim ptc As New PdfPCell(New Phrase(lv.Columns(i).Text, New Font(Font.HELVETICA, 8, 1, BaseColor.WHITE)))
+        Dim ptc As New PdfPCell(New Phrase(lv.Columns(i).Text, New Font(Font.HELVETICA, 8, Font.BOLD, BaseColor.WHITE)))
         'Set background color
         ptc.BackgroundColor = BaseColor.DarkGray
         'Add cell to pdf table
-        tbll.AddCell(ptc)
+        table.AddCell(ptc)
       Next
 
       'Initialise page itemscount
@@ -90,26 +90,26 @@ Module PdfExport
           ' page whose fresh table repeats the title and spacer.
           If i > 0 Then
             'sum of total records on the page
-            Dim cellTotal As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 08, 0, BaseColor.BLACK)))
+            Dim cellTotal As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 8, Font.NORMAL, BaseColor.BLACK)))
             ' The count is all items in the list, not the rows on this page, so every page shows
             ' the same total.
             With cellTotal
               .Colspan = lv.Columns.Count
-              .Border = 0
-              .HorizontalAlignment = 1
+              .Border = PdfPCell.NO_BORDER
+              .HorizontalAlignment = Element.ALIGN_CENTER
             End With
             'Add cell with total recordsfooter
-            tbll.AddCell(cellTotal)
+            table.AddCell(cellTotal)
 
             'Add witemstopdfdocument
-            pdfDoc.Add(tbll)
+            pdfDoc.Add(table)
 
             'start new page
             pdfDoc.NewPage()
             'Define a table and its position
-            Dim tbll1 As New PdfPTable(lv.Columns.Count)
+            Dim pageTable As New PdfPTable(lv.Columns.Count)
             ' Rows added after this go to the new page's table.
-            tbll = tbll1
+            table = pageTable
             'Calculate total width of listview
             Dim lvTotalWidth1 As Single = 0
             Dim tcWidth1(lv.Columns.Count - 1) As Single
@@ -120,45 +120,45 @@ Module PdfExport
               lvTotalWidth1 += ((lv.Columns.Item(c).Width * 5) / 6)
             Next
             'Sets the total width of the table
-            tbll1.TotalWidth = lvTotalWidth1
+            pageTable.TotalWidth = lvTotalWidth1
             'Like the first page, the table takes its default share of the page width
-            tbll1.LockedWidth = False
+            pageTable.LockedWidth = False
 
             'Set column width
-            tbll1.SetWidths(tcWidth1)
+            pageTable.SetWidths(tcWidth1)
 
             'Set horizotal alignment
-            tbll1.HorizontalAlignment = 0
+            pageTable.HorizontalAlignment = Element.ALIGN_LEFT
 
             'Create cell with heading
-            Dim cellHeader1 As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
+            Dim cellHeader1 As New PdfPCell(New Phrase(hdr, New Font(Font.HELVETICA, 20, Font.BOLD, BaseColor.BLACK)))
             With cellHeader1
               .Colspan = lv.Columns.Count
-              .Border = 0
-              .HorizontalAlignment = 1
+              .Border = PdfPCell.NO_BORDER
+              .HorizontalAlignment = Element.ALIGN_CENTER
             End With
             'Add cell with heading
-            tbll.AddCell(cellHeader1)
+            table.AddCell(cellHeader1)
 
             'Create cell with empty space
-            Dim cellspc1 As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, 1, BaseColor.BLACK)))
+            Dim cellspc1 As New PdfPCell(New Phrase(" ", New Font(Font.HELVETICA, 20, Font.BOLD, BaseColor.BLACK)))
             With cellspc1
               .Colspan = lv.Columns.Count
-              .Border = 0
-              .HorizontalAlignment = 1
+              .Border = PdfPCell.NO_BORDER
+              .HorizontalAlignment = Element.ALIGN_CENTER
             End With
             'Add cell with empty space
-            tbll.AddCell(cellspc1)
+            table.AddCell(cellspc1)
           End If
 
           'add columns headers
           For c As Integer = 0 To lv.Columns.Count - 1
             'Create pdf cell object and pass column string to it
-            Dim ptc As New PdfPCell(New Phrase(lv.Columns(c).Text, New Font(Font.HELVETICA, 8, 1, BaseColor.WHITE)))
+            Dim ptc As New PdfPCell(New Phrase(lv.Columns(c).Text, New Font(Font.HELVETICA, 8, Font.BOLD, BaseColor.WHITE)))
             'Set background color
             ptc.BackgroundColor = BaseColor.DarkGray
             'Add cell to pdf table
-            tbll.AddCell(ptc)
+            table.AddCell(ptc)
           Next
 
           'reset pagecount
@@ -166,22 +166,22 @@ Module PdfExport
         End If
 
         'Create pdf cell object and pass item text to it
-        Dim pt As New PdfPCell(New Phrase(lv.Items(i).Text, New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
+        Dim pt As New PdfPCell(New Phrase(lv.Items(i).Text, New Font(Font.HELVETICA, 6, Font.NORMAL, BaseColor.BLACK)))
         'Set background color
         pt.BackgroundColor = BaseColor.WHITE
         ' Data cells are borderless, while heading cells keep the default border.
-        pt.Border = 0
+        pt.Border = PdfPCell.NO_BORDER
         'Add cell to pdf table
-        tbll.AddCell(pt)
+        table.AddCell(pt)
         Dim j As Integer
         ' SubItems starts at 1 because SubItems(0) is the item's own text, already added as the
         ' first cell. A column with no sub-item gets an empty cell, so every row fills the columns.
         For j = 1 To lv.Columns.Count - 1
-          Dim pt1 As New PdfPCell(New Phrase(If(j < lv.Items(i).SubItems.Count, lv.Items(i).SubItems(j).Text, ""), New Font(Font.HELVETICA, 06, 0, BaseColor.BLACK)))
+          Dim pt1 As New PdfPCell(New Phrase(If(j < lv.Items(i).SubItems.Count, lv.Items(i).SubItems(j).Text, ""), New Font(Font.HELVETICA, 6, Font.NORMAL, BaseColor.BLACK)))
           pt1.BackgroundColor = BaseColor.WHITE
-          pt1.Border = 0
+          pt1.Border = PdfPCell.NO_BORDER
           'Add cell to pdf table
-          tbll.AddCell(pt1)
+          table.AddCell(pt1)
         Next
         ' Counts rows on the current page. When it reaches 40, the next row starts a new page and
         ' the count resets.
@@ -189,17 +189,17 @@ Module PdfExport
       Next
 
       'sum of total records on the last
-      Dim cellTotalLastPage As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 08, 0, BaseColor.BLACK)))
+      Dim cellTotalLastPage As New PdfPCell(New Phrase("Total Records - " & lv.Items.Count.ToString, New Font(Font.HELVETICA, 8, Font.NORMAL, BaseColor.BLACK)))
       With cellTotalLastPage
         .Colspan = lv.Columns.Count
-        .Border = 0
-        .HorizontalAlignment = 1
+        .Border = PdfPCell.NO_BORDER
+        .HorizontalAlignment = Element.ALIGN_CENTER
       End With
       'Add cell with total records footer
-      tbll.AddCell(cellTotalLastPage)
+      table.AddCell(cellTotalLastPage)
 
       'Finally add the filled up table to pdf
-      pdfDoc.Add(tbll)
+      pdfDoc.Add(table)
 
       'Close the document
       pdfDoc.Close()

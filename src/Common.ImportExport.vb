@@ -6,10 +6,10 @@ Imports iTextSharp.text.pdf.parser
 Partial Module Common
 
     Function InsertImportedData(ByVal obj3 As TextBox) As String
-        Dim srta, srti, srtu As Integer
-        srta = 0
-        srti = 0
-        srtu = 0
+        Dim addedCount, failedCount, updatedCount As Integer
+        addedCount = 0
+        failedCount = 0
+        updatedCount = 0
         Try
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
                 Dim dtkey As String = Common.Transform(My.Settings.dtkey, "123")
@@ -35,7 +35,6 @@ Partial Module Common
                                     If Common.sqluparray(n).Split("|").Count > 1 Then
                                         If connImp.State = ConnectionState.Open Then
                                             imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
-                                            Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")
                                             Dim instmtu = Common.sqluparray(n).Split("|")
                                             Dim qupdate = instmtu(0).Trim
                                             Dim comm2 As New OleDb.OleDbCommand(qupdate, connImp)
@@ -48,18 +47,17 @@ Partial Module Common
 
                                             comm2.Parameters.Add("@photo1", OleDb.OleDbType.Binary).Value = Imagedata1
 
-                                            Dim i As Integer = comm2.ExecuteNonQuery
-                                            srtu = srtu + 1
+                                            comm2.ExecuteNonQuery()
+                                            updatedCount = updatedCount + 1
                                         End If
                                     Else
                                         If connImp.State = ConnectionState.Open Then
                                             imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
-                                            Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")
                                             Dim instmtu = Common.sqluparray(n).Split("|")
                                             Dim qupdate = instmtu(0).Trim
                                             Dim comm2 As New OleDb.OleDbCommand(qupdate, connImp)
-                                            Dim i As Integer = comm2.ExecuteNonQuery
-                                            srtu = srtu + 1
+                                            comm2.ExecuteNonQuery()
+                                            updatedCount = updatedCount + 1
                                         End If
                                     End If
 
@@ -92,23 +90,23 @@ Partial Module Common
                                         If impcount > 0 Then
                                             qins = "Select @@Identity"
                                             comm.CommandText = qins
-                                            Dim did As String
-                                            did = comm.ExecuteScalar
+                                            Dim newMemberId As String
+                                            newMemberId = comm.ExecuteScalar
 
-                                            qins = "Insert Into TBL_MEMBERS_SM (AUX_ID,MEMBER_ID) Values(@auxid," + did + ")"
+                                            qins = "Insert Into TBL_MEMBERS_SM (AUX_ID,MEMBER_ID) Values(@auxid," + newMemberId + ")"
                                             comm.CommandText = qins
                                             comm.Parameters.Clear()
                                             comm.Parameters.AddWithValue("@auxid", instmt(1).Trim)
                                             impcount = comm.ExecuteNonQuery
                                             If impcount > 0 Then
-                                                srta = srta + 1
+                                                addedCount = addedCount + 1
                                             Else
-                                                srti = srti + 1
+                                                failedCount = failedCount + 1
                                                 WriteLogToFile(current_date, n + 1)
                                             End If
                                         End If
                                     Catch ex As Exception
-                                        srti = srti + 1
+                                        failedCount = failedCount + 1
                                         WriteLogToFile(current_date, n + 1)
                                     End Try
                                 End If
@@ -121,18 +119,18 @@ Partial Module Common
                 ElseIf dtkey.Trim = "S" Then
                     dtkey = Common.Transform(My.Settings.dpkey, "123")
                     If dtkey.Trim.Length > 0 Then
-                        Dim asvr As String = ""
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            asvr = Common.Transform(My.Settings.dsvr, "123")
+                            dbName = Common.Transform(My.Settings.dsvr, "123")
                         Else
-                            asvr = ""
+                            dbName = ""
                         End If
                         Dim dun As String = ""
                         Dim dpwd As String = ""
                         Dim connstring As String
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                connstring = "Data Source=" + dtkey + ";Initial Catalog=" + asvr + ";Integrated Security=SSPI"
+                                connstring = "Data Source=" + dtkey + ";Initial Catalog=" + dbName + ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     dun = Common.Transform(My.Settings.dun, "123")
@@ -140,7 +138,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     dpwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                connstring = "Data Source=" + dtkey + ";Initial Catalog=" + asvr + ";User ID=" + dun + ";Password=" + dpwd
+                                connstring = "Data Source=" + dtkey + ";Initial Catalog=" + dbName + ";User ID=" + dun + ";Password=" + dpwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -149,7 +147,7 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 dpwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            connstring = "Data Source=" + dtkey + ";Initial Catalog=" + asvr + ";User ID=" + dun + ";Password=" + dpwd
+                            connstring = "Data Source=" + dtkey + ";Initial Catalog=" + dbName + ";User ID=" + dun + ";Password=" + dpwd
                         End If
                         If connstring.Trim.Length > 0 Then
                             Dim connImp As SqlClient.SqlConnection
@@ -167,7 +165,6 @@ Partial Module Common
                                         If Common.sqluparray(n).Split("|").Count > 1 Then
                                             If connImp.State = ConnectionState.Open Then
                                                 imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
-                                                Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")
                                                 Dim instmtu = Common.sqluparray(n).Split("|")
                                                 Dim qupdate = instmtu(0).Trim
                                                 Dim comm2 As New SqlClient.SqlCommand(qupdate, connImp)
@@ -180,18 +177,17 @@ Partial Module Common
 
                                                 comm2.Parameters.Add("@photo1", SqlDbType.Binary).Value = Imagedata1
 
-                                                Dim i As Integer = comm2.ExecuteNonQuery
-                                                srtu = srtu + 1
+                                                comm2.ExecuteNonQuery()
+                                                updatedCount = updatedCount + 1
                                             End If
                                         Else
                                             If connImp.State = ConnectionState.Open Then
                                                 imgpath = imgpath.Substring(0, imgpath.LastIndexOf("\") + 1)
-                                                Dim current_date_u As String = Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt")
                                                 Dim instmtu = Common.sqluparray(n).Split("|")
                                                 Dim qupdate = instmtu(0).Trim
                                                 Dim comm2 As New SqlClient.SqlCommand(qupdate, connImp)
-                                                Dim i As Integer = comm2.ExecuteNonQuery
-                                                srtu = srtu + 1
+                                                comm2.ExecuteNonQuery()
+                                                updatedCount = updatedCount + 1
                                             End If
                                         End If
                                     Else
@@ -223,23 +219,23 @@ Partial Module Common
                                             If impcount > 0 Then
                                                 qins = "Select @@Identity"
                                                 comm.CommandText = qins
-                                                Dim did As String
-                                                did = comm.ExecuteScalar
+                                                Dim newMemberId As String
+                                                newMemberId = comm.ExecuteScalar
 
-                                                qins = "Insert Into [" + asvr + "].[dbo].[TBL_MEMBERS_SM] (AUX_ID,MEMBER_ID) Values(@auxid," + did + ")"
+                                                qins = "Insert Into [" + dbName + "].[dbo].[TBL_MEMBERS_SM] (AUX_ID,MEMBER_ID) Values(@auxid," + newMemberId + ")"
                                                 comm.CommandText = qins
                                                 comm.Parameters.Clear()
                                                 comm.Parameters.AddWithValue("@auxid", instmt(1).Trim)
                                                 impcount = comm.ExecuteNonQuery
                                                 If impcount > 0 Then
-                                                    srta = srta + 1
+                                                    addedCount = addedCount + 1
                                                 Else
-                                                    srti = srti + 1
+                                                    failedCount = failedCount + 1
                                                     WriteLogToFile(current_date, n + 1)
                                                 End If
                                             End If
                                         Catch ex As Exception
-                                            srti = srti + 1
+                                            failedCount = failedCount + 1
                                             WriteLogToFile(current_date, n + 1)
                                         End Try
                                     End If
@@ -253,20 +249,20 @@ Partial Module Common
                 End If
 
             End If
-            Return srta.ToString + "*" + srti.ToString + "*" + srtu.ToString
+            Return addedCount.ToString + "*" + failedCount.ToString + "*" + updatedCount.ToString
         Catch ex As Exception
             ' The row that failed and the rows after it are not imported, so they count as failed.
-            WriteLogToFile(Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt"), srta + srti + srtu + 1)
-            srti = Common.sqlinsarraycount - srta - srtu
-            Return srta.ToString + "*" + srti.ToString + "*" + srtu.ToString
+            WriteLogToFile(Date.Now.ToString("MM-dd-yyyy-hh-mm-ss-tt"), addedCount + failedCount + updatedCount + 1)
+            failedCount = Common.sqlinsarraycount - addedCount - updatedCount
+            Return addedCount.ToString + "*" + failedCount.ToString + "*" + updatedCount.ToString
         End Try
 
     End Function
 
     Function ExportData(ByVal lst As ListBox, ByVal txt As TextBox) As Integer
         Try
-            Dim srte As Integer
-            srte = 0
+            Dim exportedCount As Integer
+            exportedCount = 0
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
                 Dim fpath As String = Common.Transform(My.Settings.dtkey, "123")
                 If fpath.Trim = "A" Then
@@ -280,12 +276,12 @@ Partial Module Common
                         connExp.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" + fpath + """;Persist Security Info=False;"
                         connExp.Open()
                         If connExp.State = ConnectionState.Open Then
-                            Dim asql As String = ""
+                            Dim columnList As String = ""
                             For Each t In lst.Items
-                                asql = asql + t.ToString.Split("-")(1).Trim + ","
+                                columnList = columnList + t.ToString.Split("-")(1).Trim + ","
                             Next
-                            asql = asql.Substring(0, Len(asql) - 1)
-                            Dim sql_q As String = "SELECT " + asql + ",MEMBER_ID FROM TBL_MEMBERS"
+                            columnList = columnList.Substring(0, Len(columnList) - 1)
+                            Dim sql_q As String = "SELECT " + columnList + ",MEMBER_ID FROM TBL_MEMBERS"
                             Dim reader As OleDb.OleDbDataReader
                             Dim command As OleDb.OleDbCommand
                             command = New OleDb.OleDbCommand(sql_q, connExp)
@@ -297,7 +293,7 @@ Partial Module Common
                                 Dim stream As Stream = File.Open(txt.Text.Trim(), FileMode.Create)
                                 If Not stream Is Nothing Then
                                     Using sw As New StreamWriter(stream)
-                                        Dim arr As String() = asql.Split(",")
+                                        Dim arr As String() = columnList.Split(",")
                                         For i As Integer = 0 To arr.Count - 1
                                             If i = arr.Count - 1 Then
                                                 str = str + """" + arr(i) + """"
@@ -346,7 +342,7 @@ Partial Module Common
                                                 End If
                                             Next
                                             sw.WriteLine(str)
-                                            srte = srte + 1
+                                            exportedCount = exportedCount + 1
                                         Loop
                                         sw.Close()
                                     End Using
@@ -360,18 +356,18 @@ Partial Module Common
                 ElseIf fpath.Trim = "S" Then
                     fpath = Common.Transform(My.Settings.dpkey, "123")
                     If fpath.Trim.Length > 0 Then
-                        Dim asvr As String = ""
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            asvr = Common.Transform(My.Settings.dsvr, "123")
+                            dbName = Common.Transform(My.Settings.dsvr, "123")
                         Else
-                            asvr = ""
+                            dbName = ""
                         End If
                         Dim dun As String = ""
                         Dim dpwd As String = ""
                         Dim connstring As String
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                connstring = "Data Source=" + fpath + ";Initial Catalog=" + asvr + ";Integrated Security=SSPI"
+                                connstring = "Data Source=" + fpath + ";Initial Catalog=" + dbName + ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     dun = Common.Transform(My.Settings.dun, "123")
@@ -379,7 +375,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     dpwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                connstring = "Data Source=" + fpath + ";Initial Catalog=" + asvr + ";User ID=" + dun + ";Password=" + dpwd
+                                connstring = "Data Source=" + fpath + ";Initial Catalog=" + dbName + ";User ID=" + dun + ";Password=" + dpwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -388,19 +384,19 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 dpwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            connstring = "Data Source=" + fpath + ";Initial Catalog=" + asvr + ";User ID=" + dun + ";Password=" + dpwd
+                            connstring = "Data Source=" + fpath + ";Initial Catalog=" + dbName + ";User ID=" + dun + ";Password=" + dpwd
                         End If
                         If connstring.Trim.Length > 0 Then
                             Dim connExp As SqlClient.SqlConnection
                             connExp = New SqlClient.SqlConnection(connstring)
                             connExp.Open()
                             If connExp.State = ConnectionState.Open Then
-                                Dim asql As String = ""
+                                Dim columnList As String = ""
                                 For Each t In lst.Items
-                                    asql = asql + t.ToString.Split("-")(1).Trim + ","
+                                    columnList = columnList + t.ToString.Split("-")(1).Trim + ","
                                 Next
-                                asql = asql.Substring(0, Len(asql) - 1)
-                                Dim sql_q As String = "SELECT " + asql + ",MEMBER_ID FROM [" + asvr + "].[dbo].[TBL_MEMBERS]"
+                                columnList = columnList.Substring(0, Len(columnList) - 1)
+                                Dim sql_q As String = "SELECT " + columnList + ",MEMBER_ID FROM [" + dbName + "].[dbo].[TBL_MEMBERS]"
                                 Dim reader As SqlClient.SqlDataReader
                                 Dim command As SqlClient.SqlCommand
                                 command = New SqlClient.SqlCommand(sql_q, connExp)
@@ -412,7 +408,7 @@ Partial Module Common
                                     Dim stream As Stream = File.Open(txt.Text.Trim(), FileMode.Create)
                                     If Not stream Is Nothing Then
                                         Using sw As New StreamWriter(stream)
-                                            Dim arr As String() = asql.Split(",")
+                                            Dim arr As String() = columnList.Split(",")
                                             For i As Integer = 0 To arr.Count - 1
                                                 If i = arr.Count - 1 Then
                                                     str = str + """" + arr(i) + """"
@@ -461,7 +457,7 @@ Partial Module Common
                                                     End If
                                                 Next
                                                 sw.WriteLine(str)
-                                                srte = srte + 1
+                                                exportedCount = exportedCount + 1
                                             Loop
                                             sw.Close()
                                         End Using
@@ -475,7 +471,7 @@ Partial Module Common
                     End If
                 End If
             End If
-            Return srte
+            Return exportedCount
         Catch ex As Exception
             MsgBox(ex.Message)
             Return 0

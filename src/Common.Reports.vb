@@ -16,21 +16,21 @@ Partial Module Common
             ' The decoded dtkey picks the backend: "A" for an Access file, "S" for SQL Server. Any
             ' other value, or a blank setting, leaves every control as it was.
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim fg0 As String = Transform(My.Settings.dtkey, "123")
-                If fg0.Trim() = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim() = "A" Then
                     If My.Settings.dpkey.Trim().Length > 0 Then
-                        fg0 = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        fg0 = ""
+                        dbKey = ""
                     End If
                     ' With a blank dpkey no connection is attempted, and every control stays
                     ' untouched.
-                    If fg0.Trim().Length > 0 Then
+                    If dbKey.Trim().Length > 0 Then
                         Dim cnAccess As New OleDbConnection
                         Using cnAccess
                         ' The decoded path is wrapped in double quotes, so spaces or semicolons in
                         ' the file name do not split the connection string.
-                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & fg0 & Chr(34) & ";Persist Security Info=False;"
+                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         cnAccess.Open()
                         If cnAccess.State = ConnectionState.Open Then
                             Dim sql As String = "SELECT CUSTOM_1,CUSTOM_2,LIST_1,LIST_2 FROM TBL_LABEL_TEXT"
@@ -210,11 +210,11 @@ Partial Module Common
                         End If
                         End Using
                     End If
-                ElseIf fg0.Trim() = "S" Then
+                ElseIf dbKey.Trim() = "S" Then
                     ' Here dpkey is decoded without the blank check used on the Access path. A
                     ' blank decoded value still skips the connection at the next test.
-                    fg0 = Transform(My.Settings.dpkey, "123")
-                    If fg0.Trim().Length > 0 Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim().Length > 0 Then
                         ' ListView1 is cleared only on the SQL Server path of this method; the
                         ' Access path leaves it as it was.
                         obj.ListView1.Clear()
@@ -236,7 +236,7 @@ Partial Module Common
                             ' comparison is case-sensitive and untrimmed, so any other value falls
                             ' through to a SQL login with dun and dpwd.
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     unamestr = Transform(My.Settings.dun, "123")
@@ -244,7 +244,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     pwdstr = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                             End If
                         Else
                             ' A blank daun setting skips the "yes" check and goes straight to a
@@ -257,7 +257,7 @@ Partial Module Common
                             End If
                             ' A blank dun or dpwd still puts "User ID=;Password=" into the string;
                             ' the keys are never left out.
-                            cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                            cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                         End If
                         If cnStr.Trim.Length > 0 Then
                             Dim cnSQLS As New SqlConnection(cnStr)
@@ -441,23 +441,22 @@ Partial Module Common
             ' Assigning Nothing first makes every path that never reaches a Load return Nothing.
             PopulateReport = Nothing
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim fg0 As String = Transform(My.Settings.dtkey, "123")
-                If fg0.Trim() = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim() = "A" Then
                     If My.Settings.dpkey.Trim().Length > 0 Then
-                        fg0 = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        fg0 = ""
+                        dbKey = ""
                     End If
-                    If fg0.Trim().Length > 0 Then
+                    If dbKey.Trim().Length > 0 Then
                         ' ListView1 is cleared on both backends before the query runs, even when
                         ' the query then returns nothing.
                         obj.ListView1.Clear()
                         Dim cnAccess As New OleDbConnection
-                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & fg0 & Chr(34) & ";Persist Security Info=False;"
+                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         cnAccess.Open()
                         If cnAccess.State = ConnectionState.Open Then
-                            Dim cnsql As String = sql
-                            Dim cmd As New OleDbCommand(cnsql, cnAccess)
+                            Dim cmd As New OleDbCommand(sql, cnAccess)
                             If values IsNot Nothing Then For i As Integer = 0 To values.Length - 1 : cmd.Parameters.AddWithValue("@p" & i, values(i)) : Next
                             Dim rd As OleDbDataReader = cmd.ExecuteReader
                             If rd.HasRows Then
@@ -476,12 +475,11 @@ Partial Module Common
                             cnAccess.Close()
                         End If
                     End If
-                ElseIf fg0.Trim() = "S" Then
-                    fg0 = Transform(My.Settings.dpkey, "123")
-                    If fg0.Trim().Length > 0 Then
+                ElseIf dbKey.Trim() = "S" Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim().Length > 0 Then
                         obj.ListView1.Clear()
                         Dim cnStr As String
-                        Dim cnsql As String
                         Dim catalogstr As String = ""
                         If My.Settings.dsvr.Trim().Length > 0 Then
                             catalogstr = Transform(My.Settings.dsvr, "123")
@@ -492,7 +490,7 @@ Partial Module Common
                         Dim pwdstr As String = ""
                         If (My.Settings.daun.Trim().Length > 0) Then
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     unamestr = Transform(My.Settings.dun, "123")
@@ -500,7 +498,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     pwdstr = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -509,14 +507,13 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 pwdstr = Transform(My.Settings.dpwd, "123")
                             End If
-                            cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                            cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                         End If
                         If cnStr.Trim.Length > 0 Then
                             Dim cnSQLS As New SqlConnection(cnStr)
                             cnSQLS.Open()
                             If cnSQLS.State = ConnectionState.Open Then
-                                cnsql = sql
-                                Dim cmds As New SqlCommand(cnsql, cnSQLS)
+                                Dim cmds As New SqlCommand(sql, cnSQLS)
                                 If values IsNot Nothing Then For i As Integer = 0 To values.Length - 1 : cmds.Parameters.AddWithValue("@p" & i, values(i)) : Next
                                 Dim rd As SqlDataReader = cmds.ExecuteReader
                                 If rd.HasRows Then
@@ -551,16 +548,16 @@ Partial Module Common
         Try
             SearchTrackByAuxId = Nothing
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim fg0 As String = Transform(My.Settings.dtkey, "123")
-                If fg0.Trim() = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim() = "A" Then
                     If My.Settings.dpkey.Trim().Length > 0 Then
-                        fg0 = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        fg0 = ""
+                        dbKey = ""
                     End If
-                    If fg0.Trim().Length > 0 Then
+                    If dbKey.Trim().Length > 0 Then
                         Dim cnAccess As New OleDbConnection
-                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & fg0 & Chr(34) & ";Persist Security Info=False;"
+                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         cnAccess.Open()
                         If cnAccess.State = ConnectionState.Open Then
                             Dim cnsql As String = "SELECT * FROM TBL_MEMBERS LEFT JOIN TBL_MEMBERS_SM ON TBL_MEMBERS.MEMBER_ID=TBL_MEMBERS_SM.MEMBER_ID WHERE TBL_MEMBERS.AUX_ID=?"
@@ -587,9 +584,9 @@ Partial Module Common
                             SearchTrackByAuxId = Nothing
                         End If
                     End If
-                ElseIf fg0.Trim() = "S" Then
-                    fg0 = Transform(My.Settings.dpkey, "123")
-                    If fg0.Trim().Length > 0 Then
+                ElseIf dbKey.Trim() = "S" Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim().Length > 0 Then
                         Dim cnStr As String
                         Dim cnsql As String
                         Dim catalogstr As String = ""
@@ -602,7 +599,7 @@ Partial Module Common
                         Dim pwdstr As String = ""
                         If (My.Settings.daun.Trim().Length > 0) Then
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     unamestr = Transform(My.Settings.dun, "123")
@@ -610,7 +607,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     pwdstr = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -619,7 +616,7 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 pwdstr = Transform(My.Settings.dpwd, "123")
                             End If
-                            cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                            cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                         End If
                         If cnStr.Trim.Length > 0 Then
                             Dim cnSQLS As New SqlConnection(cnStr)
@@ -670,16 +667,16 @@ Partial Module Common
             ' assign a result.
             QueryLogin = Nothing
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim fg0 As String = Transform(My.Settings.dtkey, "123")
-                If fg0.Trim() = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim() = "A" Then
                     If My.Settings.dpkey.Trim().Length > 0 Then
-                        fg0 = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        fg0 = ""
+                        dbKey = ""
                     End If
-                    If fg0.Trim().Length > 0 Then
+                    If dbKey.Trim().Length > 0 Then
                         Dim cnAccess As New OleDbConnection
-                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & fg0 & Chr(34) & ";Persist Security Info=False;"
+                        cnAccess.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         cnAccess.Open()
                         If cnAccess.State = ConnectionState.Open Then
                             Dim cnsql As String = "SELECT * FROM TBL_LOGIN WHERE ID=1"
@@ -702,9 +699,9 @@ Partial Module Common
                             QueryLogin = Nothing
                         End If
                     End If
-                ElseIf fg0.Trim() = "S" Then
-                    fg0 = Transform(My.Settings.dpkey, "123")
-                    If fg0.Trim().Length > 0 Then
+                ElseIf dbKey.Trim() = "S" Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim().Length > 0 Then
                         Dim cnStr As String
                         Dim cnsql As String
                         Dim catalogstr As String = ""
@@ -717,7 +714,7 @@ Partial Module Common
                         Dim pwdstr As String = ""
                         If (My.Settings.daun.Trim().Length > 0) Then
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim().Length > 0 Then
                                     unamestr = Transform(My.Settings.dun, "123")
@@ -725,7 +722,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim().Length > 0 Then
                                     pwdstr = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                                cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                             End If
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
@@ -734,7 +731,7 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 pwdstr = Transform(My.Settings.dpwd, "123")
                             End If
-                            cnStr = "Data Source=" & fg0 & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
+                            cnStr = "Data Source=" & dbKey & ";Initial Catalog=" & catalogstr & ";User ID=" & unamestr & ";Password=" & pwdstr
                         End If
                         If cnStr.Trim.Length > 0 Then
                             Dim cnSQLS As New SqlConnection(cnStr)
