@@ -530,11 +530,11 @@ Module Device
         Try
             Dim idDetectResult As Integer = -1
             Dim selectedrg As String = "United States"
-            Dim rgn As Integer
+            Dim sdkResult As Integer
             ' A failed region setup goes to IdError, but detection still runs.
-            rgn = IdDataEx.RegionSetDetectionSequence(GetRegionIntValue(selectedrg), -1, -1, -1, -1, -1, -1)
-            If (rgn < 0) Then
-                IdError(rgn)
+            sdkResult = IdDataEx.RegionSetDetectionSequence(GetRegionIntValue(selectedrg), -1, -1, -1, -1, -1, -1)
+            If (sdkResult < 0) Then
+                IdError(sdkResult)
 
             End If
             idDetectResult = IdData.AutoDetectState("")
@@ -562,9 +562,9 @@ Module Device
 
 
             Else
-                rgn = IdData.ProcState("", idDetectResult)
-                If (rgn < 0) Then
-                    IdError(rgn)
+                sdkResult = IdData.ProcState("", idDetectResult)
+                If (sdkResult < 0) Then
+                    IdError(sdkResult)
 
                     BZ_EXTRACT_BIZ(obj)
                     If obj.ErrorStatusLabel.Text <> "Scanner Error" Then
@@ -584,7 +584,7 @@ Module Device
                     End If
                 Else
 
-                    rgn = IdData.RefreshData()
+                    sdkResult = IdData.RefreshData()
 
 
 
@@ -620,11 +620,11 @@ Module Device
 
                     ' A failed face crop leaves s_img1 as Nothing, so S_SetFields shows imgClient
                     ' instead of imgClient2.
-                    rgn = IdData.GetFaceImage(m_ScanPath, m_FacePath, idDetectResult)
+                    sdkResult = IdData.GetFaceImage(m_ScanPath, m_FacePath, idDetectResult)
 
 
-                    If (rgn < 0) Then
-                        IdError(rgn)
+                    If (sdkResult < 0) Then
+                        IdError(sdkResult)
                     Else
                         s_img1 = GetImage(m_FacePath)
 

@@ -9,7 +9,7 @@ Partial Module Common
     ''' </summary>
     Public Function AddFamily(frm As Main) As Boolean
         Try
-            Dim fl As Boolean = False
+            Dim added As Boolean = False
 
             Dim REL_ID As String = ""
             Try
@@ -22,39 +22,39 @@ Partial Module Common
 
             ' With no dtkey setting, neither branch runs and the function returns False.
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim dtb As String = Transform(My.Settings.dtkey, "123")
-                If dtb.Trim = "A" Then
-                    If My.Settings.dpkey.Trim.Length > 0 Then dtb = Transform(My.Settings.dpkey, "123") Else dtb = ""
-                    If dtb.Trim.Length > 0 Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim = "A" Then
+                    If My.Settings.dpkey.Trim.Length > 0 Then dbKey = Transform(My.Settings.dpkey, "123") Else dbKey = ""
+                    If dbKey.Trim.Length > 0 Then
                         Dim dcn As New OleDbConnection
                         Using dcn
-                        dcn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" + dtb + """;Persist Security Info=False;"
+                        dcn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" + dbKey + """;Persist Security Info=False;"
                         dcn.Open()
                         If dcn.State = ConnectionState.Open Then
 
-                            Dim Str As String = ""
-                            Dim zzz As String = ""
-                            Dim zz As String = ","
+                            Dim sql As String = ""
+                            Dim dobColumn As String = ""
+                            Dim dobValue As String = ","
                             Dim dob As Date
                             ' A blank masked date still holds its literal separators, so "/  /"
                             ' after Trim means no birth date was entered. In that case DOB is left
                             ' out of both the column list and the values.
                             If frm.MaskedTextBox7.Text.Trim <> "/  /" Then
-                                zzz = "DOB,"
+                                dobColumn = "DOB,"
                                 dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim, Globalization.CultureInfo.InvariantCulture)
-                                ' zz joins @enroll to @exp. With no date the values read
+                                ' dobValue joins @enroll to @exp. With no date the values read
                                 ' "@enroll,@exp". With a date they read "@enroll,@dob,@exp",
-                                ' matching the DOB column that zzz inserts before EXP_DATE.
-                                zz = ",@dob,"
+                                ' matching the DOB column that dobColumn inserts before EXP_DATE.
+                                dobValue = ",@dob,"
                             End If
-                            Dim seg2 As Boolean = False
+                            Dim linkMainMember As Boolean = False
                             ' An empty REL_ID means this is the main member's first family member.
                             ' The main member's own ID becomes the shared RelID. It is stored on
                             ' Tag once the self-link update succeeds, so later additions find it
                             ' there and skip that update.
                             If REL_ID.Trim.Length = 0 Then
                                 REL_ID = frm.txtID.Text.Trim
-                                seg2 = True
+                                linkMainMember = True
                             End If
                             ' Date.Today sets the enrollment time to midnight of today.
                             Dim enrollDate As Date = Date.Today
@@ -65,29 +65,29 @@ Partial Module Common
                             ' PictureBox4.Visible. The two checks must agree, or the SQL and the
                             ' parameter list will not match.
                             If frm.PictureBox4.Visible Then
-                                Str = "Insert Into TBL_MEMBERS (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
+                                sql = "Insert Into TBL_MEMBERS (LNAME,FNAME,MI,ENROLL_DATE," & dobColumn & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
                          "@lname,@fname,@mi," +
                          "@enroll" &
-                         zz &
+                         dobValue &
                          "@exp," +
                          "@auth,@notes,@email,@phone,@auxid,@relid,@photo)"
                             Else
-                                Str = "Insert Into TBL_MEMBERS (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID) Values(" +
+                                sql = "Insert Into TBL_MEMBERS (LNAME,FNAME,MI,ENROLL_DATE," & dobColumn & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID) Values(" +
                          "@lname,@fname,@mi," +
                          "@enroll" &
-                         zz &
+                         dobValue &
                          "@exp," +
                          "@auth,@notes,@email,@phone,@auxid,@relid)"
                             End If
                             ' OleDb binds parameters by position, not by name. The Add calls must
-                            ' follow the placeholder order in Str exactly, with @dob added between
+                            ' follow the placeholder order in sql exactly, with @dob added between
                             ' @enroll and @exp.
-                            Dim dcom As New OleDbCommand(Str, dcn)
+                            Dim dcom As New OleDbCommand(sql, dcn)
                             dcom.Parameters.AddWithValue("@lname", frm.TextBox65.Text.Trim)
                             dcom.Parameters.AddWithValue("@fname", frm.TextBox67.Text.Trim)
                             dcom.Parameters.AddWithValue("@mi", frm.TextBox14.Text.Trim)
                             dcom.Parameters.Add("@enroll", OleDbType.Date).Value = enrollDate
-                            If zzz.Length > 0 Then dcom.Parameters.Add("@dob", OleDbType.Date).Value = dob
+                            If dobColumn.Length > 0 Then dcom.Parameters.Add("@dob", OleDbType.Date).Value = dob
                             dcom.Parameters.Add("@exp", OleDbType.Date).Value = expDate
                             dcom.Parameters.AddWithValue("@auth", frm.ComboBox37.Text.Trim)
                             dcom.Parameters.AddWithValue("@notes", frm.TextBox64.Text.Trim)
@@ -101,48 +101,48 @@ Partial Module Common
                                 Dim img() As Byte = fs.ToArray
                                 dcom.Parameters.Add("@photo", OleDbType.Binary).Value = img
                             End If
-                            Dim n As Integer = dcom.ExecuteNonQuery
-                            If n > 0 Then
+                            Dim rowsAffected As Integer = dcom.ExecuteNonQuery
+                            If rowsAffected > 0 Then
                                 ' @@Identity is read on the same open connection directly after
                                 ' the insert, so it returns the key generated for the new member
                                 ' row. Any statement run between the two could change that value.
-                                Str = "Select @@Identity"
+                                sql = "Select @@Identity"
                                 ' Clearing is required because the identity query takes no
                                 ' parameters, and the next insert adds its own set.
                                 dcom.Parameters.Clear()
-                                dcom.CommandText = Str
-                                ' z is the new member's ID and is written straight into the values
+                                dcom.CommandText = sql
+                                ' newMemberId is the new member's ID and is written straight into the values
                                 ' of the next insert rather than passed as a parameter.
-                                Dim z As String = dcom.ExecuteScalar
+                                Dim newMemberId As String = dcom.ExecuteScalar
 
-                                Str = "Insert Into TBL_MEMBERS_SM (MEMBER_ID,F_PERMISSION,F_RELATIONSHIP,F_PHONE,F_NOTES) Values(" +
-                                      z & ",@perm,@rel,@phone,@notes)"
+                                sql = "Insert Into TBL_MEMBERS_SM (MEMBER_ID,F_PERMISSION,F_RELATIONSHIP,F_PHONE,F_NOTES) Values(" +
+                                      newMemberId & ",@perm,@rel,@phone,@notes)"
 
-                                dcom.CommandText = Str
+                                dcom.CommandText = sql
                                 ' These four Adds follow the order of @perm, @rel, @phone and
                                 ' @notes in the statement above, for positional binding.
                                 dcom.Parameters.AddWithValue("@perm", frm.ComboBox37.Text.Trim)
                                 dcom.Parameters.AddWithValue("@rel", frm.TextBox63.Text.Trim)
                                 dcom.Parameters.AddWithValue("@phone", frm.MaskedTextBox4.Text.Trim)
                                 dcom.Parameters.AddWithValue("@notes", frm.TextBox64.Text.Trim)
-                                n = dcom.ExecuteNonQuery
-                                If n > 0 Then
-                                    ' seg2 is set only when the main member had no RelID. The main
+                                rowsAffected = dcom.ExecuteNonQuery
+                                If rowsAffected > 0 Then
+                                    ' linkMainMember is set only when the main member had no RelID. The main
                                     ' member's row then gets RelID equal to its own ID, so the
                                     ' main member and the new relative share one RelID.
-                                    If seg2 Then
-                                        Str = "Update TBL_MEMBERS Set RelID=@relid WHERE MEMBER_ID=@id"
+                                    If linkMainMember Then
+                                        sql = "Update TBL_MEMBERS Set RelID=@relid WHERE MEMBER_ID=@id"
                                         dcom.Parameters.Clear()
-                                        dcom.CommandText = Str
+                                        dcom.CommandText = sql
                                         dcom.Parameters.AddWithValue("@relid", REL_ID)
                                         dcom.Parameters.AddWithValue("@id", frm.txtID.Text.Trim)
-                                        n = dcom.ExecuteNonQuery
-                                        If n > 0 Then
-                                            fl = True
+                                        rowsAffected = dcom.ExecuteNonQuery
+                                        If rowsAffected > 0 Then
+                                            added = True
                                             frm.txtID.Tag = REL_ID
                                         End If
                                     Else
-                                        fl = True
+                                        added = True
                                     End If
                                 End If
                             End If
@@ -150,14 +150,14 @@ Partial Module Common
                         End If
                         End Using
                     End If
-                ElseIf dtb.Trim = "S" Then
+                ElseIf dbKey.Trim = "S" Then
                     ' In this branch dpkey supplies the server for Data Source and dsvr supplies
                     ' the catalog. The catalog name also qualifies every table name below.
-                    dtb = Transform(My.Settings.dpkey, "123")
-                    If dtb.Trim.Length > 0 Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim.Length > 0 Then
                         Dim cnstr As String
-                        Dim dsc As String = ""
-                        If My.Settings.dsvr.Trim.Length > 0 Then dsc = Transform(My.Settings.dsvr, "123") Else dsc = ""
+                        Dim dbName As String = ""
+                        If My.Settings.dsvr.Trim.Length > 0 Then dbName = Transform(My.Settings.dsvr, "123") Else dbName = ""
                         Dim uid As String = ""
                         Dim pwd As String = ""
                         ' A decoded daun of "yes" selects Windows integrated security. Any other
@@ -165,16 +165,16 @@ Partial Module Common
                         ' leaves User ID or Password blank.
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cnstr = "Data Source=" + dtb + ";Initial Catalog=" + dsc + ";Integrated Security=SSPI"
+                                cnstr = "Data Source=" + dbKey + ";Initial Catalog=" + dbName + ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then uid = Transform(My.Settings.dun, "123")
                                 If My.Settings.dpwd.Trim.Length > 0 Then pwd = Transform(My.Settings.dpwd, "123")
-                                cnstr = "Data Source=" + dtb + ";Initial Catalog=" + dsc + ";User ID=" + uid + ";Password=" + pwd
+                                cnstr = "Data Source=" + dbKey + ";Initial Catalog=" + dbName + ";User ID=" + uid + ";Password=" + pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then uid = Transform(My.Settings.dun, "123")
                             If My.Settings.dpwd.Trim.Length > 0 Then pwd = Transform(My.Settings.dpwd, "123")
-                            cnstr = "Data Source=" + dtb + ";Initial Catalog=" + dsc + ";User ID=" + uid + ";Password=" + pwd
+                            cnstr = "Data Source=" + dbKey + ";Initial Catalog=" + dbName + ";User ID=" + uid + ";Password=" + pwd
                         End If
                         If cnstr.Trim.Length > 0 Then
                             Dim dcn As New SqlConnection(cnstr)
@@ -182,35 +182,35 @@ Partial Module Common
                             dcn.Open()
                             If dcn.State = ConnectionState.Open Then
 
-                                Dim Str As String = ""
-                                Dim zzz As String = ""
-                                Dim zz As String = ","
+                                Dim sql As String = ""
+                                Dim dobColumn As String = ""
+                                Dim dobValue As String = ","
                                 Dim dob As Date
                                 If frm.MaskedTextBox7.Text.Trim <> "/  /" Then
-                                    zzz = "DOB,"
+                                    dobColumn = "DOB,"
                                     dob = Convert.ToDateTime(frm.MaskedTextBox7.Text.Trim, Globalization.CultureInfo.InvariantCulture)
-                                    zz = ",@dob,"
+                                    dobValue = ",@dob,"
                                 End If
-                                Dim seg2 As Boolean = False
+                                Dim linkMainMember As Boolean = False
                                 If REL_ID.Trim.Length = 0 Then
                                     REL_ID = frm.txtID.Text.Trim
-                                    seg2 = True
+                                    linkMainMember = True
                                 End If
                                 Dim enrollDate As Date = Date.Today
                                 Dim expDate As Date = Convert.ToDateTime(frm.MaskedTextBox2.Text.Trim, Globalization.CultureInfo.InvariantCulture)
                                 If frm.PictureBox4.Visible Then
-                                    Str = "Insert Into [" + dsc + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
+                                    sql = "Insert Into [" + dbName + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & dobColumn & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID,PHOTO_1) Values(" +
                                       "@lname,@fname,@mi," +
                                       "@enroll" &
-                                      zz &
+                                      dobValue &
                                       "@exp," +
                                       "@auth,@notes,@email,@phone,@auxid,@relid,@photo)"
 
                                 Else
-                                    Str = "Insert Into [" + dsc + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & zzz & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID) Values(" +
+                                    sql = "Insert Into [" + dbName + "].[dbo].[TBL_MEMBERS] (LNAME,FNAME,MI,ENROLL_DATE," & dobColumn & "EXP_DATE,MEMBER_AUTH,NOTES,EMAIL,HOME_PHONE,AUX_ID,RelID) Values(" +
                                       "@lname,@fname,@mi," +
                                       "@enroll" &
-                                      zz &
+                                      dobValue &
                                       "@exp," +
                                       "@auth,@notes,@email,@phone,@auxid,@relid)"
                                 End If
@@ -218,12 +218,12 @@ Partial Module Common
                                 ' than in the OleDb branch. The statement text and the
                                 ' Parameters.Add calls must still agree on which parameters are
                                 ' present.
-                                Dim dcom As New SqlCommand(Str, dcn)
+                                Dim dcom As New SqlCommand(sql, dcn)
                                 dcom.Parameters.AddWithValue("@lname", frm.TextBox65.Text.Trim)
                                 dcom.Parameters.AddWithValue("@fname", frm.TextBox67.Text.Trim)
                                 dcom.Parameters.AddWithValue("@mi", frm.TextBox14.Text.Trim)
                                 dcom.Parameters.Add("@enroll", SqlDbType.DateTime).Value = enrollDate
-                                If zzz.Length > 0 Then dcom.Parameters.Add("@dob", SqlDbType.DateTime).Value = dob
+                                If dobColumn.Length > 0 Then dcom.Parameters.Add("@dob", SqlDbType.DateTime).Value = dob
                                 dcom.Parameters.Add("@exp", SqlDbType.DateTime).Value = expDate
                                 dcom.Parameters.AddWithValue("@auth", frm.ComboBox37.Text.Trim)
                                 dcom.Parameters.AddWithValue("@notes", frm.TextBox64.Text.Trim)
@@ -237,36 +237,36 @@ Partial Module Common
                                     Dim img() As Byte = fs.ToArray
                                     dcom.Parameters.Add("@photo", SqlDbType.Binary).Value = img
                                 End If
-                                Dim n As Integer = dcom.ExecuteNonQuery
-                                If n > 0 Then
-                                    Str = "Select @@Identity"
+                                Dim rowsAffected As Integer = dcom.ExecuteNonQuery
+                                If rowsAffected > 0 Then
+                                    sql = "Select @@Identity"
                                     dcom.Parameters.Clear()
-                                    dcom.CommandText = Str
-                                    Dim z As String = dcom.ExecuteScalar
+                                    dcom.CommandText = sql
+                                    Dim newMemberId As String = dcom.ExecuteScalar
 
-                                    Str = "Insert Into [" + dsc + "].[dbo].[TBL_MEMBERS_SM] (MEMBER_ID,F_PERMISSION,F_RELATIONSHIP,F_PHONE,F_NOTES) Values(" +
-                                          z & ",@perm,@rel,@phone,@notes)"
+                                    sql = "Insert Into [" + dbName + "].[dbo].[TBL_MEMBERS_SM] (MEMBER_ID,F_PERMISSION,F_RELATIONSHIP,F_PHONE,F_NOTES) Values(" +
+                                          newMemberId & ",@perm,@rel,@phone,@notes)"
 
-                                    dcom.CommandText = Str
+                                    dcom.CommandText = sql
                                     dcom.Parameters.AddWithValue("@perm", frm.ComboBox37.Text.Trim)
                                     dcom.Parameters.AddWithValue("@rel", frm.TextBox63.Text.Trim)
                                     dcom.Parameters.AddWithValue("@phone", frm.MaskedTextBox4.Text.Trim)
                                     dcom.Parameters.AddWithValue("@notes", frm.TextBox64.Text.Trim)
-                                    n = dcom.ExecuteNonQuery
-                                    If n > 0 Then
-                                        If seg2 Then
-                                            Str = "Update [" + dsc + "].[dbo].[TBL_MEMBERS] Set RelID=@relid WHERE MEMBER_ID=@id"
+                                    rowsAffected = dcom.ExecuteNonQuery
+                                    If rowsAffected > 0 Then
+                                        If linkMainMember Then
+                                            sql = "Update [" + dbName + "].[dbo].[TBL_MEMBERS] Set RelID=@relid WHERE MEMBER_ID=@id"
                                             dcom.Parameters.Clear()
-                                            dcom.CommandText = Str
+                                            dcom.CommandText = sql
                                             dcom.Parameters.AddWithValue("@relid", REL_ID)
                                             dcom.Parameters.AddWithValue("@id", frm.txtID.Text.Trim)
-                                            n = dcom.ExecuteNonQuery
-                                            If n > 0 Then
-                                                fl = True
+                                            rowsAffected = dcom.ExecuteNonQuery
+                                            If rowsAffected > 0 Then
+                                                added = True
                                                 frm.txtID.Tag = REL_ID
                                             End If
                                         Else
-                                            fl = True
+                                            added = True
                                         End If
                                     End If
                                 End If
@@ -277,9 +277,9 @@ Partial Module Common
                     End If
                 End If
             End If
-            ' fl stays False if the decoded setting is neither "A" nor "S", if the connection does
+            ' added stays False if the decoded setting is neither "A" nor "S", if the connection does
             ' not open, or if any statement affects no rows.
-            Return fl
+            Return added
         Catch
             ' Date parse failures, a failed image save and database errors all end here as False.
             Return False

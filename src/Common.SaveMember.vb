@@ -69,7 +69,7 @@ Partial Module Common
 
                             If frm.imgClient2.Visible = True Then
                                 Dim ms1 As New MemoryStream
-                                frm.imgClient2.Image.Save(CType(ms1, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
+                                frm.imgClient2.Image.Save(ms1, System.Drawing.Imaging.ImageFormat.Jpeg)
                                 Dim data As Byte() = ms1.ToArray
                                 cmd.Parameters.Add("@photo", OleDbType.Binary).Value = data
 
@@ -97,7 +97,7 @@ Partial Module Common
 
                             If frm.PictureBox2.Image IsNot Nothing Then
                                 Dim ms2 As New MemoryStream
-                                frm.PictureBox2.Image.Save(CType(ms2, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
+                                frm.PictureBox2.Image.Save(ms2, System.Drawing.Imaging.ImageFormat.Jpeg)
                                 Dim data As Byte() = ms2.ToArray
                                 cmd.Parameters.Add("@photo2", OleDbType.Binary).Value = data
 
@@ -246,7 +246,7 @@ Partial Module Common
 
                                 If frm.imgClient2.Visible = True Then
                                     Dim ms1 As New MemoryStream
-                                    frm.imgClient2.Image.Save(CType(ms1, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
+                                    frm.imgClient2.Image.Save(ms1, System.Drawing.Imaging.ImageFormat.Jpeg)
                                     Dim data As Byte() = ms1.ToArray
                                     cmd.Parameters.Add("@photo", SqlDbType.Binary).Value = data
 
@@ -274,7 +274,7 @@ Partial Module Common
 
                                 If frm.PictureBox2.Image IsNot Nothing Then
                                     Dim ms2 As New MemoryStream
-                                    frm.PictureBox2.Image.Save(CType(ms2, Stream), System.Drawing.Imaging.ImageFormat.Jpeg)
+                                    frm.PictureBox2.Image.Save(ms2, System.Drawing.Imaging.ImageFormat.Jpeg)
                                     Dim data As Byte() = ms2.ToArray
                                     cmd.Parameters.Add("@photo2", SqlDbType.Binary).Value = data
 

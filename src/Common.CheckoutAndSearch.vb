@@ -45,10 +45,10 @@ Partial Module Common
                             cmd.Parameters.AddWithValue("@custom1", frm.ComboBox3.Text.Trim)
                             cmd.Parameters.AddWithValue("@custom2", frm.ComboBox4.Text.Trim)
                             cmd.Parameters.AddWithValue("@visitid", mstr)
-                            Dim dsdata As Integer = cmd.ExecuteNonQuery
+                            Dim rowsAffected As Integer = cmd.ExecuteNonQuery
                             ' The result is True only when at least one row was updated. A
                             ' VISIT_ID that matches nothing returns False.
-                            If dsdata > 0 Then
+                            If rowsAffected > 0 Then
                                 CheckoutA = True
                             End If
                             acc_conn.Close()
@@ -60,12 +60,12 @@ Partial Module Common
                     prv = Common.Transform(My.Settings.dpkey, "123")
                     If prv.Trim.Length > 0 Then
                         Dim sql_conn As SqlClient.SqlConnection
-                        Dim conpath As String
-                        Dim dat As String = ""
+                        Dim connString As String
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            dat = Common.Transform(My.Settings.dsvr, "123")
+                            dbName = Common.Transform(My.Settings.dsvr, "123")
                         Else
-                            dat = ""
+                            dbName = ""
                         End If
                         Dim usr As String = ""
                         Dim pwd As String = ""
@@ -76,7 +76,7 @@ Partial Module Common
                             ' Password connection from dun and dpwd, leaving either one blank when
                             ' its setting is empty.
                             If chkaunvr = "yes" Then
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -84,7 +84,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -93,24 +93,24 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                            connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                         End If
                         Dim sout As String = "OUT"
-                        If conpath.Trim.Length > 0 Then
-                            sql_conn = New SqlClient.SqlConnection(conpath)
+                        If connString.Trim.Length > 0 Then
+                            sql_conn = New SqlClient.SqlConnection(connString)
                             ' A server that cannot be reached throws here rather than leaving the
                             ' state closed, so the result comes from the outer Catch.
                             sql_conn.Open()
                             If sql_conn.State = ConnectionState.Open Then
-                                ' dat is used both as the Initial Catalog and as the database part
+                                ' dbName is used both as the Initial Catalog and as the database part
                                 ' of the three-part table name.
-                                Dim sqlquery As String = "Update [" & dat & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Date.Now.ToString & "',CUSTOM_1=@custom1,CUSTOM_2=@custom2,VISIT_STATUS='" & sout & "' WHERE VISIT_ID=@visitid"
+                                Dim sqlquery As String = "Update [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Date.Now.ToString & "',CUSTOM_1=@custom1,CUSTOM_2=@custom2,VISIT_STATUS='" & sout & "' WHERE VISIT_ID=@visitid"
                                 Dim cmd As New SqlClient.SqlCommand(sqlquery, sql_conn)
                                 cmd.Parameters.AddWithValue("@custom1", frm.ComboBox3.Text.Trim)
                                 cmd.Parameters.AddWithValue("@custom2", frm.ComboBox4.Text.Trim)
                                 cmd.Parameters.AddWithValue("@visitid", mstr)
-                                Dim dsdata As Integer = cmd.ExecuteNonQuery
-                                If dsdata > 0 Then
+                                Dim rowsAffected As Integer = cmd.ExecuteNonQuery
+                                If rowsAffected > 0 Then
                                     CheckoutA = True
                                 End If
                                 sql_conn.Close()
@@ -155,8 +155,8 @@ Partial Module Common
                             Dim query As String = "Update TBL_VISIT_HISTORY_E Set VISIT_OUT='" & Date.Now.ToString & "',VISIT_STATUS='" & sout & "' WHERE VISIT_ID=?"
                             Dim cmd As New OleDbCommand(query, acc_conn)
                             cmd.Parameters.AddWithValue("@visitid", mstr)
-                            Dim dsdata As Integer = cmd.ExecuteNonQuery
-                            If dsdata > 0 Then
+                            Dim rowsAffected As Integer = cmd.ExecuteNonQuery
+                            If rowsAffected > 0 Then
                                 CheckoutE = True
                             End If
                             acc_conn.Close()
@@ -168,19 +168,19 @@ Partial Module Common
                     prv = Common.Transform(My.Settings.dpkey, "123")
                     If prv.Trim.Length > 0 Then
                         Dim sql_conn As SqlClient.SqlConnection
-                        Dim conpath As String
-                        Dim dat As String = ""
+                        Dim connString As String
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            dat = Common.Transform(My.Settings.dsvr, "123")
+                            dbName = Common.Transform(My.Settings.dsvr, "123")
                         Else
-                            dat = ""
+                            dbName = ""
                         End If
                         Dim usr As String = ""
                         Dim pwd As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             Dim chkaunvr As String = Common.Transform(My.Settings.daun, "123")
                             If chkaunvr = "yes" Then
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -188,7 +188,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -197,20 +197,20 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                            connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                         End If
                         Dim sout As String = "OUT"
-                        If conpath.Trim.Length > 0 Then
-                            ' The branches above always produce a non-empty conpath, since it at
+                        If connString.Trim.Length > 0 Then
+                            ' The branches above always produce a non-empty connString, since it at
                             ' least holds the key names.
-                            sql_conn = New SqlClient.SqlConnection(conpath)
+                            sql_conn = New SqlClient.SqlConnection(connString)
                             sql_conn.Open()
                             If sql_conn.State = ConnectionState.Open Then
-                                Dim sqlquery As String = "Update [" & dat & "].[dbo].[TBL_VISIT_HISTORY_E] Set VISIT_OUT='" & Date.Now.ToString & "',VISIT_STATUS='" & sout & "' WHERE VISIT_ID=@visitid"
+                                Dim sqlquery As String = "Update [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_E] Set VISIT_OUT='" & Date.Now.ToString & "',VISIT_STATUS='" & sout & "' WHERE VISIT_ID=@visitid"
                                 Dim cmd As New SqlClient.SqlCommand(sqlquery, sql_conn)
                                 cmd.Parameters.AddWithValue("@visitid", mstr)
-                                Dim dsdata As Integer = cmd.ExecuteNonQuery
-                                If dsdata > 0 Then
+                                Dim rowsAffected As Integer = cmd.ExecuteNonQuery
+                                If rowsAffected > 0 Then
                                     CheckoutE = True
                                 End If
                                 sql_conn.Close()
@@ -378,19 +378,19 @@ Partial Module Common
                     prv = Common.Transform(My.Settings.dpkey, "123")
                     If prv.Trim.Length > 0 Then
                         Dim sql_conn As SqlClient.SqlConnection
-                        Dim conpath As String
-                        Dim dat As String = ""
+                        Dim connString As String
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            dat = Common.Transform(My.Settings.dsvr, "123")
+                            dbName = Common.Transform(My.Settings.dsvr, "123")
                         Else
-                            dat = ""
+                            dbName = ""
                         End If
                         Dim usr As String = ""
                         Dim pwd As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             Dim chkaunvr As String = Common.Transform(My.Settings.daun, "123")
                             If chkaunvr = "yes" Then
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -398,7 +398,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                                connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -407,14 +407,14 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            conpath = "Data Source=" & prv & ";Initial Catalog=" & dat & ";User ID=" & usr & ";Password=" & pwd
+                            connString = "Data Source=" & prv & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                         End If
-                        If conpath.Trim.Length > 0 Then
-                            sql_conn = New SqlClient.SqlConnection(conpath)
+                        If connString.Trim.Length > 0 Then
+                            sql_conn = New SqlClient.SqlConnection(connString)
                             Using sql_conn
                             sql_conn.Open()
                             If sql_conn.State = ConnectionState.Open Then
-                                Dim sqlquery As String = "SELECT * FROM [" & dat & "].[dbo].[TBL_MEMBERS] LEFT JOIN [" & dat & "].[dbo].[TBL_MEMBERS_SM] ON TBL_MEMBERS.MEMBER_ID=TBL_MEMBERS_SM.MEMBER_ID WHERE "
+                                Dim sqlquery As String = "SELECT * FROM [" & dbName & "].[dbo].[TBL_MEMBERS] LEFT JOIN [" & dbName & "].[dbo].[TBL_MEMBERS_SM] ON TBL_MEMBERS.MEMBER_ID=TBL_MEMBERS_SM.MEMBER_ID WHERE "
                                 Dim pars As New List(Of SqlClient.SqlParameter)
                                 If lnm.Trim.Length > 0 Then
                                     If lnm.Trim.Substring(lnm.Trim.Length - 1, 1) = "*" Then

@@ -11,82 +11,82 @@ Partial Module Common
     ''' </summary>
     Public Function ValidateLinks(ByVal obj1 As System.Windows.Forms.TextBox, ByVal obj2 As System.Windows.Forms.ListBox, ByVal obj3 As System.Windows.Forms.ListBox) As String
         'validate link map
-        Dim ssg As String
+        Dim message As String
         Try
             Dim str As String = ""
-            Dim uindx As Integer = 0
-            Dim lnk() As String
+            Dim index As Integer = 0
+            Dim entries() As String
             Dim tmp() As String
-            Dim ls As Integer
-            Dim rs As Integer
+            Dim leftField As Integer
+            Dim rightField As Integer
 
-            ssg = ""
+            message = ""
             str = obj1.Text.Trim
-            lnk = str.Split(",")
+            entries = str.Split(",")
             ' The split keeps empty pieces, so a trailing comma still counts toward this limit
             ' even though empty entries are skipped below.
-            If lnk.Count > obj2.Items.Count Then
-                ssg = "Number of link map entries cannot exceed " & obj2.Items.Count & "."
+            If entries.Count > obj2.Items.Count Then
+                message = "Number of link map entries cannot exceed " & obj2.Items.Count & "."
                 Exit Try
             End If
 
             ' The 1-1 entry is required before any entry is parsed. The loop below also rejects
             ' left-hand 1 paired with any other right-hand number.
             If Not ("," & str.Replace(" ", "") & ",").Contains(",1-1,") Then
-                ssg = "It is required to map the Aux ID field to the first field(ID) of the CSV columns listbox."
+                message = "It is required to map the Aux ID field to the first field(ID) of the CSV columns listbox."
                 Exit Try
             End If
 
-            For uindx = 0 To UBound(lnk)
-                If lnk(uindx).Trim.Length > 0 Then
-                    tmp = lnk(uindx).Split("-")
+            For index = 0 To UBound(entries)
+                If entries(index).Trim.Length > 0 Then
+                    tmp = entries(index).Split("-")
                     If tmp.Count <> 2 Then
-                        ssg = "Link map contains invalid entry."
+                        message = "Link map contains invalid entry."
                         Exit Try
                     End If
                     ' A non-numeric side throws here and surfaces as the generic message from the
                     ' Catch.
-                    ls = Convert.ToInt32(tmp(0).Trim)
-                    rs = Convert.ToInt32(tmp(1).Trim)
-                    If ls < 1 Or ls > obj2.Items.Count Then
-                        ssg = "The left hand part of the entries in the link map must be between 1 and " & obj2.Items.Count & "."
+                    leftField = Convert.ToInt32(tmp(0).Trim)
+                    rightField = Convert.ToInt32(tmp(1).Trim)
+                    If leftField < 1 Or leftField > obj2.Items.Count Then
+                        message = "The left hand part of the entries in the link map must be between 1 and " & obj2.Items.Count & "."
                         Exit Try
                     End If
-                    If rs < 1 Or rs > obj3.Items.Count Then
-                        ssg = "The right hand part of the entries in the link map must be between 1 and " & obj3.Items.Count & "."
+                    If rightField < 1 Or rightField > obj3.Items.Count Then
+                        message = "The right hand part of the entries in the link map must be between 1 and " & obj3.Items.Count & "."
                         Exit Try
                     End If
                     ' The raw entry text is the pattern, so this counts how many times the entry
                     ' appears in the whole map.
-                    Dim regx As Regex = New Regex(lnk(uindx), RegexOptions.IgnoreCase)
-                    Dim mtchs As MatchCollection = regx.Matches(str)
+                    Dim entryPattern As Regex = New Regex(entries(index), RegexOptions.IgnoreCase)
+                    Dim matches As MatchCollection = entryPattern.Matches(str)
 
                     ' Both branches run the same count test and differ only in the message. A
                     ' single occurrence of the entry that still fails means its field appears in
                     ' another entry; several occurrences mean the entry itself is repeated.
-                    If mtchs.Count = 1 Then
+                    If matches.Count = 1 Then
                         ' SubStringCount is called with 0 for a left-hand number and 1 for a
                         ' right-hand one, the same way Link calls it; each must occur exactly
                         ' once.
-                        If SubStringCount(str, ls, 0) = 1 And SubStringCount(str, rs, 1) = 1 Then
-                            ssg = ""
+                        If SubStringCount(str, leftField, 0) = 1 And SubStringCount(str, rightField, 1) = 1 Then
+                            message = ""
                         Else
-                            ssg = "The same field cannot be mapped multiple times in the link map."
+                            message = "The same field cannot be mapped multiple times in the link map."
                             Exit Try
                         End If
                     Else
-                        If SubStringCount(str, ls, 0) = 1 And SubStringCount(str, rs, 1) = 1 Then
-                            ssg = ""
+                        If SubStringCount(str, leftField, 0) = 1 And SubStringCount(str, rightField, 1) = 1 Then
+                            message = ""
                         Else
-                            ssg = "Link map contains duplicate entry."
+                            message = "Link map contains duplicate entry."
                             Exit Try
                         End If
                     End If
-                    If ls = 1 Then
-                        If rs = 1 Then
-                            ssg = ""
+                    If leftField = 1 Then
+                        If rightField = 1 Then
+                            message = ""
                         Else
-                            ssg = "The Aux ID field should be mapped to the first field(ID) of the CSV columns listbox."
+                            message = "The Aux ID field should be mapped to the first field(ID) of the CSV columns listbox."
                             Exit Try
                         End If
                     End If
@@ -94,10 +94,10 @@ Partial Module Common
             Next
 
         Catch ex As Exception
-            ssg = "An error occured while validating the link map.Invalid link map."
+            message = "An error occured while validating the link map.Invalid link map."
         End Try
         ' An empty result means the map is valid; callers test for that rather than a flag.
-        Return ssg
+        Return message
     End Function
 
     ''' <summary>
@@ -247,9 +247,9 @@ Partial Module Common
                                 smr.Close()
                                 scn.Close()
                                 For Each row As DataRow In sdtb.Rows
-                                    Dim cn_nm As String = row.Item("ColumnName").ToString()
-                                    If cn_nm.Trim.ToLower <> "aux_id" And cn_nm.Trim.ToLower <> "misc" Then
-                                        lst.Items.Add(indx.ToString.PadLeft(2, "0") & " - " & cn_nm)
+                                    Dim columnName As String = row.Item("ColumnName").ToString()
+                                    If columnName.Trim.ToLower <> "aux_id" And columnName.Trim.ToLower <> "misc" Then
+                                        lst.Items.Add(indx.ToString.PadLeft(2, "0") & " - " & columnName)
                                         indx += 1
                                     End If
                                 Next
@@ -365,14 +365,14 @@ Partial Module Common
                                 smr.Close()
                                 scn.Close()
                                 For Each row As DataRow In sdtb.Rows
-                                    Dim cn_nm As String = row.Item("ColumnName").ToString()
-                                    If cn_nm = "FINGER_PRINT" Then Continue For
-                                    If cn_nm = "CUSTOM_1" Then Continue For
-                                    If cn_nm = "CUSTOM_2" Then Continue For
-                                    If cn_nm = "EMER_PHONE" Then Continue For
-                                    If cn_nm = "EMER_EXT" Then Continue For
-                                    If cn_nm.Trim.ToLower <> "member_id" And cn_nm.Trim.ToLower <> "aux_id" And cn_nm.Trim.ToLower <> "misc" Then
-                                        lst.Items.Add(indx.ToString & " - " & cn_nm)
+                                    Dim columnName As String = row.Item("ColumnName").ToString()
+                                    If columnName = "FINGER_PRINT" Then Continue For
+                                    If columnName = "CUSTOM_1" Then Continue For
+                                    If columnName = "CUSTOM_2" Then Continue For
+                                    If columnName = "EMER_PHONE" Then Continue For
+                                    If columnName = "EMER_EXT" Then Continue For
+                                    If columnName.Trim.ToLower <> "member_id" And columnName.Trim.ToLower <> "aux_id" And columnName.Trim.ToLower <> "misc" Then
+                                        lst.Items.Add(indx.ToString & " - " & columnName)
                                         indx += 1
                                     End If
                                 Next

@@ -42,18 +42,18 @@ Partial Module Common
 
                         If cn.State = ConnectionState.Open Then
                             Dim query As String = ""
-                            Dim d1 = ""
-                            Dim d As String = ","
+                            Dim dobColumn = ""
+                            Dim dobValue As String = ","
                             Dim dob As Object = Nothing
                             ' An empty date mask trims to "/  /". With a date, the column list
                             ' gains "DOB," and the values read "@fname,@dob,@enroll". Without one,
-                            ' d is a lone comma and they read "@fname,@enroll".
+                            ' dobValue is a lone comma and they read "@fname,@enroll".
                             If frm.txtDob.Text.Trim <> "/  /" Then
-                                d1 = "DOB,"
+                                dobColumn = "DOB,"
                                 ' The mask holds month-first text, read the same under any
                                 ' culture. A partly filled mask throws and the save returns False.
                                 dob = Convert.ToDateTime(frm.txtDob.Text.Trim, Globalization.CultureInfo.InvariantCulture)
-                                d = ",@dob,"
+                                dobValue = ",@dob,"
                             End If
                             ' Four query shapes cover the photo combinations. PHOTO_1 follows
                             ' imgClient2.Visible and PHOTO_2 follows PictureBox2.Image. The
@@ -61,21 +61,21 @@ Partial Module Common
                             ' stay in step.
                             If frm.imgClient2.Visible Then
                                 If frm.PictureBox2.Image IsNot Nothing Then
-                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                               "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                               "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_1,PHOTO_2) Values(" &
-                                             "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                             "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                              "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                              "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                              "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo,@photo2)"
 
                                 Else
-                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                               "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                               "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_1) Values(" &
-                                             "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                             "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                              "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                              "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                              "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo)"
@@ -83,20 +83,20 @@ Partial Module Common
                                 End If
                             Else
                                 If frm.PictureBox2.Image IsNot Nothing Then
-                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                               "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                              "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                              "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_2) Values(" &
-                                            "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                            "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                             "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                             "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                             "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo2)"
                                 Else
-                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                    query = "Insert Into TBL_MEMBERS (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                             "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                            "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                            "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID) Values(" &
-                                          "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                          "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                           "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                           "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                           "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid)"
@@ -151,39 +151,39 @@ Partial Module Common
                     val = Transform(My.Settings.dpkey, "123")
                     Dim connString As String
                     If val.Trim.Length > 0 Then
-                        Dim client As String = ""
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            client = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            client = ""
+                            dbName = ""
                         End If
 
-                        Dim id1 As String = ""
-                        Dim id2 As String = ""
+                        Dim dbUser As String = ""
+                        Dim dbPassword As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             ' A decoded daun of exactly "yes" selects Windows authentication. Any
                             ' other value, or an empty daun, builds a SQL login from dun and dpwd,
                             ' each left empty when its setting is blank.
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                connString = "Data Source=" & val & ";Initial Catalog=" & client & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & val & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
-                                    id1 = Transform(My.Settings.dun, "123")
+                                    dbUser = Transform(My.Settings.dun, "123")
                                 End If
                                 If My.Settings.dpwd.Trim.Length > 0 Then
-                                    id2 = Transform(My.Settings.dpwd, "123")
+                                    dbPassword = Transform(My.Settings.dpwd, "123")
                                 End If
-                                connString = "Data Source=" & val & ";Initial Catalog=" & client & ";User ID=" & id1 & ";Password=" & id2
+                                connString = "Data Source=" & val & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
 
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
-                                id1 = Transform(My.Settings.dun, "123")
+                                dbUser = Transform(My.Settings.dun, "123")
                             End If
                             If My.Settings.dpwd.Trim.Length > 0 Then
-                                id2 = Transform(My.Settings.dpwd, "123")
+                                dbPassword = Transform(My.Settings.dpwd, "123")
                             End If
-                            connString = "Data Source=" & val & ";Initial Catalog=" & client & ";User ID=" & id1 & ";Password=" & id2
+                            connString = "Data Source=" & val & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                         End If
 
                         If connString.Trim.Length > 0 Then
@@ -192,13 +192,13 @@ Partial Module Common
                             connection.Open()
                             If connection.State = ConnectionState.Open Then
                                 Dim query As String = ""
-                                Dim d1 = ""
-                                Dim d As String = ","
+                                Dim dobColumn = ""
+                                Dim dobValue As String = ","
                                 Dim dob As Object = Nothing
                                 If frm.txtDob.Text.Trim <> "/  /" Then
-                                    d1 = "DOB,"
+                                    dobColumn = "DOB,"
                                     dob = Convert.ToDateTime(frm.txtDob.Text.Trim, Globalization.CultureInfo.InvariantCulture)
-                                    d = ",@dob,"
+                                    dobValue = ",@dob,"
                                 End If
 
                                 ' Only the SQL Server branch fills an empty TextBox40 before
@@ -212,40 +212,40 @@ Partial Module Common
                                         ' The trailing Select Scope_Identity() runs in the same
                                         ' batch, so ExecuteScalar on this command returns the new
                                         ' record's identity rather than a row count.
-                                        query = "Insert Into [" & client & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                        query = "Insert Into [" & dbName & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                            "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                                           "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                                           "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_1,PHOTO_2) Values(" &
-                                                      "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                                      "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                                       "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                                       "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                                       "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo,@photo2);Select Scope_Identity()"
                                     Else
-                                        query = "Insert Into [" & client & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                        query = "Insert Into [" & dbName & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                            "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                                           "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                                           "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_1) Values(" &
-                                                      "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                                      "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                                       "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                                       "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                                       "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo);Select Scope_Identity()"
                                     End If
                                 Else
                                     If frm.PictureBox2.Image IsNot Nothing Then
-                                        query = "Insert Into [" & client & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                        query = "Insert Into [" & dbName & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                            "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                                           "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                                          "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID,PHOTO_2) Values(" &
-                                                     "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                                     "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                                      "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                                      "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                                      "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid,@photo2);Select Scope_Identity()"
                                     Else
-                                        query = "Insert Into [" & client & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & d1 & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
+                                        query = "Insert Into [" & dbName & "].[dbo].[TBL_MEMBERS] (AUX_ID,LNAME,FNAME," & dobColumn & "ENROLL_DATE,MEMBER_AUTH,MI,GENDER," &
                                            "ADDRESS1,ADDRESS2,CITY,STATE,ZIP,HOME_PHONE,ALT_PHONE,WORK_PHONE,WORK_EXT,EMER_CONTACT," &
                                           "CLASS,EMAIL,COMPANY_NAME,NOTES,EXP_DATE,DRIVERS_LICENSE,SOCIAL_SECURITY,CAR_MAKE,CAR_MODEL,CAR_YEAR," &
                                          "CAR_COLOR,CAR_LICENSE,CUSTOM_1,CUSTOM_2,BOX_1,BOX_2,LIST_1,LIST_2,COUNTRY,RELID) Values(" &
-                                                     "@aux,@lname,@fname" & d & "@enroll,@auth,@mi,@gender,@address1," &
+                                                     "@aux,@lname,@fname" & dobValue & "@enroll,@auth,@mi,@gender,@address1," &
                                                      "@address2,@city,@state,@zip,@homephone,@altphone,@workphone,@workext,@emer," &
                                                      "@class,@email,@company,@notes,@exp,@license,@ssn,@make,@model,@year," &
                                                      "@color,@plate,@custom1,@custom2,@box1,@box2,@list1,@list2,@country,@relid);Select Scope_Identity()"
