@@ -40,32 +40,32 @@ Partial Module Common
                         dbcon2.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                         dbcon2.Open()
                         If dbcon2.State = ConnectionState.Open Then
-                            Dim sin As String = ""
-                            Dim sout As String = ""
+                            Dim visitIn As String = ""
+                            Dim visitOut As String = ""
                             sSQL2 = "SELECT * FROM TBL_VISIT_HISTORY_A Where VISIT_ID=?"
                             dbcommand2 = New OleDbCommand(sSQL2, dbcon2)
                             dbcommand2.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
                             dbreader2 = dbcommand2.ExecuteReader()
                             ' VISIT_ID is expected to match one row. If several match, the last
-                            ' one read supplies sin and sout.
+                            ' one read supplies visitIn and visitOut.
                             If dbreader2.HasRows Then
                                 Do While dbreader2.Read
-                                    sin = dbreader2.Item("VISIT_IN").ToString.Trim
-                                    sout = dbreader2.Item("VISIT_OUT").ToString.Trim
+                                    visitIn = dbreader2.Item("VISIT_IN").ToString.Trim
+                                    visitOut = dbreader2.Item("VISIT_OUT").ToString.Trim
                                 Loop
                             End If
                             dbreader2.Close()
                             ' No check-in time, including the case of no matching row, is treated
                             ' as not being on site, so Button9 is shown.
-                            If sin.Trim.Length > 0 Then
+                            If visitIn.Trim.Length > 0 Then
                                 ' A filled VISIT_OUT means the visit is already closed, so no rule
                                 ' is looked up.
-                                If sout.Trim.Length = 0 Then
+                                If visitOut.Trim.Length = 0 Then
                                     ' A blank wname falls back to the rules stored under Admin.
                                     ' wname must not be Nothing, or Trim throws.
-                                    Dim wn As String = "Admin"
+                                    Dim stationName As String = "Admin"
                                     If wname.Trim.Length > 0 Then
-                                        wn = wname
+                                        stationName = wname
                                     End If
                                     sSQL2 = "SELECT * FROM TBL_CHECK_OUT WHERE WNAME=?"
                                     dbcommand2.CommandText = sSQL2
@@ -74,13 +74,13 @@ Partial Module Common
                                     ' by position, so a leftover parameter would be bound to
                                     ' WNAME.
                                     dbcommand2.Parameters.Clear()
-                                    dbcommand2.Parameters.AddWithValue("@WNAME", wn)
+                                    dbcommand2.Parameters.AddWithValue("@WNAME", stationName)
                                     dbreader2 = dbcommand2.ExecuteReader()
-                                    ' With no rule row for wn, the buttons are left as they were.
+                                    ' With no rule row for stationName, the buttons are left as they were.
                                     If dbreader2.HasRows Then
                                         Dim i As Integer
-                                        ' Every TBL_CHECK_OUT row for wn is evaluated in turn. sin
-                                        ' and sout are not re-read, so several matching rows can
+                                        ' Every TBL_CHECK_OUT row for stationName is evaluated in turn. visitIn
+                                        ' and visitOut are not re-read, so several matching rows can
                                         ' each write VISIT_OUT, and the last row decides which
                                         ' button stays visible.
                                         While dbreader2.Read
@@ -90,23 +90,23 @@ Partial Module Common
                                             ' to 3 change nothing.
                                             i = dbreader2.Item("B_OPTION").ToString()
                                             If i = 1 Then
-                                                Dim q As String
-                                                Dim t As String
+                                                Dim quantity As String
+                                                Dim unit As String
                                                 ' CQUAN goes through CInt, which rounds fractional
                                                 ' text half to even, so 2.5 becomes 2. Blank text
                                                 ' throws.
-                                                q = dbreader2.Item("CQUAN").ToString.Trim
-                                                t = dbreader2.Item("CUNIT").ToString.Trim
+                                                quantity = dbreader2.Item("CQUAN").ToString.Trim
+                                                unit = dbreader2.Item("CUNIT").ToString.Trim
                                                 ' A CUNIT other than Minutes, Hours or Seconds
                                                 ' leaves the visit open and the buttons unchanged.
-                                                If t.Trim = "Minutes" Then
+                                                If unit.Trim = "Minutes" Then
                                                     ' Strict comparison against check-in plus CQUAN
                                                     ' minutes. With VISIT_IN 09:00 and CQUAN 30, the
                                                     ' visit stays open through 09:30:00 and closes on
                                                     ' the first call after that. Both sides pass through
                                                     ' ToString, so fractions of a second are dropped
                                                     ' before comparing.
-                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddMinutes(CInt(q)) Then
+                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddMinutes(CInt(quantity)) Then
                                                         ' The update runs on its own connection to the same
                                                         ' file while the TBL_CHECK_OUT reader is still open
                                                         ' on dbcon2.
@@ -118,7 +118,7 @@ Partial Module Common
                                                             ' current time, so the example above records 09:30
                                                             ' however late the check runs. The value is written
                                                             ' in the current culture's general date format.
-                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddMinutes(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
+                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddMinutes(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -137,13 +137,13 @@ Partial Module Common
                                                         obj.Button9.Visible = False
                                                         obj.Button56.Visible = True
                                                     End If
-                                                ElseIf t.Trim = "Hours" Then
-                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddHours(CInt(q)) Then
+                                                ElseIf unit.Trim = "Hours" Then
+                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddHours(CInt(quantity)) Then
                                                         Dim dbconx As New OleDb.OleDbConnection
                                                         dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                         dbconx.Open()
                                                         If dbconx.State = ConnectionState.Open Then
-                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddHours(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
+                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddHours(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -157,13 +157,13 @@ Partial Module Common
                                                         obj.Button9.Visible = False
                                                         obj.Button56.Visible = True
                                                     End If
-                                                ElseIf t.Trim = "Seconds" Then
-                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddSeconds(CInt(q)) Then
+                                                ElseIf unit.Trim = "Seconds" Then
+                                                    If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddSeconds(CInt(quantity)) Then
                                                         Dim dbconx As New OleDb.OleDbConnection
                                                         dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                         dbconx.Open()
                                                         If dbconx.State = ConnectionState.Open Then
-                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddSeconds(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
+                                                            Dim uSQL As String = "Update TBL_VISIT_HISTORY_A Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddSeconds(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=?"
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -182,18 +182,18 @@ Partial Module Common
                                                 ' CHKTIME2 is a time of day parsed with the current
                                                 ' culture, so a value the culture cannot read
                                                 ' throws.
-                                                Dim ot As String = dbreader2.Item("CHKTIME2").ToString.Trim
+                                                Dim checkoutTime As String = dbreader2.Item("CHKTIME2").ToString.Trim
                                                 ' Only calendar days are compared. True means the
                                                 ' visit began on an earlier day and has crossed
                                                 ' midnight.
-                                                If Date.Today > Convert.ToDateTime(sin).Date Then
+                                                If Date.Today > Convert.ToDateTime(visitIn).Date Then
                                                     ' The checkout is stamped on the check-in day at
                                                     ' CHKTIME2, whatever the current time. A check-in on
                                                     ' 03/04 at 10:00 with CHKTIME2 5:00 PM, viewed on
                                                     ' 03/05, gives VISIT_OUT 03/04 5:00 PM. A visit that
                                                     ' began after CHKTIME2 is stamped at its check-in.
-                                                    Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
-                                                    If Convert.ToDateTime(dt1) < Convert.ToDateTime(sin) Then dt1 = sin
+                                                    Dim dt1 As String = CStr(Convert.ToDateTime(visitIn).Date + Convert.ToDateTime(checkoutTime).TimeOfDay)
+                                                    If Convert.ToDateTime(dt1) < Convert.ToDateTime(visitIn) Then dt1 = visitIn
                                                     Dim dbconx As New OleDb.OleDbConnection
                                                     dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                     dbconx.Open()
@@ -218,14 +218,14 @@ Partial Module Common
                                                     Dim tm As String = Date.Now.ToShortTimeString
                                                     ' Before the cutoff time on the check-in day, the
                                                     ' visit stays open.
-                                                    If Convert.ToDateTime(tm) > Convert.ToDateTime(ot) Then
+                                                    If Convert.ToDateTime(tm) > Convert.ToDateTime(checkoutTime) Then
                                                         Dim s As String
-                                                        s = Convert.ToDateTime(sin).ToShortTimeString
+                                                        s = Convert.ToDateTime(visitIn).ToShortTimeString
                                                         ' Only a visit that began before the cutoff is
                                                         ' closed. A same-day check-in at or after CHKTIME2
                                                         ' falls through with no update and no button change.
-                                                        If Convert.ToDateTime(s) < Convert.ToDateTime(ot) Then
-                                                            Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
+                                                        If Convert.ToDateTime(s) < Convert.ToDateTime(checkoutTime) Then
+                                                            Dim dt1 As String = CStr(Convert.ToDateTime(visitIn).Date + Convert.ToDateTime(checkoutTime).TimeOfDay)
                                                             Dim dbconx As New OleDb.OleDbConnection
                                                             dbconx.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbPath & """;Persist Security Info=False;"
                                                             dbconx.Open()
@@ -316,8 +316,8 @@ Partial Module Common
                             Using dbconn
                             dbconn.Open()
                             If dbconn.State = ConnectionState.Open Then
-                                Dim sin As String = ""
-                                Dim sout As String = ""
+                                Dim visitIn As String = ""
+                                Dim visitOut As String = ""
                                 ' SqlClient binds by name, so the marker here is @VISIT_ID rather
                                 ' than the positional ? used in the Access branch.
                                 Dim strSQL As String = "SELECT * FROM [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Where VISIT_ID=@VISIT_ID"
@@ -327,23 +327,23 @@ Partial Module Common
                                 dbreader = dbcommand.ExecuteReader()
                                 If dbreader.HasRows Then
                                     Do While dbreader.Read
-                                        sin = dbreader.Item("VISIT_IN").ToString.Trim
-                                        sout = dbreader.Item("VISIT_OUT").ToString.Trim
+                                        visitIn = dbreader.Item("VISIT_IN").ToString.Trim
+                                        visitOut = dbreader.Item("VISIT_OUT").ToString.Trim
                                     Loop
                                 End If
                                 dbreader.Close()
-                                If sin.Trim.Length > 0 Then
-                                    If sout.Trim.Length = 0 Then
-                                        Dim wn As String = "Admin"
+                                If visitIn.Trim.Length > 0 Then
+                                    If visitOut.Trim.Length = 0 Then
+                                        Dim stationName As String = "Admin"
                                         If wname.Trim.Length > 0 Then
-                                            wn = wname
+                                            stationName = wname
                                         End If
                                         strSQL = "SELECT * FROM [" & dbsvr & "].[dbo].[TBL_CHECK_OUT] WHERE WNAME=@WNAME"
                                         dbcommand.CommandText = strSQL
                                         ' The reused command is cleared so only @WNAME is sent
                                         ' with the rule lookup.
                                         dbcommand.Parameters.Clear()
-                                        dbcommand.Parameters.AddWithValue("@WNAME", wn)
+                                        dbcommand.Parameters.AddWithValue("@WNAME", stationName)
                                         dbreader = dbcommand.ExecuteReader()
                                         If dbreader.HasRows Then
                                             Dim i As Integer
@@ -353,15 +353,15 @@ Partial Module Common
                                                 ' above, including setting VISIT_OUT to the deadline
                                                 ' rather than to the current time.
                                                 If i = 1 Then
-                                                    Dim q As String
-                                                    Dim t As String
-                                                    q = dbreader.Item("CQUAN").ToString.Trim
-                                                    t = dbreader.Item("CUNIT").ToString.Trim
-                                                    If t.Trim = "Minutes" Then
+                                                    Dim quantity As String
+                                                    Dim unit As String
+                                                    quantity = dbreader.Item("CQUAN").ToString.Trim
+                                                    unit = dbreader.Item("CUNIT").ToString.Trim
+                                                    If unit.Trim = "Minutes" Then
                                                         ' Same strict comparison as the Access branch: the
                                                         ' visit closes only once the current time passes
                                                         ' check-in plus CQUAN.
-                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddMinutes(CInt(q)) Then
+                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddMinutes(CInt(quantity)) Then
                                                             ' A second connection is needed because dbconn still
                                                             ' has the TBL_CHECK_OUT reader open, and this
                                                             ' connection string does not enable multiple active
@@ -370,7 +370,7 @@ Partial Module Common
                                                             dbconx.ConnectionString = strconn
                                                             dbconx.Open()
                                                             If dbconx.State = ConnectionState.Open Then
-                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddMinutes(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
+                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddMinutes(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -384,13 +384,13 @@ Partial Module Common
                                                             obj.Button9.Visible = False
                                                             obj.Button56.Visible = True
                                                         End If
-                                                    ElseIf t.Trim = "Hours" Then
-                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddHours(CInt(q)) Then
+                                                    ElseIf unit.Trim = "Hours" Then
+                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddHours(CInt(quantity)) Then
                                                             Dim dbconx As New SqlClient.SqlConnection
                                                             dbconx.ConnectionString = strconn
                                                             dbconx.Open()
                                                             If dbconx.State = ConnectionState.Open Then
-                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddHours(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
+                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddHours(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -404,13 +404,13 @@ Partial Module Common
                                                             obj.Button9.Visible = False
                                                             obj.Button56.Visible = True
                                                         End If
-                                                    ElseIf t.Trim = "Seconds" Then
-                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddSeconds(CInt(q)) Then
+                                                    ElseIf unit.Trim = "Seconds" Then
+                                                        If Convert.ToDateTime(Date.Now.ToString()) > Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddSeconds(CInt(quantity)) Then
                                                             Dim dbconx As New SqlClient.SqlConnection
                                                             dbconx.ConnectionString = strconn
                                                             dbconx.Open()
                                                             If dbconx.State = ConnectionState.Open Then
-                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(sin).ToString()).AddSeconds(CInt(q)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
+                                                                Dim uSQL As String = "Update [" & dbsvr & "].[dbo].[TBL_VISIT_HISTORY_A] Set VISIT_OUT='" & Convert.ToDateTime(Convert.ToDateTime(visitIn).ToString()).AddSeconds(CInt(quantity)).ToString() & "',VISIT_STATUS='" & strStatus & "' WHERE VISIT_ID=@VISIT_ID"
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
@@ -426,14 +426,14 @@ Partial Module Common
                                                         End If
                                                     End If
                                                 ElseIf i = 2 Then
-                                                    Dim ot As String = dbreader.Item("CHKTIME2").ToString.Trim
+                                                    Dim checkoutTime As String = dbreader.Item("CHKTIME2").ToString.Trim
                                                     ' Same crossing-midnight test as the Access branch.
                                                     ' An earlier check-in day always closes the visit at
                                                     ' CHKTIME2 on that day, or at its check-in when it
                                                     ' began after CHKTIME2.
-                                                    If Date.Today > Convert.ToDateTime(sin).Date Then
-                                                        Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
-                                                        If Convert.ToDateTime(dt1) < Convert.ToDateTime(sin) Then dt1 = sin
+                                                    If Date.Today > Convert.ToDateTime(visitIn).Date Then
+                                                        Dim dt1 As String = CStr(Convert.ToDateTime(visitIn).Date + Convert.ToDateTime(checkoutTime).TimeOfDay)
+                                                        If Convert.ToDateTime(dt1) < Convert.ToDateTime(visitIn) Then dt1 = visitIn
                                                         Dim dbconx As New SqlClient.SqlConnection
                                                         dbconx.ConnectionString = strconn
                                                         dbconx.Open()
@@ -450,14 +450,14 @@ Partial Module Common
                                                         obj.Button56.Visible = False
                                                     Else
                                                         Dim tm As String = Date.Now.ToShortTimeString
-                                                        If Convert.ToDateTime(tm) > Convert.ToDateTime(ot) Then
+                                                        If Convert.ToDateTime(tm) > Convert.ToDateTime(checkoutTime) Then
                                                             Dim s As String
-                                                            s = Convert.ToDateTime(sin).ToShortTimeString
+                                                            s = Convert.ToDateTime(visitIn).ToShortTimeString
                                                             ' Same check-in-before-cutoff rule as the Access
                                                             ' branch. Otherwise nothing is written and the
                                                             ' buttons stay as they were.
-                                                            If Convert.ToDateTime(s) < Convert.ToDateTime(ot) Then
-                                                                Dim dt1 As String = CStr(Convert.ToDateTime(sin).Date + Convert.ToDateTime(ot).TimeOfDay)
+                                                            If Convert.ToDateTime(s) < Convert.ToDateTime(checkoutTime) Then
+                                                                Dim dt1 As String = CStr(Convert.ToDateTime(visitIn).Date + Convert.ToDateTime(checkoutTime).TimeOfDay)
                                                                 Dim dbconx As New SqlClient.SqlConnection
                                                                 dbconx.ConnectionString = strconn
                                                                 dbconx.Open()

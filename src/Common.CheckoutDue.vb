@@ -7,29 +7,29 @@ Partial Module Common
     ''' once it has passed. Returns "" when nothing is due, when no rule applies, or on any failure.
     ''' </summary>
     Public Function GetCheckinoutStatus(visitin As String) As String
-        Dim checkout_ As String
+        Dim checkout As String
         Try
-            Dim dlevel As String
-            checkout_ = ""
+            Dim dbKey As String
+            checkout = ""
             If String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Return checkout_
+                Return checkout
             End If
-            dlevel = Common.Transform(My.Settings.dtkey, "123")
+            dbKey = Common.Transform(My.Settings.dtkey, "123")
             ' "A" reads the rule from an Access file through the ACE OLE DB provider. "S" reads it
             ' from SQL Server. Any other value returns "".
-            If dlevel.Trim() = "A" Then
+            If dbKey.Trim() = "A" Then
                 If My.Settings.dpkey.Trim().Length > 0 Then
-                    dlevel = Common.Transform(My.Settings.dpkey, "123")
+                    dbKey = Common.Transform(My.Settings.dpkey, "123")
                 Else
-                    dlevel = ""
+                    dbKey = ""
                 End If
-                If dlevel.Trim().Length > 0 Then
+                If dbKey.Trim().Length > 0 Then
                     If visitin.Trim().Length > 0 Then
                         Dim con As OleDbConnection = New OleDbConnection()
                         Using con
-                        ' dlevel now holds the value Transform gives for dpkey, used as Data
+                        ' dbKey now holds the value Transform gives for dpkey, used as Data
                         ' Source. The quotes keep paths that contain spaces or semicolons intact.
-                        con.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dlevel & """;Persist Security Info=False;"
+                        con.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbKey & """;Persist Security Info=False;"
                         con.Open()
                         If con.State = ConnectionState.Open Then
                             Dim wuser As String = "Admin"
@@ -41,18 +41,18 @@ Partial Module Common
                             Dim sqlstm As String = "SELECT * FROM TBL_CHECK_OUT WHERE WNAME=?"
                             Dim cmd As OleDbCommand = New OleDbCommand(sqlstm, con)
                             cmd.Parameters.AddWithValue("@WNAME", wuser)
-                            Dim ojbReader As OleDbDataReader = cmd.ExecuteReader()
-                            If ojbReader.HasRows = True Then
+                            Dim objReader As OleDbDataReader = cmd.ExecuteReader()
+                            If objReader.HasRows = True Then
                                 ' Every matching row is evaluated. A later row that yields a time
                                 ' overwrites an earlier one, so the last one wins.
-                                While ojbReader.Read()
+                                While objReader.Read()
                                     ' B_OPTION 1 is an allowance after check-in and 2 is a fixed
                                     ' time of day. Other values are skipped. A non-numeric value
                                     ' throws and the result is "".
-                                    Dim btime As Integer = CInt(ojbReader("B_OPTION").ToString())
+                                    Dim btime As Integer = CInt(objReader("B_OPTION").ToString())
                                     If btime = 1 Then
-                                        Dim cvalue As String = ojbReader("CQUAN").ToString().Trim()
-                                        Dim cunit As String = ojbReader("CUNIT").ToString().Trim()
+                                        Dim cvalue As String = objReader("CQUAN").ToString().Trim()
+                                        Dim cunit As String = objReader("CUNIT").ToString().Trim()
                                         ' The CUNIT match is exact and case-sensitive. Any unit
                                         ' other than "Minutes", "Hours" or "Seconds" yields
                                         ' nothing.
@@ -80,7 +80,7 @@ Partial Module Common
                                                 ' The value returned is the deadline itself, not the
                                                 ' current time.
                                                 Dim nwdate As DateTime = indate.AddMinutes(CInt(cvalue))
-                                                checkout_ = nwdate.ToString()
+                                                checkout = nwdate.ToString()
                                             End If
                                         ElseIf cunit.Trim() = "Hours" Then
                                             Dim ndate As DateTime = DateTime.Now
@@ -93,7 +93,7 @@ Partial Module Common
                                                 indate = Convert.ToDateTime(visitin)
                                                 indate = Convert.ToDateTime(indate.ToString())
                                                 Dim nwdate As DateTime = indate.AddHours(CInt(cvalue))
-                                                checkout_ = nwdate.ToString()
+                                                checkout = nwdate.ToString()
                                             End If
                                         ElseIf cunit.Trim() = "Seconds" Then
                                             Dim ndate As DateTime = DateTime.Now
@@ -106,11 +106,11 @@ Partial Module Common
                                                 indate = Convert.ToDateTime(visitin)
                                                 indate = Convert.ToDateTime(indate.ToString())
                                                 Dim nwdate As DateTime = indate.AddSeconds(CInt(cvalue))
-                                                checkout_ = nwdate.ToString()
+                                                checkout = nwdate.ToString()
                                             End If
                                         End If
                                     ElseIf btime = 2 Then
-                                        Dim chkout As String = ojbReader("CHKTIME2").ToString().Trim()
+                                        Dim chkout As String = objReader("CHKTIME2").ToString().Trim()
                                         Dim ndate As DateTime = DateTime.Now
                                         ' Compares calendar days only. If today is later than the
                                         ' check-in day, the visitor is due whatever the check-in
@@ -121,7 +121,7 @@ Partial Module Common
                                             Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                             If nwdate < Convert.ToDateTime(visitin) Then nwdate = Convert.ToDateTime(visitin)
                                             Dim cmpdate As DateTime = nwdate
-                                            checkout_ = cmpdate.ToString()
+                                            checkout = cmpdate.ToString()
                                         Else
                                             ' Same-day case. ToShortTimeString drops seconds, and
                                             ' parsing a time-only string puts it on today's date,
@@ -133,42 +133,42 @@ Partial Module Common
                                                 If Convert.ToDateTime(Convert.ToDateTime(visitin).ToShortTimeString()) < Convert.ToDateTime(chkout) Then
                                                     Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                     Dim cmpdate As DateTime = nwdate
-                                                    checkout_ = cmpdate.ToString()
+                                                    checkout = cmpdate.ToString()
                                                 End If
                                             End If
                                         End If
                                     End If
                                 End While
                             End If
-                            ojbReader.Close()
+                            objReader.Close()
                         End If
                         con.Close()
                         End Using
                     End If
                 End If
-            ElseIf dlevel.Trim() = "S" Then
+            ElseIf dbKey.Trim() = "S" Then
                 ' In the SQL Server path, dpkey supplies the Data Source and dsvr supplies the
                 ' Initial Catalog. The catalog name is also used in the query's table reference.
-                dlevel = Common.Transform(My.Settings.dpkey, "123")
-                If dlevel.Trim().Length > 0 Then
-                    Dim dbsvr As String
-                    Dim SqlConnection As SqlConnection
-                    Dim dburl As String = ""
+                dbKey = Common.Transform(My.Settings.dpkey, "123")
+                If dbKey.Trim().Length > 0 Then
+                    Dim connString As String
+                    Dim connection As SqlConnection
+                    Dim dbName As String = ""
                     If My.Settings.dsvr.Trim().Length > 0 Then
-                        dburl = Common.Transform(My.Settings.dsvr, "123")
+                        dbName = Common.Transform(My.Settings.dsvr, "123")
                     Else
-                        dburl = ""
+                        dbName = ""
                     End If
                     Dim userid As String = ""
                     Dim pswd As String = ""
-                    Dim dbuser As String = ""
+                    Dim integratedLogin As String = ""
                     If My.Settings.daun.Trim().Length > 0 Then
-                        dbuser = Common.Transform(My.Settings.daun, "123")
+                        integratedLogin = Common.Transform(My.Settings.daun, "123")
                         ' "yes" selects Windows integrated security. Any other value, or an empty
                         ' daun, uses a SQL login built from dun and dpwd, either of which may be
                         ' empty.
-                        If dbuser = "yes" Then
-                            dbsvr = "Data Source=" & dlevel & ";Initial Catalog=" & dburl & ";Integrated Security=SSPI"
+                        If integratedLogin = "yes" Then
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                         Else
                             If My.Settings.dun.Trim().Length > 0 Then
                                 userid = Common.Transform(My.Settings.dun, "123")
@@ -176,7 +176,7 @@ Partial Module Common
                             If My.Settings.dpwd.Trim().Length > 0 Then
                                 pswd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            dbsvr = "Data Source=" & dlevel & ";Initial Catalog=" & dburl & ";User ID=" & userid & ";Password=" & pswd
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & userid & ";Password=" & pswd
                         End If
                     Else
                         If My.Settings.dun.Trim().Length > 0 Then
@@ -185,32 +185,32 @@ Partial Module Common
                         If My.Settings.dpwd.Trim().Length > 0 Then
                             pswd = Common.Transform(My.Settings.dpwd, "123")
                         End If
-                        dbsvr = "Data Source=" & dlevel & ";Initial Catalog=" & dburl & ";User ID=" & userid & ";Password=" & pswd
+                        connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & userid & ";Password=" & pswd
                     End If
-                    If dbsvr.Trim.Length > 0 Then
+                    If connString.Trim.Length > 0 Then
                         If visitin.Trim.Length > 0 Then
-                            SqlConnection = New SqlClient.SqlConnection(dbsvr)
-                            Using SqlConnection
-                            SqlConnection.Open()
-                            If SqlConnection.State = ConnectionState.Open Then
+                            connection = New SqlClient.SqlConnection(connString)
+                            Using connection
+                            connection.Open()
+                            If connection.State = ConnectionState.Open Then
                                 Dim wuser As String = "Admin"
                                 If wname.Trim().Length > 0 Then
                                     wuser = wname
                                 End If
                                 ' SqlClient binds parameters by name, so "@WNAME" here must match
                                 ' the name added below.
-                                Dim sqlstm As String = "SELECT * FROM [" & dburl & "].[dbo].[TBL_CHECK_OUT] WHERE WNAME=@WNAME"
-                                Dim cmd As SqlCommand = New SqlCommand(sqlstm, SqlConnection)
+                                Dim sqlstm As String = "SELECT * FROM [" & dbName & "].[dbo].[TBL_CHECK_OUT] WHERE WNAME=@WNAME"
+                                Dim cmd As SqlCommand = New SqlCommand(sqlstm, connection)
                                 cmd.Parameters.AddWithValue("@WNAME", wuser)
-                                Dim ojbReader As SqlDataReader = cmd.ExecuteReader()
-                                If ojbReader.HasRows = True Then
+                                Dim objReader As SqlDataReader = cmd.ExecuteReader()
+                                If objReader.HasRows = True Then
                                     ' The same per-row rules as the Access branch apply, and the
                                     ' last row that yields a time wins.
-                                    While ojbReader.Read()
-                                        Dim btime As Integer = CInt(ojbReader("B_OPTION").ToString())
+                                    While objReader.Read()
+                                        Dim btime As Integer = CInt(objReader("B_OPTION").ToString())
                                         If btime = 1 Then
-                                            Dim cvalue As String = ojbReader("CQUAN").ToString().Trim()
-                                            Dim cunit As String = ojbReader("CUNIT").ToString().Trim()
+                                            Dim cvalue As String = objReader("CQUAN").ToString().Trim()
+                                            Dim cunit As String = objReader("CUNIT").ToString().Trim()
                                             If cunit.Trim() = "Minutes" Then
                                                 Dim ndate As DateTime = DateTime.Now
                                                 Dim checktime, indate As DateTime
@@ -222,7 +222,7 @@ Partial Module Common
                                                     indate = Convert.ToDateTime(visitin)
                                                     indate = Convert.ToDateTime(indate.ToString())
                                                     Dim nwdate As DateTime = indate.AddMinutes(CInt(cvalue))
-                                                    checkout_ = nwdate.ToString()
+                                                    checkout = nwdate.ToString()
                                                 End If
                                             ElseIf cunit.Trim() = "Hours" Then
                                                 Dim ndate As DateTime = DateTime.Now
@@ -235,7 +235,7 @@ Partial Module Common
                                                     indate = Convert.ToDateTime(visitin)
                                                     indate = Convert.ToDateTime(indate.ToString())
                                                     Dim nwdate As DateTime = indate.AddHours(CInt(cvalue))
-                                                    checkout_ = nwdate.ToString()
+                                                    checkout = nwdate.ToString()
                                                 End If
                                             ElseIf cunit.Trim() = "Seconds" Then
                                                 Dim ndate As DateTime = DateTime.Now
@@ -248,11 +248,11 @@ Partial Module Common
                                                     indate = Convert.ToDateTime(visitin)
                                                     indate = Convert.ToDateTime(indate.ToString())
                                                     Dim nwdate As DateTime = indate.AddSeconds(CInt(cvalue))
-                                                    checkout_ = nwdate.ToString()
+                                                    checkout = nwdate.ToString()
                                                 End If
                                             End If
                                         ElseIf btime = 2 Then
-                                            Dim chkout As String = ojbReader("CHKTIME2").ToString().Trim()
+                                            Dim chkout As String = objReader("CHKTIME2").ToString().Trim()
                                             Dim ndate As DateTime = DateTime.Now
                                             ' As in the Access branch, a check-in on an earlier
                                             ' calendar day is due at that day's CHKTIME2, or at its
@@ -261,22 +261,22 @@ Partial Module Common
                                                 Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                 If nwdate < Convert.ToDateTime(visitin) Then nwdate = Convert.ToDateTime(visitin)
                                                 Dim cmpdate As DateTime = nwdate
-                                                checkout_ = cmpdate.ToString()
+                                                checkout = cmpdate.ToString()
                                             Else
                                                 If Convert.ToDateTime(DateTime.Now.ToShortTimeString()) > Convert.ToDateTime(chkout) Then
                                                     If Convert.ToDateTime(Convert.ToDateTime(visitin).ToShortTimeString()) < Convert.ToDateTime(chkout) Then
                                                         Dim nwdate As DateTime = Convert.ToDateTime(visitin).Date + Convert.ToDateTime(chkout).TimeOfDay
                                                         Dim cmpdate As DateTime = nwdate
-                                                        checkout_ = cmpdate.ToString()
+                                                        checkout = cmpdate.ToString()
                                                     End If
                                                 End If
                                             End If
                                         End If
                                     End While
                                 End If
-                                ojbReader.Close()
+                                objReader.Close()
                             End If
-                            SqlConnection.Close()
+                            connection.Close()
                             End Using
                         End If
                     End If
@@ -285,9 +285,9 @@ Partial Module Common
         Catch ex As Exception
             ' Connection, parse and missing-column failures all land here and return "", which is
             ' indistinguishable from "not due".
-            checkout_ = ""
+            checkout = ""
         End Try
-        Return checkout_
+        Return checkout
     End Function
 
 

@@ -24,217 +24,217 @@ Partial Module Common
             ' Fri, Sat, Thu, Tue, Wed, Sun, Mon, where "1" means the event runs that day. Field 7
             ' is "yes" for a weekly event and "no" for a one-off. For example, "0*0*0*1*0*0*0*yes"
             ' runs only on Tuesday.
-            Dim ealo() As String = evcsarray(i).Rdays.Split("*")
+            Dim repeatDays() As String = evcsarray(i).Rdays.Split("*")
             ' The flag is trimmed and compared in lower case, so "Yes" and " NO " are accepted.
-            If ealo(7).Trim.ToLower = "no" Then
+            If repeatDays(7).Trim.ToLower = "no" Then
                 nextdateval = ""
-            ElseIf ealo(7).Trim.ToLower = "yes" Then
+            ElseIf repeatDays(7).Trim.ToLower = "yes" Then
                 Dim td As Date
                 ' Each branch tests today first, then the following days in calendar order, adding
                 ' one more day per step. This means the first match is the nearest run date. For
                 ' example, on a Thursday with only field 6 (Mon) set, the checks go 2, 0, 1, 5, 6
                 ' and hit at +4 days, which is Monday.
                 If Date.Now.DayOfWeek = DayOfWeek.Monday Then
-                    If ealo(6) = "1" Then
+                    If repeatDays(6) = "1" Then
                         td = Date.Now
                         ' The format drops the time of day from Date.Now, so only the calendar
                         ' date is returned.
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Tuesday Then
-                    If ealo(3) = "1" Then
+                    If repeatDays(3) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Wednesday Then
-                    If ealo(4) = "1" Then
+                    If repeatDays(4) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Thursday Then
-                    If ealo(2) = "1" Then
+                    If repeatDays(2) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Friday Then
-                    If ealo(0) = "1" Then
+                    If repeatDays(0) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Saturday Then
-                    If ealo(1) = "1" Then
+                    If repeatDays(1) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(5) = "1" Then
+                    ElseIf repeatDays(5) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
                     End If
                 ElseIf Date.Now.DayOfWeek = DayOfWeek.Sunday Then
-                    If ealo(5) = "1" Then
+                    If repeatDays(5) = "1" Then
                         td = Date.Now
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(6) = "1" Then
+                    ElseIf repeatDays(6) = "1" Then
                         td = Date.Now
                         td = td.AddDays(1.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(3) = "1" Then
+                    ElseIf repeatDays(3) = "1" Then
                         td = Date.Now
                         td = td.AddDays(2.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(4) = "1" Then
+                    ElseIf repeatDays(4) = "1" Then
                         td = Date.Now
                         td = td.AddDays(3.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(2) = "1" Then
+                    ElseIf repeatDays(2) = "1" Then
                         td = Date.Now
                         td = td.AddDays(4.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(0) = "1" Then
+                    ElseIf repeatDays(0) = "1" Then
                         td = Date.Now
                         td = td.AddDays(5.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
-                    ElseIf ealo(1) = "1" Then
+                    ElseIf repeatDays(1) = "1" Then
                         td = Date.Now
                         td = td.AddDays(6.0)
                         nextdateval = td.ToString("MM/dd/yyyy")
@@ -255,10 +255,10 @@ Partial Module Common
     ''' </summary>
     Public Function IsValidDateorDay(ByVal i As Integer) As String
         Try
-            Dim ers As String = ""
+            Dim message As String = ""
             ' A negative index means nothing is selected.
             If i < 0 Then
-                ers = "No event/course is available to check in."
+                message = "No event/course is available to check in."
             Else
                 ' Both dates drop the time of day, so that the comparison below is by calendar
                 ' day.
@@ -267,51 +267,51 @@ Partial Module Common
                 ' A start date after today blocks check-in for both one-off and weekly events. For
                 ' a weekly event, a start date in the past is allowed.
                 If CDate(tdate) > CDate(todaydate) Then
-                    ers = "Event/Course is yet to start.Failed to check in."
+                    message = "Event/Course is yet to start.Failed to check in."
                 Else
-                    Dim ealo() As String = evcsarray(i).Rdays.Split("*")
+                    Dim repeatDays() As String = evcsarray(i).Rdays.Split("*")
                     ' A one-off event may be checked into only on its exact start date.
-                    If ealo(7).Trim.ToLower = "no" Then
+                    If repeatDays(7).Trim.ToLower = "no" Then
                         If CDate(tdate) <> CDate(todaydate) Then
-                            ers = "This event/course is not scheduled for today.Failed to check in."
+                            message = "This event/course is not scheduled for today.Failed to check in."
                         End If
-                    ElseIf ealo(7).Trim.ToLower = "yes" Then
+                    ElseIf repeatDays(7).Trim.ToLower = "yes" Then
                         If Date.Now.DayOfWeek = DayOfWeek.Monday Then
                             ' Only an explicit "0" rejects the day. Any other value in a weekday
                             ' field, including an empty one, lets the check-in through. The
                             ' field-to-day mapping matches ComputeNextDay.
-                            If ealo(6) = "0" Then
-                                ers = "This event/course is not available on monday.Failed to check in."
+                            If repeatDays(6) = "0" Then
+                                message = "This event/course is not available on monday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Tuesday Then
-                            If ealo(3) = "0" Then
-                                ers = "This event/course is not available on tuseday.Failed to check in."
+                            If repeatDays(3) = "0" Then
+                                message = "This event/course is not available on tuseday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Wednesday Then
-                            If ealo(4) = "0" Then
-                                ers = "This event/course is not available on wednesday.Failed to check in."
+                            If repeatDays(4) = "0" Then
+                                message = "This event/course is not available on wednesday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Thursday Then
-                            If ealo(2) = "0" Then
-                                ers = "This event/course is not available on thursday.Failed to check in."
+                            If repeatDays(2) = "0" Then
+                                message = "This event/course is not available on thursday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Friday Then
-                            If ealo(0) = "0" Then
-                                ers = "This event/course is not available on friday.Failed to check in."
+                            If repeatDays(0) = "0" Then
+                                message = "This event/course is not available on friday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Saturday Then
-                            If ealo(1) = "0" Then
-                                ers = "This event/course is not available on saturday.Failed to check in."
+                            If repeatDays(1) = "0" Then
+                                message = "This event/course is not available on saturday.Failed to check in."
                             End If
                         ElseIf Date.Now.DayOfWeek = DayOfWeek.Sunday Then
-                            If ealo(5) = "0" Then
-                                ers = "This event/course is not available on sunday.Failed to check in."
+                            If repeatDays(5) = "0" Then
+                                message = "This event/course is not available on sunday.Failed to check in."
                             End If
                         End If
                     End If
                 End If
             End If
-            Return ers
+            Return message
         Catch ex As Exception
             Return "An unexpected error occured.Failed to check in."
         End Try
@@ -325,19 +325,19 @@ Partial Module Common
     Public Function CheckDefaultCheckin(obj As Main) As String
         Try
             Dim magstr As String = ""
-            Dim typval As String = ""
-            Dim assval As String = ""
+            Dim typeValue As String = ""
+            Dim assignValue As String = ""
             ' The label must be longer than 8 characters, with exactly one ":" and, after it,
-            ' exactly one "-". For example, "Default: Class - Math" gives typval "Class" and
-            ' assval "Math". A type or assignment that itself contains ":" or "-" makes the split
+            ' exactly one "-". For example, "Default: Class - Math" gives typeValue "Class" and
+            ' assignValue "Math". A type or assignment that itself contains ":" or "-" makes the split
             ' length differ from 2, so the function returns "".
             If obj.Label149.Text.Trim.Length > 8 Then
-                Dim sjo() As String = obj.Label149.Text.Trim.Split(":")
-                If sjo.Length = 2 Then
-                    Dim sjoo() As String = sjo(1).Trim.Split("-")
-                    If sjoo.Length = 2 Then
-                        typval = sjoo(0).Trim
-                        assval = sjoo(1).Trim
+                Dim labelParts() As String = obj.Label149.Text.Trim.Split(":")
+                If labelParts.Length = 2 Then
+                    Dim typeAndAssignment() As String = labelParts(1).Trim.Split("-")
+                    If typeAndAssignment.Length = 2 Then
+                        typeValue = typeAndAssignment(0).Trim
+                        assignValue = typeAndAssignment(1).Trim
                     Else
                         Return ""
                     End If
@@ -347,32 +347,32 @@ Partial Module Common
             Else
                 Return ""
             End If
-            If typval.Trim.Length = 0 Or assval.Trim.Length = 0 Then
+            If typeValue.Trim.Length = 0 Or assignValue.Trim.Length = 0 Then
                 Return ""
             End If
             ' The type is matched against the schedule entry and the assignment against the list
             ' item's text, both case-insensitive after trimming. When the selection already
             ' matches, no database lookup is made.
-            If typval.Trim.ToLower = evcsarray(obj.ListBox5.SelectedIndex).TypeVal.Trim.ToLower And assval.Trim.ToLower = obj.ListBox5.Items(obj.ListBox5.SelectedIndex).ToString.Trim.ToLower Then
+            If typeValue.Trim.ToLower = evcsarray(obj.ListBox5.SelectedIndex).TypeVal.Trim.ToLower And assignValue.Trim.ToLower = obj.ListBox5.Items(obj.ListBox5.SelectedIndex).ToString.Trim.ToLower Then
                 Return ""
             Else
                 ' dtkey, after Transform, selects the store: "A" means an Access file at the path
                 ' in dpkey, and "S" means SQL Server, with dpkey as the server and dsvr as the
                 ' database. Any other value leaves magstr "".
                 If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                    Dim xx As String = Transform(My.Settings.dtkey, "123")
-                    If xx.Trim = "A" Then
+                    Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                    If dbKey.Trim = "A" Then
                         If My.Settings.dpkey.Trim.Length > 0 Then
-                            xx = Transform(My.Settings.dpkey, "123")
+                            dbKey = Transform(My.Settings.dpkey, "123")
                         Else
-                            xx = ""
+                            dbKey = ""
                         End If
-                        If xx.Trim.Length > 0 Then
+                        If dbKey.Trim.Length > 0 Then
                             Dim conn As New OleDbConnection
                             Using conn
                             ' The path is wrapped in double quotes so that a file path containing
                             ' spaces or ";" stays one connection-string value.
-                            conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & xx & Chr(34) & ";Persist Security Info=False;"
+                            conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
                                 ' OleDb binds "?" placeholders by position, not by name. The three
@@ -383,8 +383,8 @@ Partial Module Common
                                 ' CDec throws on an empty or non-numeric ID, which sends control
                                 ' to the Catch and returns "".
                                 cmd1.Parameters.AddWithValue("?", CDec(obj.txtID.Text.Trim))
-                                cmd1.Parameters.AddWithValue("?", typval)
-                                cmd1.Parameters.AddWithValue("?", assval)
+                                cmd1.Parameters.AddWithValue("?", typeValue)
+                                cmd1.Parameters.AddWithValue("?", assignValue)
                                 Dim sdr1 As OleDbDataReader = cmd1.ExecuteReader
                                 ' Any history row for this member and pair, whether open or
                                 ' closed, counts as prior use and clears the flag.
@@ -398,56 +398,56 @@ Partial Module Common
                             End If
                             End Using
                         End If
-                    ElseIf xx.Trim = "S" Then
-                        xx = Transform(My.Settings.dpkey, "123")
-                        If xx.Trim.Length > 0 Then
-                            Dim cv As String = ""
+                    ElseIf dbKey.Trim = "S" Then
+                        dbKey = Transform(My.Settings.dpkey, "123")
+                        If dbKey.Trim.Length > 0 Then
+                            Dim dbName As String = ""
                             If My.Settings.dsvr.Trim.Length > 0 Then
-                                cv = Transform(My.Settings.dsvr, "123")
+                                dbName = Transform(My.Settings.dsvr, "123")
                             Else
-                                cv = ""
+                                dbName = ""
                             End If
-                            Dim buid As String = ""
-                            Dim bpwd As String = ""
-                            Dim cons As String
+                            Dim dbUser As String = ""
+                            Dim dbPassword As String = ""
+                            Dim connString As String
                             If My.Settings.daun.Trim.Length > 0 Then
                                 ' daun, after Transform, must equal exactly "yes" (case-sensitive)
                                 ' to use Windows authentication. Any other value, or an empty
                                 ' daun, uses the SQL login from dun and dpwd, where each is left
                                 ' empty if its setting is blank.
                                 If Transform(My.Settings.daun, "123") = "yes" Then
-                                    cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";Integrated Security=SSPI"
+                                    connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                                 Else
                                     If My.Settings.dun.Trim.Length > 0 Then
-                                        buid = Transform(My.Settings.dun, "123")
+                                        dbUser = Transform(My.Settings.dun, "123")
                                     End If
                                     If My.Settings.dpwd.Trim.Length > 0 Then
-                                        bpwd = Transform(My.Settings.dpwd, "123")
+                                        dbPassword = Transform(My.Settings.dpwd, "123")
                                     End If
-                                    cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";User ID=" & buid & ";Password=" & bpwd
+                                    connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                                 End If
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
-                                    buid = Transform(My.Settings.dun, "123")
+                                    dbUser = Transform(My.Settings.dun, "123")
                                 End If
                                 If My.Settings.dpwd.Trim.Length > 0 Then
-                                    bpwd = Transform(My.Settings.dpwd, "123")
+                                    dbPassword = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";User ID=" & buid & ";Password=" & bpwd
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                             End If
-                            If cons.Trim.Length > 0 Then
-                                Dim conn As New SqlConnection(cons)
+                            If connString.Trim.Length > 0 Then
+                                Dim conn As New SqlConnection(connString)
                                 Using conn
                                 conn.Open()
                                 If conn.State = ConnectionState.Open Then
                                     ' The database name is spliced in because identifiers cannot
                                     ' be passed as SQL parameters. Only the values in the WHERE
                                     ' clause are parameterised.
-                                    Dim sql1 As String = "SELECT * FROM [" & cv & "].[dbo].[TBL_VISIT_HISTORY_E] WHERE MEMBER_ID=@mid AND TYPE_VAL=@typ AND ASSIGN_VAL=@ass ORDER BY VISIT_ID DESC"
+                                    Dim sql1 As String = "SELECT * FROM [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_E] WHERE MEMBER_ID=@mid AND TYPE_VAL=@typ AND ASSIGN_VAL=@ass ORDER BY VISIT_ID DESC"
                                     Dim cmd1 As New SqlCommand(sql1, conn)
                                     cmd1.Parameters.AddWithValue("@mid", CDec(obj.txtID.Text.Trim))
-                                    cmd1.Parameters.AddWithValue("@typ", typval)
-                                    cmd1.Parameters.AddWithValue("@ass", assval)
+                                    cmd1.Parameters.AddWithValue("@typ", typeValue)
+                                    cmd1.Parameters.AddWithValue("@ass", assignValue)
                                     Dim sdr1 As SqlDataReader = cmd1.ExecuteReader
                                     If sdr1.HasRows Then
                                         magstr = ""
@@ -478,17 +478,17 @@ Partial Module Common
         Try
             Dim dar As String = ""
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
-                Dim xx As String = Transform(My.Settings.dtkey, "123")
-                If xx.Trim = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim = "A" Then
                     If My.Settings.dpkey.Trim.Length > 0 Then
-                        xx = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        xx = ""
+                        dbKey = ""
                     End If
-                    If xx.Trim.Length > 0 Then
+                    If dbKey.Trim.Length > 0 Then
                         Dim conn As New OleDbConnection
                         Using conn
-                        conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & xx & Chr(34) & ";Persist Security Info=False;"
+                        conn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         conn.Open()
                         If conn.State = ConnectionState.Open Then
                             ' Descending VISIT_ID order puts the latest visit first. Only that row
@@ -521,48 +521,48 @@ Partial Module Common
                         End If
                         End Using
                     End If
-                ElseIf xx.Trim = "S" Then
+                ElseIf dbKey.Trim = "S" Then
                     ' Unlike the Access branch, dpkey is transformed without first checking it for
                     ' blank. The length test on the next line then skips the lookup when the
                     ' result is empty.
-                    xx = Transform(My.Settings.dpkey, "123")
-                    If xx.Trim.Length > 0 Then
-                        Dim cv As String = ""
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim.Length > 0 Then
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            cv = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            cv = ""
+                            dbName = ""
                         End If
-                        Dim buid As String = ""
-                        Dim bpwd As String = ""
-                        Dim cons As String
+                        Dim dbUser As String = ""
+                        Dim dbPassword As String = ""
+                        Dim connString As String
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
-                                    buid = Transform(My.Settings.dun, "123")
+                                    dbUser = Transform(My.Settings.dun, "123")
                                 End If
                                 If My.Settings.dpwd.Trim.Length > 0 Then
-                                    bpwd = Transform(My.Settings.dpwd, "123")
+                                    dbPassword = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";User ID=" & buid & ";Password=" & bpwd
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
-                                buid = Transform(My.Settings.dun, "123")
+                                dbUser = Transform(My.Settings.dun, "123")
                             End If
                             If My.Settings.dpwd.Trim.Length > 0 Then
-                                bpwd = Transform(My.Settings.dpwd, "123")
+                                dbPassword = Transform(My.Settings.dpwd, "123")
                             End If
-                            cons = "Data Source=" & xx & ";Initial Catalog=" & cv & ";User ID=" & buid & ";Password=" & bpwd
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & dbUser & ";Password=" & dbPassword
                         End If
-                        If cons.Trim.Length > 0 Then
-                            Dim conn As New SqlConnection(cons)
+                        If connString.Trim.Length > 0 Then
+                            Dim conn As New SqlConnection(connString)
                             Using conn
                             conn.Open()
                             If conn.State = ConnectionState.Open Then
-                                Dim sql1 As String = "SELECT * FROM [" & cv & "].[dbo].[TBL_VISIT_HISTORY_E] WHERE MEMBER_ID=@mid ORDER BY VISIT_ID DESC"
+                                Dim sql1 As String = "SELECT * FROM [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_E] WHERE MEMBER_ID=@mid ORDER BY VISIT_ID DESC"
                                 Dim cmd1 As New SqlCommand(sql1, conn)
                                 cmd1.Parameters.AddWithValue("@mid", CDec(s))
                                 Dim sdr1 As SqlDataReader = cmd1.ExecuteReader

@@ -39,7 +39,7 @@ Partial Module Common
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_PASS ADD COLUMN G_UNIT TEXT(25)"
                                 Dim cmd As New OleDbCommand(sql, cn)
-                                Dim ct As Integer = cmd.ExecuteNonQuery()
+                                cmd.ExecuteNonQuery()
                                 res = True
                                 cn.Close()
                             End If
@@ -58,7 +58,7 @@ Partial Module Common
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_CHECK_IN_SM ADD COLUMN NOTIFY_A YESNO, NOTIFY_E YESNO, NOTIFY_V YESNO"
                                 Dim cmd As New OleDbCommand(sql, cn)
-                                Dim ct As Integer = cmd.ExecuteNonQuery()
+                                cmd.ExecuteNonQuery()
                                 res = True
                                 cn.Close()
                             End If
@@ -79,7 +79,7 @@ Partial Module Common
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_VISIT_HISTORY_A ADD COLUMN GUESTS int, PASS TEXT(25)"
                                 Dim cmd As New OleDbCommand(sql, cn)
-                                Dim ct As Integer = cmd.ExecuteNonQuery()
+                                cmd.ExecuteNonQuery()
                                 res = True
                                 cn.Close()
                             End If
@@ -98,7 +98,7 @@ Partial Module Common
                             If cn.State = ConnectionState.Open Then
                                 Dim sql As String = "ALTER TABLE TBL_VISIT_HISTORY_A ADD COLUMN LOGIN TEXT(25)"
                                 Dim cmd As New OleDbCommand(sql, cn)
-                                Dim ct As Integer = cmd.ExecuteNonQuery()
+                                cmd.ExecuteNonQuery()
                                 res = True
                                 cn.Close()
                             End If
@@ -112,7 +112,7 @@ Partial Module Common
                     ' path. dsvr gives the catalog name, which also prefixes every table name.
                     Dim dt As String = Common.Transform(My.Settings.dpkey, "123")
                     If dt.Trim.Length > 0 Then
-                        Dim connectionsString As String
+                        Dim connectionString As String
                         Dim dbcmd As String
                         Dim cn As SqlConnection
                         Dim srv As String = ""
@@ -128,7 +128,7 @@ Partial Module Common
                         ' dun and dpwd, and either one becomes "" when unset.
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -136,7 +136,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -145,13 +145,13 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                            connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                         End If
                         ' Every statement opens its own connection, so a failed Open or ALTER only
                         ' loses that one statement.
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
@@ -160,7 +160,7 @@ Partial Module Common
                                     ' connection.
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_PASS] ADD G_UNIT nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -170,14 +170,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_CHECK_IN_SM] ADD NOTIFY_A bit, NOTIFY_E bit, NOTIFY_V bit"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -187,14 +187,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_A] ADD GUESTS int, PASS nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -204,14 +204,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_A] ADD LOGIN nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -223,14 +223,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_E] ADD LOGIN nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -240,14 +240,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_VISIT_HISTORY_V] ADD LOGIN nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -257,14 +257,14 @@ Partial Module Common
                             res = False
                         End Try
                         Try
-                            If connectionsString.Trim.Length > 0 Then
-                                cn = New SqlConnection(connectionsString)
+                            If connectionString.Trim.Length > 0 Then
+                                cn = New SqlConnection(connectionString)
                                 Using cn
                                 cn.Open()
                                 If cn.State = ConnectionState.Open Then
                                     dbcmd = "ALTER TABLE [" & srv & "].[dbo].[TBL_ASSIGN_PG] ADD LOGIN nvarchar(255)"
                                     Dim commands As New SqlCommand(dbcmd, cn)
-                                    Dim readers As Integer = commands.ExecuteNonQuery()
+                                    commands.ExecuteNonQuery()
                                     res = True
                                     cn.Close()
                                 End If
@@ -330,7 +330,7 @@ Partial Module Common
                 ElseIf dblist.Trim = "S" Then
                     Dim dt As String = Common.Transform(My.Settings.dpkey, "123")
                     If dt.Trim.Length > 0 Then
-                        Dim connectionsString As String
+                        Dim connectionString As String
                         Dim dbcmd As String
                         Dim cn As SqlConnection
                         Dim srv As String = ""
@@ -343,7 +343,7 @@ Partial Module Common
                         Dim pwd As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -351,7 +351,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -360,10 +360,10 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                            connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                         End If
-                        If connectionsString.Trim.Length > 0 Then
-                            cn = New SqlConnection(connectionsString)
+                        If connectionString.Trim.Length > 0 Then
+                            cn = New SqlConnection(connectionString)
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 Dim expD As Date = Date.Today
@@ -374,8 +374,8 @@ Partial Module Common
                                 Dim commands As New SqlCommand(dbcmd, cn)
                                 commands.Parameters.AddWithValue("@EXP_DATE", expD)
                                 commands.Parameters.AddWithValue("@RelID", If(id, ""))
-                                Dim readers As Integer = commands.ExecuteNonQuery()
-                                If readers > 0 Then
+                                Dim rowsAffected As Integer = commands.ExecuteNonQuery()
+                                If rowsAffected > 0 Then
                                     res = True
                                 End If
                                 cn.Close()
@@ -451,7 +451,7 @@ Partial Module Common
                 ElseIf dblist.Trim = "S" Then
                     Dim dt As String = Common.Transform(My.Settings.dpkey, "123")
                     If dt.Trim.Length > 0 Then
-                        Dim connectionsString As String
+                        Dim connectionString As String
                         Dim dbcmd As String
                         Dim cn As SqlConnection
                         Dim srv As String = ""
@@ -464,7 +464,7 @@ Partial Module Common
                         Dim pwd As String = ""
                         If My.Settings.daun.Trim.Length > 0 Then
                             If Common.Transform(My.Settings.daun, "123") = "yes" Then
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Common.Transform(My.Settings.dun, "123")
@@ -472,7 +472,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Common.Transform(My.Settings.dpwd, "123")
                                 End If
-                                connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                                connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -481,10 +481,10 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Common.Transform(My.Settings.dpwd, "123")
                             End If
-                            connectionsString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
+                            connectionString = "Data Source=" & dt & ";Initial Catalog=" & srv & ";User ID=" & usr & ";Password=" & pwd
                         End If
-                        If connectionsString.Trim.Length > 0 Then
-                            cn = New SqlConnection(connectionsString)
+                        If connectionString.Trim.Length > 0 Then
+                            cn = New SqlConnection(connectionString)
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 ' On SQL Server "today" comes from the server clock through
@@ -492,21 +492,21 @@ Partial Module Common
                                 ' Access rule.
                                 dbcmd = "Update [" & srv & "].[dbo].[TBL_MEMBERS] Set MEMBER_AUTH = 'Inactive' WHERE MEMBER_AUTH = 'Active' And EXP_DATE < CONVERT(date,GETDATE())"
                                 Dim commands As New SqlCommand(dbcmd, cn)
-                                Dim readers As Integer = commands.ExecuteNonQuery()
-                                If readers > 0 Then
+                                Dim rowsAffected As Integer = commands.ExecuteNonQuery()
+                                If rowsAffected > 0 Then
                                     res = True
                                 End If
                                 cn.Close()
                             End If
                         End If
-                        If connectionsString.Trim.Length > 0 Then
-                            cn = New SqlConnection(connectionsString)
+                        If connectionString.Trim.Length > 0 Then
+                            cn = New SqlConnection(connectionString)
                             cn.Open()
                             If cn.State = ConnectionState.Open Then
                                 dbcmd = "Update [" & srv & "].[dbo].[TBL_MEMBERS] Set MEMBER_AUTH = 'Active' WHERE MEMBER_AUTH = 'Inactive' And EXP_DATE >= CONVERT(date,GETDATE())"
                                 Dim commands As New SqlCommand(dbcmd, cn)
-                                Dim readers As Integer = commands.ExecuteNonQuery()
-                                If readers > 0 Then
+                                Dim rowsAffected As Integer = commands.ExecuteNonQuery()
+                                If rowsAffected > 0 Then
                                     res = True
                                 End If
                                 cn.Close()

@@ -13,23 +13,23 @@ Partial Module Common
 
             ' An empty dtkey means no database is touched and the result is False.
             If (Not String.IsNullOrEmpty(My.Settings.dtkey)) Then
-                Dim c As String = Transform(My.Settings.dtkey, "123")
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
                 ' A Transform result of "A" selects the Access file and "S" selects SQL Server.
                 ' Any other value falls through and returns False.
-                If (c.Trim = "A") Then
+                If (dbKey.Trim = "A") Then
                     If (My.Settings.dpkey.Trim.Length > 0) Then
-                        c = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        c = ""
+                        dbKey = ""
                     End If
 
-                    If (c.Trim.Length > 0) Then
+                    If (dbKey.Trim.Length > 0) Then
 
                         Dim cn As New OleDbConnection()
                         Using cn
                         ' The path is wrapped in double quotes so that spaces or semicolons in it
                         ' stay part of one Data Source value.
-                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
+                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbKey & """;Persist Security Info=False;"
                         cn.Open()
 
                         Dim status As String = "IN"
@@ -37,8 +37,8 @@ Partial Module Common
                         If (cn.State = ConnectionState.Open) Then
                             ' OleDb binds ? markers by position and ignores the names given to
                             ' AddWithValue, so the parameters must be added in column order.
-                            Dim q As String = "Insert Into TBL_VISIT_HISTORY_A (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,PASS,GUESTS,LOGIN) Values(?,?,?,?,?,?,?,?,?,?)"
-                            Dim mcmd As New OleDbCommand(q, cn)
+                            Dim query As String = "Insert Into TBL_VISIT_HISTORY_A (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,PASS,GUESTS,LOGIN) Values(?,?,?,?,?,?,?,?,?,?)"
+                            Dim mcmd As New OleDbCommand(query, cn)
                             mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                             mcmd.Parameters.AddWithValue("@CUSTOM_1", frm.ComboBox3.Text.Trim)
                             mcmd.Parameters.AddWithValue("@CUSTOM_2", frm.ComboBox4.Text.Trim)
@@ -53,10 +53,10 @@ Partial Module Common
                             mcmd.Parameters.AddWithValue("@PASS", frm.ComboBox56.Text.Trim)
                             mcmd.Parameters.AddWithValue("@GUESTS", frm.ComboBox70.Text.Trim)
                             mcmd.Parameters.AddWithValue("@LOGIN", If(wname, ""))
-                            Dim ra As Integer = mcmd.ExecuteNonQuery()
+                            Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
                             ' The result rests on the visit insert alone. The member update's row
                             ' count is never checked, so an unknown MEMBER_ID still gives True.
-                            If (ra > 0) Then
+                            If (rowsAffected > 0) Then
                                 CheckinA = True
 
                                 Dim sql As String = "Update TBL_MEMBERS Set LAST_VISIT_DATE= ? Where MEMBER_ID= ?"
@@ -65,35 +65,35 @@ Partial Module Common
                                 ' in current-culture form.
                                 mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                 mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
+                                Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
                             End If
                             cn.Close()
                         End If
                         End Using
                     End If
 
-                ElseIf (c.Trim = "S") Then
+                ElseIf (dbKey.Trim = "S") Then
 
                     ' In this branch the Transform result of dpkey is the server used as Data
                     ' Source, and dsvr gives the catalog.
-                    c = Transform(My.Settings.dpkey, "123")
-                    If (c.Trim.Length > 0) Then
-                        Dim sc As String = ""
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If (dbKey.Trim.Length > 0) Then
+                        Dim dbName As String = ""
                         If (My.Settings.dsvr.Trim.Length > 0) Then
-                            sc = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            sc = ""
+                            dbName = ""
                         End If
                         Dim un As String = ""
                         Dim pw As String = ""
 
-                        Dim cs As String
+                        Dim connString As String
                         ' Windows authentication is used only when daun transforms to exactly
                         ' "yes". Any other or empty value builds a SQL login from dun and dpwd,
                         ' each left empty when its setting is blank.
                         If (My.Settings.daun.Trim.Length > 0) Then
                             If (Transform(My.Settings.daun, "123") = "yes") Then
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If (My.Settings.dun.Trim.Length > 0) Then
                                     un = Transform(My.Settings.dun, "123")
@@ -101,7 +101,7 @@ Partial Module Common
                                 If (My.Settings.dpwd.Trim.Length > 0) Then
                                     pw = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                             End If
                         Else
                             If (My.Settings.dun.Trim.Length > 0) Then
@@ -110,21 +110,21 @@ Partial Module Common
                             If (My.Settings.dpwd.Trim.Length > 0) Then
                                 pw = Transform(My.Settings.dpwd, "123")
                             End If
-                            cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                         End If
 
                         Dim status As String = "IN"
 
-                        If (cs.Trim.Length > 0) Then
-                            Dim cn As New SqlConnection(cs)
+                        If (connString.Trim.Length > 0) Then
+                            Dim cn As New SqlConnection(connString)
                             Using cn
                             cn.Open()
                             If (cn.State = ConnectionState.Open) Then
                                 ' The table is qualified with the catalog from dsvr. SqlClient
                                 ' binds by name, so the parameter names must match the markers but
                                 ' their order does not matter.
-                                Dim q As String = "Insert Into [" & sc & "].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,PASS,GUESTS,LOGIN) Values(@MEMBER_ID,@CUSTOM_1,@CUSTOM_2,@VISIT_IN,@VISIT_OUT,@VISIT_NOTE,@VISIT_STATUS,@PASS,@GUESTS,@LOGIN)"
-                                Dim mcmd As New SqlCommand(q, cn)
+                                Dim query As String = "Insert Into [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,PASS,GUESTS,LOGIN) Values(@MEMBER_ID,@CUSTOM_1,@CUSTOM_2,@VISIT_IN,@VISIT_OUT,@VISIT_NOTE,@VISIT_STATUS,@PASS,@GUESTS,@LOGIN)"
+                                Dim mcmd As New SqlCommand(query, cn)
                                 mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@CUSTOM_1", frm.ComboBox3.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@CUSTOM_2", frm.ComboBox4.Text.Trim)
@@ -135,8 +135,8 @@ Partial Module Common
                                 mcmd.Parameters.AddWithValue("@PASS", frm.ComboBox56.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@GUESTS", frm.ComboBox70.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@LOGIN", If(wname, ""))
-                                Dim ra As Integer = mcmd.ExecuteNonQuery()
-                                If (ra > 0) Then
+                                Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
+                                If (rowsAffected > 0) Then
                                     CheckinA = True
 
                                     ' Unqualified, so it resolves in the connection's Initial
@@ -145,7 +145,7 @@ Partial Module Common
                                     Dim mcmd1 As New SqlCommand(sql, cn)
                                     mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                     mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                    Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
+                                    Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
 
                                 End If
                                 cn.Close()
@@ -173,72 +173,72 @@ Partial Module Common
             AddMemberViolation = False
 
             If (Not String.IsNullOrEmpty(My.Settings.dtkey)) Then
-                Dim c As String = Transform(My.Settings.dtkey, "123")
-                If (c.Trim = "A") Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If (dbKey.Trim = "A") Then
                     If (My.Settings.dpkey.Trim.Length > 0) Then
-                        c = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        c = ""
+                        dbKey = ""
                     End If
 
-                    If (c.Trim.Length > 0) Then
+                    If (dbKey.Trim.Length > 0) Then
 
                         Dim cn As New OleDbConnection()
                         Using cn
-                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
+                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbKey & """;Persist Security Info=False;"
                         cn.Open()
 
                         If (cn.State = ConnectionState.Open) Then
                             ' CheckBox51 marks the violation as excused. Excused violations
                             ' neither raise the count nor create a detention entry.
-                            Dim v As String = "no"
+                            Dim excused As String = "no"
                             If (frm.CheckBox51.Checked = True) Then
-                                v = "yes"
+                                excused = "yes"
                             End If
 
-                            Dim q As String = "Insert Into TBL_VISIT_HISTORY_V (MEMBER_ID,V_TYPE,V_ASSIGN,VISIT_IN,VISIT_NOTE,V_EXCUSED) Values(?,?,?,?,?,?)"
-                            Dim mcmd As New OleDbCommand(q, cn)
+                            Dim query As String = "Insert Into TBL_VISIT_HISTORY_V (MEMBER_ID,V_TYPE,V_ASSIGN,VISIT_IN,VISIT_NOTE,V_EXCUSED) Values(?,?,?,?,?,?)"
+                            Dim mcmd As New OleDbCommand(query, cn)
                             mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                             mcmd.Parameters.AddWithValue("@V_TYPE", frm.ComboBox49.Text.Trim)
                             mcmd.Parameters.AddWithValue("@V_ASSIGN", frm.ComboBox50.Text.Trim)
                             ' Uses the time chosen in the picker, not the clock.
                             mcmd.Parameters.AddWithValue("@VISIT_IN", frm.DateTimePicker8.Value.ToString)
                             mcmd.Parameters.AddWithValue("@VISIT_NOTE", frm.TextBox62.Text.Trim)
-                            mcmd.Parameters.AddWithValue("@V_EXCUSED", v)
-                            Dim ra As Integer = mcmd.ExecuteNonQuery()
-                            If (ra > 0) Then
+                            mcmd.Parameters.AddWithValue("@V_EXCUSED", excused)
+                            Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
+                            If (rowsAffected > 0) Then
                                 ' The count comes from the label text after its first colon:
                                 ' "Count: 4" becomes 5, and a label without a colon starts at 1.
                                 Dim vcount As Integer = 1
                                 If (frm.Label167.Text.Trim.Contains(":")) Then
-                                    Dim scnt As String = frm.Label167.Text.Trim.Split(":"c)(1).Trim
-                                    If (scnt.Trim.Length > 0) Then
+                                    Dim countText As String = frm.Label167.Text.Trim.Split(":"c)(1).Trim
+                                    If (countText.Trim.Length > 0) Then
                                         ' If the text after the colon is not numeric, CInt throws
                                         ' and the method returns False even though the violation
                                         ' row is already stored.
-                                        vcount = CInt(scnt.Trim) + 1
+                                        vcount = CInt(countText.Trim) + 1
                                     End If
                                 End If
-                                If (v = "no") Then
+                                If (excused = "no") Then
                                     frm.Label167.Text = "Count: " & vcount
                                 End If
 
                                 ' VB's And evaluates both sides. Both conditions must hold for a
                                 ' detention entry.
-                                If (frm.ComboBox50.Text.Trim.Length > 0 And v = "no") Then
+                                If (frm.ComboBox50.Text.Trim.Length > 0 And excused = "no") Then
                                     ' The detention row gets fixed values: TYPE_VAL
                                     ' "Detention[E]", ID_NO '0', a blank EVETIME, RECURRING 'No'
                                     ' and an RDAYS of seven asterisk-separated zeros.
-                                    q = "Insert Into TBL_ASSIGN_EC(MEMBER_ID,DESCR,TYPE_VAL,ID_NO,LOC,EVDATE,EVSTIME,EVETIME,RECURRING,RDAYS) Values(?,?,'" & String.Concat("Detention", "[", "E", "]") & "','0',?,?,?,' ','No','"
-                                    q = q & "0*0*0*0*0*0*0')"
+                                    query = "Insert Into TBL_ASSIGN_EC(MEMBER_ID,DESCR,TYPE_VAL,ID_NO,LOC,EVDATE,EVSTIME,EVETIME,RECURRING,RDAYS) Values(?,?,'" & String.Concat("Detention", "[", "E", "]") & "','0',?,?,?,' ','No','"
+                                    query = query & "0*0*0*0*0*0*0')"
 
                                     ' A second connection to the same file is opened while cn is
                                     ' still open.
                                     Dim cn1 As New OleDbConnection()
                                     Using cn1
-                                    cn1.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
+                                    cn1.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbKey & """;Persist Security Info=False;"
                                     cn1.Open()
-                                    Dim mcmd1 As New OleDbCommand(q, cn1)
+                                    Dim mcmd1 As New OleDbCommand(query, cn1)
                                     mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                                     mcmd1.Parameters.AddWithValue("@DESCR", frm.ComboBox50.Text.Trim)
                                     mcmd1.Parameters.AddWithValue("@LOC", frm.TextBox62.Text.Trim)
@@ -250,10 +250,10 @@ Partial Module Common
                                     ' cultures whose designator is empty, the text has only hours
                                     ' and minutes.
                                     mcmd1.Parameters.AddWithValue("@EVSTIME", frm.DateTimePicker8.Value.ToString("h:mm tt"))
-                                    Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
+                                    Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
                                     ' When an assignment is given, success means the detention row
                                     ' was inserted, not just the violation row.
-                                    If (ra1 > 0) Then
+                                    If (rowsAffected1 > 0) Then
                                         AddMemberViolation = True
                                     End If
                                     cn1.Close()
@@ -270,23 +270,23 @@ Partial Module Common
                         End If
                         End Using
                     End If
-                ElseIf (c.Trim = "S") Then
+                ElseIf (dbKey.Trim = "S") Then
 
-                    c = Transform(My.Settings.dpkey, "123")
-                    If (c.Trim.Length > 0) Then
-                        Dim sc As String = ""
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If (dbKey.Trim.Length > 0) Then
+                        Dim dbName As String = ""
                         If (My.Settings.dsvr.Trim.Length > 0) Then
-                            sc = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            sc = ""
+                            dbName = ""
                         End If
                         Dim un As String = ""
                         Dim pw As String = ""
 
-                        Dim cs As String
+                        Dim connString As String
                         If (My.Settings.daun.Trim.Length > 0) Then
                             If (Transform(My.Settings.daun, "123") = "yes") Then
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If (My.Settings.dun.Trim.Length > 0) Then
                                     un = Transform(My.Settings.dun, "123")
@@ -294,7 +294,7 @@ Partial Module Common
                                 If (My.Settings.dpwd.Trim.Length > 0) Then
                                     pw = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                             End If
                         Else
                             If (My.Settings.dun.Trim.Length > 0) Then
@@ -303,59 +303,59 @@ Partial Module Common
                             If (My.Settings.dpwd.Trim.Length > 0) Then
                                 pw = Transform(My.Settings.dpwd, "123")
                             End If
-                            cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                         End If
 
-                        If (cs.Trim.Length > 0) Then
-                            Dim cn As New SqlConnection(cs)
+                        If (connString.Trim.Length > 0) Then
+                            Dim cn As New SqlConnection(connString)
                             Using cn
                             cn.Open()
                             If (cn.State = ConnectionState.Open) Then
-                                Dim v As String = "no"
+                                Dim excused As String = "no"
                                 If (frm.CheckBox51.Checked = True) Then
-                                    v = "yes"
+                                    excused = "yes"
                                 End If
 
                                 ' Same flow as the Access branch, with named parameters and the
                                 ' catalog from dsvr.
-                                Dim q As String = "Insert Into [" & sc & "].[dbo].[TBL_VISIT_HISTORY_V] (MEMBER_ID,V_TYPE,V_ASSIGN,VISIT_IN,VISIT_NOTE,V_EXCUSED) Values(@MEMBER_ID,@V_TYPE,@V_ASSIGN,@VISIT_IN,@VISIT_NOTE,@V_EXCUSED)"
-                                Dim mcmd As New SqlCommand(q, cn)
+                                Dim query As String = "Insert Into [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_V] (MEMBER_ID,V_TYPE,V_ASSIGN,VISIT_IN,VISIT_NOTE,V_EXCUSED) Values(@MEMBER_ID,@V_TYPE,@V_ASSIGN,@VISIT_IN,@VISIT_NOTE,@V_EXCUSED)"
+                                Dim mcmd As New SqlCommand(query, cn)
                                 mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@V_TYPE", frm.ComboBox49.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@V_ASSIGN", frm.ComboBox50.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@VISIT_IN", frm.DateTimePicker8.Value.ToString)
                                 mcmd.Parameters.AddWithValue("@VISIT_NOTE", frm.TextBox62.Text.Trim)
-                                mcmd.Parameters.AddWithValue("@V_EXCUSED", v)
-                                Dim ra As Integer = mcmd.ExecuteNonQuery()
-                                If (ra > 0) Then
+                                mcmd.Parameters.AddWithValue("@V_EXCUSED", excused)
+                                Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
+                                If (rowsAffected > 0) Then
                                     Dim vcount As Integer = 1
                                     If (frm.Label167.Text.Trim.Contains(":")) Then
-                                        Dim scnt As String = frm.Label167.Text.Trim.Split(":"c)(1).Trim
-                                        If (scnt.Trim.Length > 0) Then
-                                            vcount = CInt(scnt.Trim) + 1
+                                        Dim countText As String = frm.Label167.Text.Trim.Split(":"c)(1).Trim
+                                        If (countText.Trim.Length > 0) Then
+                                            vcount = CInt(countText.Trim) + 1
                                         End If
                                     End If
-                                    If (v = "no") Then
+                                    If (excused = "no") Then
                                         frm.Label167.Text = "Count: " & vcount
                                     End If
 
-                                    If (frm.ComboBox50.Text.Trim.Length > 0 And v = "no") Then
-                                        q = "Insert Into [" & sc & "].[dbo].[TBL_ASSIGN_EC] (MEMBER_ID,DESCR,TYPE_VAL,ID_NO,LOC,EVDATE,EVSTIME,EVETIME,RECURRING,RDAYS) Values(@MEMBER_ID,@DESCR,'" & String.Concat("Detention", "[", "E", "]") & "','0',@LOC,@EVDATE,@EVSTIME,' ','No','"
-                                        q = q & "0*0*0*0*0*0*0')"
+                                    If (frm.ComboBox50.Text.Trim.Length > 0 And excused = "no") Then
+                                        query = "Insert Into [" & dbName & "].[dbo].[TBL_ASSIGN_EC] (MEMBER_ID,DESCR,TYPE_VAL,ID_NO,LOC,EVDATE,EVSTIME,EVETIME,RECURRING,RDAYS) Values(@MEMBER_ID,@DESCR,'" & String.Concat("Detention", "[", "E", "]") & "','0',@LOC,@EVDATE,@EVSTIME,' ','No','"
+                                        query = query & "0*0*0*0*0*0*0')"
 
                                         ' The detention insert runs on its own connection built
                                         ' from the same connection string.
-                                        Dim cn1 As New SqlConnection(cs)
+                                        Dim cn1 As New SqlConnection(connString)
                                         Using cn1
                                         cn1.Open()
-                                        Dim mcmd1 As New SqlCommand(q, cn1)
+                                        Dim mcmd1 As New SqlCommand(query, cn1)
                                         mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                                         mcmd1.Parameters.AddWithValue("@DESCR", frm.ComboBox50.Text.Trim)
                                         mcmd1.Parameters.AddWithValue("@LOC", frm.TextBox62.Text.Trim)
                                         mcmd1.Parameters.AddWithValue("@EVDATE", frm.DateTimePicker8.Value.ToString("MM/dd/yyyy"))
                                         mcmd1.Parameters.AddWithValue("@EVSTIME", frm.DateTimePicker8.Value.ToString("h:mm tt"))
-                                        Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
-                                        If (ra1 > 0) Then
+                                        Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
+                                        If (rowsAffected1 > 0) Then
                                             AddMemberViolation = True
                                         End If
                                         cn1.Close()
@@ -389,25 +389,25 @@ Partial Module Common
             CheckinE = False
 
             If (Not String.IsNullOrEmpty(My.Settings.dtkey)) Then
-                Dim c As String = Transform(My.Settings.dtkey, "123")
-                If (c.Trim = "A") Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If (dbKey.Trim = "A") Then
                     If (My.Settings.dpkey.Trim.Length > 0) Then
-                        c = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        c = ""
+                        dbKey = ""
                     End If
 
-                    If (c.Trim.Length > 0) Then
+                    If (dbKey.Trim.Length > 0) Then
 
                         Dim cn As New OleDbConnection()
-                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & c & """;Persist Security Info=False;"
+                        cn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=""" & dbKey & """;Persist Security Info=False;"
                         cn.Open()
 
                         Dim status As String = "IN"
 
                         If (cn.State = ConnectionState.Open) Then
-                            Dim q As String = "Insert Into TBL_VISIT_HISTORY_E (MEMBER_ID,TYPE_VAL,ASSIGN_VAL,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS) Values(?,?,?,?,?,?,?)"
-                            Dim mcmd As New OleDbCommand(q, cn)
+                            Dim query As String = "Insert Into TBL_VISIT_HISTORY_E (MEMBER_ID,TYPE_VAL,ASSIGN_VAL,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS) Values(?,?,?,?,?,?,?)"
+                            Dim mcmd As New OleDbCommand(query, cn)
                             mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                             ' With no selection, SelectedIndex is -1. Indexing the array then
                             ' throws before the insert runs, so nothing is written and the result
@@ -420,37 +420,37 @@ Partial Module Common
                             mcmd.Parameters.AddWithValue("@VISIT_OUT", "")
                             mcmd.Parameters.AddWithValue("@VISIT_NOTE", oNotes.Trim)
                             mcmd.Parameters.AddWithValue("@VISIT_STATUS", status)
-                            Dim ra As Integer = mcmd.ExecuteNonQuery()
-                            If (ra > 0) Then
+                            Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
+                            If (rowsAffected > 0) Then
                                 CheckinE = True
 
                                 Dim sql As String = "Update TBL_MEMBERS Set LAST_VISIT_DATE= ? Where MEMBER_ID= ?"
                                 Dim mcmd1 As New OleDbCommand(sql, cn)
                                 mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                 mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
+                                Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
 
                             End If
                             cn.Close()
                         End If
                     End If
-                ElseIf (c.Trim = "S") Then
+                ElseIf (dbKey.Trim = "S") Then
 
-                    c = Transform(My.Settings.dpkey, "123")
-                    If (c.Trim.Length > 0) Then
-                        Dim sc As String = ""
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If (dbKey.Trim.Length > 0) Then
+                        Dim dbName As String = ""
                         If (My.Settings.dsvr.Trim.Length > 0) Then
-                            sc = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            sc = ""
+                            dbName = ""
                         End If
                         Dim un As String = ""
                         Dim pw As String = ""
 
-                        Dim cs As String
+                        Dim connString As String
                         If (My.Settings.daun.Trim.Length > 0) Then
                             If (Transform(My.Settings.daun, "123") = "yes") Then
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";Integrated Security=SSPI"
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If (My.Settings.dun.Trim.Length > 0) Then
                                     un = Transform(My.Settings.dun, "123")
@@ -458,7 +458,7 @@ Partial Module Common
                                 If (My.Settings.dpwd.Trim.Length > 0) Then
                                     pw = Transform(My.Settings.dpwd, "123")
                                 End If
-                                cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                                connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                             End If
                         Else
                             If (My.Settings.dun.Trim.Length > 0) Then
@@ -467,17 +467,17 @@ Partial Module Common
                             If (My.Settings.dpwd.Trim.Length > 0) Then
                                 pw = Transform(My.Settings.dpwd, "123")
                             End If
-                            cs = "Data Source=" & c & ";Initial Catalog=" & sc & ";User ID=" & un & ";Password=" & pw
+                            connString = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & un & ";Password=" & pw
                         End If
 
                         Dim status As String = "IN"
 
-                        If (cs.Trim.Length > 0) Then
-                            Dim cn As New SqlConnection(cs)
+                        If (connString.Trim.Length > 0) Then
+                            Dim cn As New SqlConnection(connString)
                             cn.Open()
                             If (cn.State = ConnectionState.Open) Then
-                                Dim q As String = "Insert Into [" & sc & "].[dbo].[TBL_VISIT_HISTORY_E] (MEMBER_ID,TYPE_VAL,ASSIGN_VAL,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS) Values(@MEMBER_ID,@TYPE_VAL,@ASSIGN_VAL,@VISIT_IN,@VISIT_OUT,@VISIT_NOTE,@VISIT_STATUS)"
-                                Dim mcmd As New SqlCommand(q, cn)
+                                Dim query As String = "Insert Into [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_E] (MEMBER_ID,TYPE_VAL,ASSIGN_VAL,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS) Values(@MEMBER_ID,@TYPE_VAL,@ASSIGN_VAL,@VISIT_IN,@VISIT_OUT,@VISIT_NOTE,@VISIT_STATUS)"
+                                Dim mcmd As New SqlCommand(query, cn)
                                 mcmd.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
                                 mcmd.Parameters.AddWithValue("@TYPE_VAL", evcsarray(frm.ListBox5.SelectedIndex).TypeVal)
                                 mcmd.Parameters.AddWithValue("@ASSIGN_VAL", CStr(frm.ListBox5.Items(frm.ListBox5.SelectedIndex)))
@@ -485,15 +485,15 @@ Partial Module Common
                                 mcmd.Parameters.AddWithValue("@VISIT_OUT", "")
                                 mcmd.Parameters.AddWithValue("@VISIT_NOTE", oNotes.Trim)
                                 mcmd.Parameters.AddWithValue("@VISIT_STATUS", status)
-                                Dim ra As Integer = mcmd.ExecuteNonQuery()
-                                If (ra > 0) Then
+                                Dim rowsAffected As Integer = mcmd.ExecuteNonQuery()
+                                If (rowsAffected > 0) Then
                                     CheckinE = True
 
                                     Dim sql As String = "Update TBL_MEMBERS Set LAST_VISIT_DATE= @LAST_VISIT_DATE Where MEMBER_ID= @MEMBER_ID"
                                     Dim mcmd1 As New SqlCommand(sql, cn)
                                     mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                     mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                    Dim ra1 As Integer = mcmd1.ExecuteNonQuery()
+                                    Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
 
                                 End If
                                 cn.Close()

@@ -187,11 +187,11 @@ Partial Module Common
                                     ' ends the listing through the outer Catch; items added so far
                                     ' are kept.
                                     If reader.Item("E_DATE").ToString.Trim.Length > 0 Then
-                                        Dim ped As DateTime = Convert.ToDateTime(reader.Item("E_DATE").ToString.Trim)
+                                        Dim passEndDate As DateTime = Convert.ToDateTime(reader.Item("E_DATE").ToString.Trim)
                                         ' Both sides are cut to the date alone, so a pass is still
                                         ' listed for the whole of its expiry day and is skipped
                                         ' only from the next day on.
-                                        If Date.Today > ped.Date Then
+                                        If Date.Today > passEndDate.Date Then
                                             Continue While
                                         End If
                                     End If
@@ -259,9 +259,9 @@ Partial Module Common
                                 If readers.HasRows() Then
                                     While readers.Read = True
                                         If readers.Item("E_DATE").ToString.Trim.Length > 0 Then
-                                            Dim ped As DateTime = Convert.ToDateTime(readers.Item("E_DATE").ToString.Trim)
+                                            Dim passEndDate As DateTime = Convert.ToDateTime(readers.Item("E_DATE").ToString.Trim)
                                             ' Same day-level expiry rule as in the Access branch.
-                                            If Date.Today > ped.Date Then
+                                            If Date.Today > passEndDate.Date Then
                                                 Continue While
                                             End If
                                         End If
@@ -306,46 +306,44 @@ Partial Module Common
                         Dim conne As New OleDbConnection
                         conne.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dtype & Chr(34) & ";Persist Security Info=False;"
                         conne.Open()
-                        Dim passv As String = "0"
-                        Dim passexp As String = "0"
                         If conne.State = ConnectionState.Open Then
 
                             ' Expects the "PT_VAL - PO_VAL" text built by RetrievePassList.
-                            Dim ps As String = obj.ComboBox56.Text.Trim
+                            Dim passText As String = obj.ComboBox56.Text.Trim
                             ' If the text has no hyphen, index 1 is out of range. The outer Catch
                             ' then sets the error message and the function returns False.
-                            Dim pt As String = ps.Split("-")(0)
-                            Dim pn As String = ps.Split("-")(1)
-                            pt = pt.Trim
-                            pn = pn.Trim
+                            Dim passType As String = passText.Split("-")(0)
+                            Dim passOption As String = passText.Split("-")(1)
+                            passType = passType.Trim
+                            passOption = passOption.Trim
 
-                            Dim ped As String = ""
+                            Dim passEndDate As String = ""
                             Dim Str2 As String = "SELECT E_DATE, PGA, PGU FROM TBL_ASSIGN_PG WHERE MEMBER_ID=? And PT_VAL=? And PO_VAL=?"
                             Dim cmd2 As New OleDbCommand(Str2, conne)
                             cmd2.Parameters.Add("?", OleDbType.Integer).Value = obj.txtID.Text.Trim
-                            cmd2.Parameters.AddWithValue("?", pt)
-                            cmd2.Parameters.AddWithValue("?", pn)
+                            cmd2.Parameters.AddWithValue("?", passType)
+                            cmd2.Parameters.AddWithValue("?", passOption)
                             Dim reader2 As OleDbDataReader = cmd2.ExecuteReader
                             Try
                                 If reader2.HasRows() Then
                                     While reader2.Read = True
-                                        Dim vis As Integer = 0
-                                        Dim exp As Integer = 0
+                                        Dim allowedCount As Integer = 0
+                                        Dim usedCount As Integer = 0
                                         If reader2.Item("PGA").ToString.Trim.Length > 0 Then
-                                            vis = reader2.Item("PGA").ToString.Trim
+                                            allowedCount = reader2.Item("PGA").ToString.Trim
                                         End If
 
                                         If reader2.Item("PGU").ToString.Trim.Length > 0 Then
-                                            exp = reader2.Item("PGU").ToString.Trim
+                                            usedCount = reader2.Item("PGU").ToString.Trim
                                         End If
 
-                                        pu = exp
+                                        pu = usedCount
 
                                         ' Example: PGA 10 and PGU 3 give ap 7 and a True result.
                                         ' PGA 4 and PGU 4 give ap 0, the no-visits message and
                                         ' False. Empty columns count as 0; non-numeric text throws
                                         ' and the Catch below runs.
-                                        ap = vis - exp
+                                        ap = allowedCount - usedCount
 
                                         If ap <= 0 Then
                                             obj.ErrorStatusLabel.Text = "No guest visits remaining for this pass."
@@ -376,13 +374,13 @@ Partial Module Common
                             conne.Open()
                             If conne.State = ConnectionState.Open Then
 
-                                Dim ps As String = obj.ComboBox56.Text.Trim
-                                Dim pt As String = ps.Split("-")(0)
-                                Dim pn As String = ps.Split("-")(1)
-                                pt = pt.Trim
-                                pn = pn.Trim
+                                Dim passText As String = obj.ComboBox56.Text.Trim
+                                Dim passType As String = passText.Split("-")(0)
+                                Dim passOption As String = passText.Split("-")(1)
+                                passType = passType.Trim
+                                passOption = passOption.Trim
 
-                                Dim ped As String = ""
+                                Dim passEndDate As String = ""
 
                                 Dim Str2 As String = "SELECT * FROM TBL_ASSIGN_PG WHERE MEMBER_ID=? And PT_VAL=? And PO_VAL=?"
 
@@ -395,30 +393,30 @@ Partial Module Common
                                 ' pass type, then the pass name, then TextBox63 again as RelID and
                                 ' the pass type and name again for the UNION part.
                                 cmd2.Parameters.Add("?", OleDbType.Integer).Value = obj.TextBox63.Text.Trim
-                                cmd2.Parameters.AddWithValue("?", pt)
-                                cmd2.Parameters.AddWithValue("?", pn)
+                                cmd2.Parameters.AddWithValue("?", passType)
+                                cmd2.Parameters.AddWithValue("?", passOption)
                                 If obj.TextBox63.Text.Trim.Length > 0 Then
                                     cmd2.Parameters.AddWithValue("?", obj.TextBox63.Text)
-                                    cmd2.Parameters.AddWithValue("?", pt)
-                                    cmd2.Parameters.AddWithValue("?", pn)
+                                    cmd2.Parameters.AddWithValue("?", passType)
+                                    cmd2.Parameters.AddWithValue("?", passOption)
                                 End If
                                 Dim reader2 As OleDbDataReader = cmd2.ExecuteReader
                                 Try
                                     If reader2.HasRows() Then
                                         While reader2.Read = True
-                                            Dim vis As Integer = 0
-                                            Dim exp As Integer = 0
+                                            Dim allowedCount As Integer = 0
+                                            Dim usedCount As Integer = 0
                                             If reader2.Item("PGA").ToString.Trim.Length > 0 Then
-                                                vis = reader2.Item("PGA").ToString.Trim
+                                                allowedCount = reader2.Item("PGA").ToString.Trim
                                             End If
 
                                             If reader2.Item("PGU").ToString.Trim.Length > 0 Then
-                                                exp = reader2.Item("PGU").ToString.Trim
+                                                usedCount = reader2.Item("PGU").ToString.Trim
                                             End If
 
-                                            pu = exp
+                                            pu = usedCount
 
-                                            ap = vis - exp
+                                            ap = allowedCount - usedCount
 
                                             If ap <= 0 Then
                                                 obj.ErrorStatusLabel.Text = "No guest visits remaining for this pass."
@@ -478,42 +476,40 @@ Partial Module Common
                             End If
                             connstr = "Data Source=" & dtype & ";Initial Catalog=" & svr & ";User ID=" & uname & ";Password=" & pwd
                         End If
-                        Dim passv As String = "0"
-                        Dim passexp As String = "0"
                         If connstr.Trim.Length > 0 Then
                             conns = New SqlConnection(connstr)
                             conns.Open()
                             If conns.State = ConnectionState.Open Then
-                                Dim ps As String = obj.ComboBox56.Text.Trim
-                                Dim pt As String = ps.Split("-")(0)
-                                Dim pn As String = ps.Split("-")(1)
-                                pt = pt.Trim
-                                pn = pn.Trim
+                                Dim passText As String = obj.ComboBox56.Text.Trim
+                                Dim passType As String = passText.Split("-")(0)
+                                Dim passOption As String = passText.Split("-")(1)
+                                passType = passType.Trim
+                                passOption = passOption.Trim
 
-                                Dim ped As String = ""
+                                Dim passEndDate As String = ""
 
                                 Dim Str2 As String = "SELECT E_DATE, PGA, PGU FROM [" & svr & "].[dbo].[TBL_ASSIGN_PG] WHERE MEMBER_ID=@id And PT_VAL=@pt And PO_VAL=@pn"
                                 Dim cmd2 As New SqlCommand(Str2, conns)
                                 cmd2.Parameters.AddWithValue("@id", obj.txtID.Text.Trim)
-                                cmd2.Parameters.AddWithValue("@pt", pt)
-                                cmd2.Parameters.AddWithValue("@pn", pn)
+                                cmd2.Parameters.AddWithValue("@pt", passType)
+                                cmd2.Parameters.AddWithValue("@pn", passOption)
                                 Dim reader2 As SqlDataReader = cmd2.ExecuteReader
                                 Try
                                     If reader2.HasRows() Then
                                         While reader2.Read = True
-                                            Dim vis As Integer = 0
-                                            Dim exp As Integer = 0
+                                            Dim allowedCount As Integer = 0
+                                            Dim usedCount As Integer = 0
                                             If reader2.Item("PGA").ToString.Trim.Length > 0 Then
-                                                vis = reader2.Item("PGA").ToString.Trim
+                                                allowedCount = reader2.Item("PGA").ToString.Trim
                                             End If
 
                                             If reader2.Item("PGU").ToString.Trim.Length > 0 Then
-                                                exp = reader2.Item("PGU").ToString.Trim
+                                                usedCount = reader2.Item("PGU").ToString.Trim
                                             End If
 
-                                            pu = exp
+                                            pu = usedCount
 
-                                            ap = vis - exp
+                                            ap = allowedCount - usedCount
 
                                             If ap <= 0 Then
                                                 obj.ErrorStatusLabel.Text = "No guest visits remaining for this pass."
@@ -541,13 +537,13 @@ Partial Module Common
                                 conns.Open()
                                 If conns.State = ConnectionState.Open Then
 
-                                    Dim ps As String = obj.ComboBox56.Text.Trim
-                                    Dim pt As String = ps.Split("-")(0)
-                                    Dim pn As String = ps.Split("-")(1)
-                                    pt = pt.Trim
-                                    pn = pn.Trim
+                                    Dim passText As String = obj.ComboBox56.Text.Trim
+                                    Dim passType As String = passText.Split("-")(0)
+                                    Dim passOption As String = passText.Split("-")(1)
+                                    passType = passType.Trim
+                                    passOption = passOption.Trim
 
-                                    Dim ped As String = ""
+                                    Dim passEndDate As String = ""
 
                                     Dim Str2 As String = "SELECT * FROM [" & svr & "].[dbo].[TBL_ASSIGN_PG] WHERE MEMBER_ID=@id And PT_VAL=@pt And PO_VAL=@pn"
 
@@ -559,8 +555,8 @@ Partial Module Common
 
                                     Dim cmd2 As New SqlCommand(Str2, conns)
                                     cmd2.Parameters.AddWithValue("@id", obj.TextBox63.Text.Trim)
-                                    cmd2.Parameters.AddWithValue("@pt", pt)
-                                    cmd2.Parameters.AddWithValue("@pn", pn)
+                                    cmd2.Parameters.AddWithValue("@pt", passType)
+                                    cmd2.Parameters.AddWithValue("@pn", passOption)
                                     If obj.TextBox63.Text.Trim.Length > 0 Then
                                         cmd2.Parameters.AddWithValue("@relid", obj.TextBox63.Text)
                                     End If
@@ -568,19 +564,19 @@ Partial Module Common
                                     Try
                                         If reader2.HasRows() Then
                                             While reader2.Read = True
-                                                Dim vis As Integer = 0
-                                                Dim exp As Integer = 0
+                                                Dim allowedCount As Integer = 0
+                                                Dim usedCount As Integer = 0
                                                 If reader2.Item("PGA").ToString.Trim.Length > 0 Then
-                                                    vis = reader2.Item("PGA").ToString.Trim
+                                                    allowedCount = reader2.Item("PGA").ToString.Trim
                                                 End If
 
                                                 If reader2.Item("PGU").ToString.Trim.Length > 0 Then
-                                                    exp = reader2.Item("PGU").ToString.Trim
+                                                    usedCount = reader2.Item("PGU").ToString.Trim
                                                 End If
 
-                                                pu = exp
+                                                pu = usedCount
 
-                                                ap = vis - exp
+                                                ap = allowedCount - usedCount
 
                                                 If ap <= 0 Then
                                                     obj.ErrorStatusLabel.Text = "No guest visits remaining for this pass."

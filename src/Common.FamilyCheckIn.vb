@@ -15,25 +15,25 @@ Partial Module Common
             If Not String.IsNullOrEmpty(My.Settings.dtkey) Then
                 ' "A" leads to the Access file path below and "S" to the SQL Server path. Any
                 ' other value does nothing.
-                Dim rv As String = Transform(My.Settings.dtkey, "123")
-                If rv.Trim = "A" Then
+                Dim dbKey As String = Transform(My.Settings.dtkey, "123")
+                If dbKey.Trim = "A" Then
                     If My.Settings.dpkey.Trim.Length > 0 Then
-                        rv = Transform(My.Settings.dpkey, "123")
+                        dbKey = Transform(My.Settings.dpkey, "123")
                     Else
-                        rv = ""
+                        dbKey = ""
                     End If
                     ' An empty dpkey setting gives an empty path, so nothing is written and the
                     ' result stays False.
-                    If rv.Trim.Length > 0 Then
+                    If dbKey.Trim.Length > 0 Then
                         Dim DBCon As OleDbConnection
                         DBCon = New OleDbConnection
                         Using DBCon
                         ' The path is wrapped in quotes so that a path with spaces stays one Data
                         ' Source value.
-                        DBCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & rv & Chr(34) & ";Persist Security Info=False;"
+                        DBCon.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Chr(34) & dbKey & Chr(34) & ";Persist Security Info=False;"
                         DBCon.Open()
 
-                        Dim vin As String = "IN"
+                        Dim visitStatus As String = "IN"
                         If DBCon.State = ConnectionState.Open Then
 
                             ' OleDb binds the ? markers by position, not by name, so the
@@ -49,18 +49,18 @@ Partial Module Common
                             ' oNotes and TextBox14.Tag must not be Nothing. Either one throws
                             ' here, and the call returns False.
                             cmd.Parameters.AddWithValue("@VisitNote", oNotes.Trim)
-                            cmd.Parameters.AddWithValue("@VisitStatus", vin)
+                            cmd.Parameters.AddWithValue("@VisitStatus", visitStatus)
                             cmd.Parameters.AddWithValue("@Login", If(wname, ""))
 
-                            Dim i As Integer = cmd.ExecuteNonQuery()
+                            Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
                             ' The last visit date is updated only after the visit row is in, and
                             ' its row count does not change the result.
-                            If i > 0 Then
+                            If rowsAffected > 0 Then
                                 FamilyCheckIn = True
                                 Dim cmd4 As New OleDbCommand("Update TBL_MEMBERS Set LAST_VISIT_DATE= ? Where MEMBER_ID= ?", DBCon)
                                 cmd4.Parameters.AddWithValue("@LastVisitDate", Date.Today.ToString)
                                 cmd4.Parameters.AddWithValue("@MemberId", frm.TextBox14.Tag.ToString.Trim)
-                                Dim i4 As Integer = cmd4.ExecuteNonQuery()
+                                cmd4.ExecuteNonQuery()
                             End If
                             DBCon.Close()
                         End If
@@ -69,17 +69,17 @@ Partial Module Common
 
                     End If
 
-                ElseIf rv.Trim = "S" Then
-                    rv = Transform(My.Settings.dpkey, "123")
-                    If rv.Trim.Length > 0 Then
+                ElseIf dbKey.Trim = "S" Then
+                    dbKey = Transform(My.Settings.dpkey, "123")
+                    If dbKey.Trim.Length > 0 Then
                         Dim Constr As String
                         Dim sqlcon As SqlConnection
 
-                        Dim ds As String = ""
+                        Dim dbName As String = ""
                         If My.Settings.dsvr.Trim.Length > 0 Then
-                            ds = Transform(My.Settings.dsvr, "123")
+                            dbName = Transform(My.Settings.dsvr, "123")
                         Else
-                            ds = ""
+                            dbName = ""
                         End If
                         Dim usr As String = ""
                         Dim pwd As String = ""
@@ -88,7 +88,7 @@ Partial Module Common
                             ' Anything else, or an empty setting, uses User ID and Password, which
                             ' stay empty when their settings are blank.
                             If Transform(My.Settings.daun, "123") = "yes" Then
-                                Constr = "Data Source=" & rv & ";Initial Catalog=" & ds & ";Integrated Security=SSPI"
+                                Constr = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";Integrated Security=SSPI"
                             Else
                                 If My.Settings.dun.Trim.Length > 0 Then
                                     usr = Transform(My.Settings.dun, "123")
@@ -96,7 +96,7 @@ Partial Module Common
                                 If My.Settings.dpwd.Trim.Length > 0 Then
                                     pwd = Transform(My.Settings.dpwd, "123")
                                 End If
-                                Constr = "Data Source=" & rv & ";Initial Catalog=" & ds & ";User ID=" & usr & ";Password=" & pwd
+                                Constr = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                             End If
                         Else
                             If My.Settings.dun.Trim.Length > 0 Then
@@ -105,9 +105,9 @@ Partial Module Common
                             If My.Settings.dpwd.Trim.Length > 0 Then
                                 pwd = Transform(My.Settings.dpwd, "123")
                             End If
-                            Constr = "Data Source=" & rv & ";Initial Catalog=" & ds & ";User ID=" & usr & ";Password=" & pwd
+                            Constr = "Data Source=" & dbKey & ";Initial Catalog=" & dbName & ";User ID=" & usr & ";Password=" & pwd
                         End If
-                        Dim vin As String = "IN"
+                        Dim visitStatus As String = "IN"
 
 
                         If Constr.Trim.Length > 0 Then
@@ -116,27 +116,27 @@ Partial Module Common
                             sqlcon.Open()
                             If sqlcon.State = ConnectionState.Open Then
 
-                                ' ds is both the Initial Catalog and the database prefix of this
+                                ' dbName is both the Initial Catalog and the database prefix of this
                                 ' insert. The update below names no database and relies on Initial
                                 ' Catalog.
-                                Dim cmd As New SqlCommand("Insert Into [" & ds & "].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,LOGIN) Values(@MemberId,@Custom1,@Custom2,@VisitIn,'',@VisitNote,@VisitStatus,@Login)", sqlcon)
+                                Dim cmd As New SqlCommand("Insert Into [" & dbName & "].[dbo].[TBL_VISIT_HISTORY_A] (MEMBER_ID,CUSTOM_1,CUSTOM_2,VISIT_IN,VISIT_OUT,VISIT_NOTE,VISIT_STATUS,LOGIN) Values(@MemberId,@Custom1,@Custom2,@VisitIn,'',@VisitNote,@VisitStatus,@Login)", sqlcon)
                                 cmd.Parameters.AddWithValue("@MemberId", frm.TextBox14.Tag.ToString.Trim)
                                 cmd.Parameters.AddWithValue("@Custom1", frm.ComboBox3.Text.Trim)
                                 cmd.Parameters.AddWithValue("@Custom2", frm.ComboBox4.Text.Trim)
                                 cmd.Parameters.AddWithValue("@VisitIn", DateTime.Now.ToString)
                                 cmd.Parameters.AddWithValue("@VisitNote", oNotes.Trim)
-                                cmd.Parameters.AddWithValue("@VisitStatus", vin)
+                                cmd.Parameters.AddWithValue("@VisitStatus", visitStatus)
                                 cmd.Parameters.AddWithValue("@Login", If(wname, ""))
 
-                                Dim i As Integer = cmd.ExecuteNonQuery()
+                                Dim rowsAffected As Integer = cmd.ExecuteNonQuery()
 
-                                If i > 0 Then
+                                If rowsAffected > 0 Then
                                     FamilyCheckIn = True
 
                                     Dim cmd4 As New SqlCommand("Update TBL_MEMBERS Set LAST_VISIT_DATE= @LastVisitDate Where MEMBER_ID= @MemberId", sqlcon)
                                     cmd4.Parameters.AddWithValue("@LastVisitDate", Date.Today.ToString)
                                     cmd4.Parameters.AddWithValue("@MemberId", frm.TextBox14.Tag.ToString.Trim)
-                                    Dim i4 As Integer = cmd4.ExecuteNonQuery()
+                                    cmd4.ExecuteNonQuery()
                                 End If
                                 sqlcon.Close()
                             End If
