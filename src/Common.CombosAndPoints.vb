@@ -85,7 +85,7 @@ Partial Module Common
                                                 ' In a custom format "/" is the culture's date
                                                 ' separator, so on a culture that uses "." this
                                                 ' yields "03.15.2025", not slashes.
-                                                obj.MaskedTextBox2.Text = Convert.ToDateTime(dval).ToString("MM/dd/yyyy")
+                                                obj.MaskedTextBox2.Text = dval.ToString("MM/dd/yyyy")
                                             Case 2
                                                 ' Options 2 and 3 both take the stored EXPDATE. It
                                                 ' is parsed with the current culture, and a NULL
@@ -99,7 +99,7 @@ Partial Module Common
                                                 ' Counts days from now: 03/15 plus 30 days gives
                                                 ' 04/14.
                                                 dval = dval.AddDays(cnt)
-                                                obj.MaskedTextBox2.Text = Convert.ToDateTime(dval).ToString("MM/dd/yyyy")
+                                                obj.MaskedTextBox2.Text = dval.ToString("MM/dd/yyyy")
                                             Case Else
                                                 ' Any B_OPTION other than 1 to 4 gives a fixed
                                                 ' far-off expiry.
@@ -212,7 +212,7 @@ Partial Module Common
                                                     Dim dval As DateTime = DateTime.Now
                                                     Dim cnt As Integer = drd("CUNIT").ToString.Trim
                                                     dval = dval.AddMonths(cnt)
-                                                    obj.MaskedTextBox2.Text = Convert.ToDateTime(dval).ToString("MM/dd/yyyy")
+                                                    obj.MaskedTextBox2.Text = dval.ToString("MM/dd/yyyy")
                                                 Case 2
                                                     obj.MaskedTextBox2.Text = Convert.ToDateTime(drd("EXPDATE").ToString.Trim).ToString("MM/dd/yyyy")
                                                 Case 3
@@ -221,7 +221,7 @@ Partial Module Common
                                                     Dim dval As DateTime = DateTime.Now
                                                     Dim cnt As Integer = drd("CUNIT").ToString.Trim
                                                     dval = dval.AddDays(cnt)
-                                                    obj.MaskedTextBox2.Text = Convert.ToDateTime(dval).ToString("MM/dd/yyyy")
+                                                    obj.MaskedTextBox2.Text = dval.ToString("MM/dd/yyyy")
                                                 Case Else
                                                     obj.MaskedTextBox2.Text = "12/31/2099"
                                             End Select

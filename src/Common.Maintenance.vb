@@ -602,10 +602,9 @@ Partial Module Common
                                 Dim getData As String = "SELECT TOP 1 * FROM [" & dbserver & "].[dbo].[" & tableName.Replace("]", "]]") & "]"
                                 Dim cmd As New SqlCommand(getData, sqldb)
                                 Dim reader2 As SqlDataReader = cmd.ExecuteReader()
-                                Dim tb As DataTable = reader2.GetSchemaTable
                                 For Each row2 As DataRow In reader2.GetSchemaTable().Rows
                                     Dim myfield As String = row2("ColumnName").ToString
-                                    If myfield.ToString.ToUpper = fieldName.ToUpper Then
+                                    If myfield.ToUpper = fieldName.ToUpper Then
                                         CheckDB = True
                                         Exit For
                                     End If

@@ -103,7 +103,7 @@ Public Class Login
 
 
     Private Sub TextBox1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
-        If Asc(e.KeyChar) = 13 Then
+        If Asc(e.KeyChar) = Keys.Enter Then
             Button25_Click(Nothing, Nothing)
             e.Handled = True
         Else
