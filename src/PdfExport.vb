@@ -79,7 +79,6 @@ Module PdfExport
 
       'Initialise page itemscount
       Dim pageCount As Integer = 0
-      Dim firstPage As Boolean = True
 
       'Then add each item and their subitems as row to our pdf table
       For i As Integer = 0 To lv.Items.Count - 1
