@@ -680,7 +680,6 @@ Module Device
             Dim szCountry As String = ""
             Dim szTitle As String = ""
             nResult = CBizScan.ProcessBizCard("")
-            Dim nRes As Integer = nResult
             If (nResult < 0) And (nResult <> -13) Then
 
                 BizError(nResult)
