@@ -65,7 +65,7 @@ Partial Module Common
                                 ' in current-culture form.
                                 mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                 mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
+                                mcmd1.ExecuteNonQuery()
                             End If
                             cn.Close()
                         End If
@@ -145,7 +145,7 @@ Partial Module Common
                                     Dim mcmd1 As New SqlCommand(sql, cn)
                                     mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                     mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                    Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
+                                    mcmd1.ExecuteNonQuery()
 
                                 End If
                                 cn.Close()
@@ -428,7 +428,7 @@ Partial Module Common
                                 Dim mcmd1 As New OleDbCommand(sql, cn)
                                 mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                 mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
+                                mcmd1.ExecuteNonQuery()
 
                             End If
                             cn.Close()
@@ -493,7 +493,7 @@ Partial Module Common
                                     Dim mcmd1 As New SqlCommand(sql, cn)
                                     mcmd1.Parameters.AddWithValue("@LAST_VISIT_DATE", Date.Today.ToString)
                                     mcmd1.Parameters.AddWithValue("@MEMBER_ID", frm.txtID.Text.Trim)
-                                    Dim rowsAffected1 As Integer = mcmd1.ExecuteNonQuery()
+                                    mcmd1.ExecuteNonQuery()
 
                                 End If
                                 cn.Close()

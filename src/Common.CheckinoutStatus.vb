@@ -122,7 +122,7 @@ Partial Module Common
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                            Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                            uCmd.ExecuteNonQuery()
                                                             dbconx.Close()
                                                         End If
                                                         ' Called only after the update connection has been
@@ -147,7 +147,7 @@ Partial Module Common
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                            Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                            uCmd.ExecuteNonQuery()
                                                             dbconx.Close()
                                                         End If
                                                         PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -167,7 +167,7 @@ Partial Module Common
                                                             Dim uCmd As OleDb.OleDbCommand
                                                             uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                            Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                            uCmd.ExecuteNonQuery()
                                                             dbconx.Close()
                                                         End If
                                                         PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -205,7 +205,7 @@ Partial Module Common
                                                         Dim uCmd As OleDb.OleDbCommand
                                                         uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                         uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                        Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                        uCmd.ExecuteNonQuery()
                                                         dbconx.Close()
                                                     End If
                                                     PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -234,7 +234,7 @@ Partial Module Common
                                                                 Dim uCmd As OleDb.OleDbCommand
                                                                 uCmd = New OleDb.OleDbCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                                Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                                uCmd.ExecuteNonQuery()
                                                                 dbconx.Close()
                                                             End If
                                                             PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -374,7 +374,7 @@ Partial Module Common
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                                Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                                uCmd.ExecuteNonQuery()
                                                                 dbconx.Close()
                                                             End If
                                                             PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -394,7 +394,7 @@ Partial Module Common
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                                Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                                uCmd.ExecuteNonQuery()
                                                                 dbconx.Close()
                                                             End If
                                                             PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -414,7 +414,7 @@ Partial Module Common
                                                                 Dim uCmd As SqlClient.SqlCommand
                                                                 uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                 uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                                Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                                uCmd.ExecuteNonQuery()
                                                                 dbconx.Close()
                                                             End If
                                                             PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -442,7 +442,7 @@ Partial Module Common
                                                             Dim uCmd As SqlClient.SqlCommand
                                                             uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                             uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                            Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                            uCmd.ExecuteNonQuery()
                                                             dbconx.Close()
                                                         End If
                                                         PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
@@ -466,7 +466,7 @@ Partial Module Common
                                                                     Dim uCmd As SqlClient.SqlCommand
                                                                     uCmd = New SqlClient.SqlCommand(uSQL, dbconx)
                                                                     uCmd.Parameters.AddWithValue("@VISIT_ID", CInt(visitid))
-                                                                    Dim k As Integer = uCmd.ExecuteNonQuery()
+                                                                    uCmd.ExecuteNonQuery()
                                                                     dbconx.Close()
                                                                 End If
                                                                 PopulateCheckinInfoA(obj.txtID.Text.Trim, obj)
